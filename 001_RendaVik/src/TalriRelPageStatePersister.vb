@@ -1,0 +1,7 @@
+Imports Microsoft.VisualBasic
+Imports System.Web.UI 
+Imports System.Web.HttpContext
+
+Public Class TalriRelPageStatePersister
+
+End Class
