@@ -6,7 +6,6 @@ Imports System.Data.SqlClient
 Imports System.Data.Common
 Imports RendaVik.TalriRel.Utility
 Imports System.Web.HttpContext
-Imports Helper = RendaVik.TalriRel.BusinessObjects.Helper
 
 
 ''' <summary>

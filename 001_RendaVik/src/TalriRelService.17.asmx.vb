@@ -12,9 +12,6 @@ Imports RendaVik.TalriRel.RemoteServer.RemoteServerModels
 Imports System.Web.UI
 Imports Resources
 
-<System.Web.Script.Services.ScriptService()>
-<System.Web.Services.WebService(Namespace:="http://rendavik.com/")>
-<System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)>
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 

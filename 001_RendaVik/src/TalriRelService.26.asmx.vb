@@ -7,7 +7,6 @@ Imports System.Data
 Imports RendaVik.TalriRel
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.BusinessObjects.Expense
-Imports System.Data.IDataReader
 Imports System.Data.SqlClient
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.DBCore.DBCommands

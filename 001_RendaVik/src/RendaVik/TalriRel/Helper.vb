@@ -5,7 +5,6 @@ Imports RendaVik.TalriRel.Utility.Constants
 Imports System.Security.Cryptography
 Imports RendaVik.TalriRel.RemoteServer.VPS.HyperV
 
-Namespace RendaVik.TalriRel
 Partial Public Class Helper
 
 
@@ -441,4 +440,3 @@ Partial Public Class Helper
         Return True
     End Function
 End Class
-End Namespace

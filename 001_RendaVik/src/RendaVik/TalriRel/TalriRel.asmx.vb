@@ -15,7 +15,6 @@ Imports System.Runtime.InteropServices
 Imports System.Xml.XPath
 Imports System.Net
 
-Namespace RendaVik.TalriRel
     Partial Public Class TalriRelService
         Inherits System.Web.Services.WebService
         ''' <summary>
@@ -23,7 +22,6 @@ Namespace RendaVik.TalriRel
         ''' SoapHeader("MPHeader") attribute names it. Renaming the field without changing every
         ''' attribute breaks that binding.
         ''' </summary>
-        Public MPHeader As MPAuthenticationHeader
 
 #Region " API For WHMCS "
 
@@ -309,4 +307,3 @@ Namespace RendaVik.TalriRel
 #End Region
 
     End Class
-End Namespace

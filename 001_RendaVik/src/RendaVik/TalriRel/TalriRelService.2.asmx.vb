@@ -11,7 +11,6 @@ Imports RendaVik.TalriRel.Utility.Constants
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
 
-Namespace RendaVik.TalriRel
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -230,4 +229,3 @@ Partial Public Class TalriRelService
     End Function
 
 End Class
-End Namespace

@@ -10,7 +10,6 @@ Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.DataModels
 Imports Newtonsoft.Json
 
-Namespace RendaVik.TalriRel
 
     Partial Public Class TalriRelService
         Inherits System.Web.Services.WebService
@@ -340,4 +339,3 @@ Namespace RendaVik.TalriRel
 #End Region
 
     End Class
-End Namespace

@@ -23,7 +23,6 @@ Imports RendaVik.TalriRel.BusinessObjects.Hosting.Licensing
 Imports Google.Authenticator
 
 
-Namespace RendaVik.TalriRel
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -554,4 +553,3 @@ Partial Public Class TalriRelService
 #End Region
 
 End Class
-End Namespace

@@ -17,16 +17,13 @@ Imports RendaVik.TalriRel.Utility.Constants
 Imports RendaVik.TalriRel.BusinessObjects.SSLC
 Imports RendaVik.TalriRel.Utility
 Imports FIDO2.Models
-Namespace RendaVik.TalriRel.RemoteServer
 Partial Public Class TalriRelService
 	Inherits System.Web.Services.WebService
 
-    Private WHMCSLogFile As String
     ''' <summary>
     ''' ASP.NET fills this from the SOAP header named "MPHeader" on each request. It stays Nothing
     ''' when the caller sends no header, so every method checks it before calling Validate.
     ''' </summary>
-    Public MPHeader As MPAuthenticationHeader
 
     ''' <summary>
     ''' Builds a contact from key/value pairs and only validates it; nothing is saved. Returns
@@ -420,4 +417,3 @@ Partial Public Class TalriRelService
 
 
 End Class
-End Namespace

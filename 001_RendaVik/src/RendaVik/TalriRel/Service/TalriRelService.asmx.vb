@@ -8,7 +8,6 @@ Imports RendaVik.TalriRel.DataModels
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
 
-Namespace RendaVik.TalriRel.Service
   Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -16,7 +15,6 @@ Namespace RendaVik.TalriRel.Service
     ''' Filled from the SOAP header of each call. The SoapHeader attributes bind to this member by
     ''' name, so renaming it breaks them. It is Nothing when the client sends no header.
     ''' </summary>
-    Public MPHeader As MPAuthenticationHeader
 
 #Region " Platform Setup - Skype4B"
 
@@ -275,4 +273,3 @@ Namespace RendaVik.TalriRel.Service
 #End Region
 
   End Class
-End Namespace

@@ -17,7 +17,6 @@ Imports ExInstallers = RendaVik.TalriRel.BusinessObjects.ExchangeInstallers
 Imports MiscTools = RendaVik.TalriRel.Utility.MiscTools
 Imports Newtonsoft.Json
 
-Namespace RendaVik.TalriRel.WebAPI
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -26,7 +25,6 @@ Partial Public Class TalriRelService
     ''' SoapHeader attribute on each method. It stays Nothing when a request carries no such header,
     ''' so every method checks for Nothing before it calls Validate.
     ''' </summary>
-    Public MPHeader As MPAuthenticationHeader
 
 #Region "SaaS Web Methods"
 
@@ -365,4 +363,3 @@ Partial Public Class TalriRelService
 #End Region
 
 End Class
-End Namespace

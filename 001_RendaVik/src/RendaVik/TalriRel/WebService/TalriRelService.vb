@@ -8,16 +8,13 @@ Imports BO = RendaVik.TalriRel.BusinessObjects
 Imports DC = RendaVik.TalriRel.DataModels
 Imports O365 = RendaVik.O365
 
-Namespace RendaVik.TalriRel.WebService
 Partial Class TalriRelService
     Inherits System.Web.Services.WebService
 
-    Private WHMCSLogFile As String
     ''' <summary>
     ''' Filled from the SOAP header by name. The member name in each SoapHeader attribute must stay
     ''' "MPHeader".
     ''' </summary>
-    Public MPHeader As MPAuthenticationHeader
 
 #Region "WHMCS Addon"
 
@@ -312,4 +309,3 @@ Partial Class TalriRelService
 
 End Class
 
-End Namespace

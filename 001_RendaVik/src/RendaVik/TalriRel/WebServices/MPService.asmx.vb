@@ -10,7 +10,6 @@ Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System.Xml.Serialization
 
-Namespace RendaVik.TalriRel.WebServices
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -19,7 +18,6 @@ Partial Public Class TalriRelService
     ''' omitted, so every method tests it for Nothing before reading CompanyId, EmployeeId or
     ''' UserName.
     ''' </summary>
-    Public MPHeader As MPAuthenticationHeader
 
 
     ''' <summary>
@@ -298,4 +296,3 @@ Partial Public Class TalriRelService
         End If
     End Function
 End Class
-End Namespace

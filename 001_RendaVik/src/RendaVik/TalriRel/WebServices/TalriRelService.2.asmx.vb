@@ -6,7 +6,6 @@ Imports System.Web.Script.Services
 Imports RendaVik.O365.DataModels
 Imports Google.Authenticator
 
-Namespace RendaVik.TalriRel.WebServices
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -416,4 +415,3 @@ Partial Public Class TalriRelService
 #End Region
 
 End Class
-End Namespace

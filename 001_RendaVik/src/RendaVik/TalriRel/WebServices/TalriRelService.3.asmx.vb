@@ -13,7 +13,6 @@ Imports BC = RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
 Imports System.Security.Policy
 
-Namespace RendaVik.TalriRel.WebServices
 Partial Class TalriRelService
     Inherits System.Web.Services.WebService
 
@@ -264,4 +263,3 @@ Partial Class TalriRelService
     End Function
 
 End Class
-End Namespace

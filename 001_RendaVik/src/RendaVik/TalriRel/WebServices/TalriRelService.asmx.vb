@@ -11,7 +11,6 @@ Imports Newtonsoft.Json
 Imports RendaVik.TalriRel.BusinessObjects.Constants
 
 
-Namespace RendaVik.TalriRel.WebServices
 
     Partial Class TalriRelService
         Inherits System.Web.Services.WebService
@@ -395,4 +394,3 @@ Namespace RendaVik.TalriRel.WebServices
 
     End Class
 
-End Namespace
