@@ -1,0 +1,42 @@
+#!/bin/bash
+# Starts TalriRel on 127.0.0.1: builds if needed, creates the database from the schema and seed if
+# there is none, starts the SQL Server stand-in, fastcgi-mono-server4 and nginx, and prints the URL.
+# ./stop.sh stops it. Everything it writes goes under run/.
+set -euo pipefail
+cd "$(dirname "$0")"
+ROOT=$(pwd)
+RUN=$ROOT/run
+HTTP_PORT=${HTTP_PORT:-8080}
+FCGI_PORT=${FCGI_PORT:-9000}
+SQL_PORT=${SQL_PORT:-14330}
+
+if [ ! -f "$RUN/site/bin/App_global.asax.dll" ] || [ -n "$(find 001_RendaVik 002_ASP 003_Resources stubs -newer "$RUN/site/bin/App_global.asax.dll" -type f \( -name '*.vb' -o -name '*.cs' -o -name '*.*proj' -o -name '*.as?x' -o -name 'Web.config' -o -name '*.sql' \) -not -path '*/obj/*' -not -path '*/bin/*' | head -1)" ]; then
+  dotnet build TalriRel.sln -c Release -nologo -v q
+fi
+mkdir -p "$RUN/nginx/logs" "$RUN/nginx/tmp" "$RUN/logs" "$RUN/mail"
+
+# The site's settings point at this run's ports and folders.
+sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
+       -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" "$RUN/site/Web.config"
+
+# SQL Server stand-in; the database is made from the schema and seed the first time.
+SQL_DLL=stubs/SqlServer/bin/Release/net10.0/SqlServer.dll
+if [ ! -f "$RUN/TalriRel.db" ]; then
+  dotnet "$SQL_DLL" --load 001_RendaVik/src/App_Data/TalriRel.sql --db "$RUN/TalriRel.db"
+fi
+nohup dotnet "$SQL_DLL" --port "$SQL_PORT" --db "$RUN/TalriRel.db" > "$RUN/logs/sqlserver.log" 2>&1 &
+echo $! > "$RUN/sqlserver.pid"
+
+MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
+  --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &
+echo $! > "$RUN/fcgi.pid"
+
+sed -e "s|SITE_ROOT|$RUN/site|g; s|RUN_DIR|$RUN|g; s|HTTP_PORT|$HTTP_PORT|g; s|FCGI_PORT|$FCGI_PORT|g" nginx.conf > "$RUN/nginx/nginx.conf"
+nohup nginx -c "$RUN/nginx/nginx.conf" > "$RUN/logs/nginx.out" 2>&1 &
+echo $! > "$RUN/nginx.pid"
+
+for i in $(seq 1 50); do
+  (exec 3<>/dev/tcp/127.0.0.1/$HTTP_PORT) 2>/dev/null && break
+  sleep 0.2
+done
+echo "TalriRel: http://127.0.0.1:$HTTP_PORT/"
