@@ -119,7 +119,7 @@ Namespace RendaVik.TalriRel.Utility
         Private Function ReadResponse(ByVal response As WebResponse) As String
             Try
                 Using reader As New StreamReader(response.GetResponseStream())
-                    Dim text As String = Regex.Replace(reader.ReadToEnd(), "<(script|style)\b.*?</\1\s*>|<[^>]+>", " ", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                    Dim text As String = MarkupPattern.Replace(reader.ReadToEnd(), " ")
                     text = Regex.Replace(HttpUtility.HtmlDecode(text), "\s+", " ").Trim()
                     If text.Length > MaxServerResponseLength Then text = text.Substring(0, MaxServerResponseLength)
                     Return text
