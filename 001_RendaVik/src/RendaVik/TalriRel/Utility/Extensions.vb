@@ -11,23 +11,42 @@ Namespace RendaVik.TalriRel.Utility.Extensions
     ''' </summary>
     Public Module CustomExtension
 
-#Region "Any value"
+#Region "Ids"
+        ' The receivers are spelled out (String, Integer) rather than generic: an extension
+        ' method that applies to any type also applies to Me, and would capture the unqualified
+        ' IsNumeric(x) and IsNull(x) calls inside classes.
+
         ''' <summary>
-        ''' True for Nothing and DBNull. A value type (an Integer id, say) is never null, so callers
-        ''' test its range as well.
+        ''' True for Nothing: the id was not given.
         ''' </summary>
         <Extension()>
-        Public Function IsNull(Of T)(ByVal value As T) As Boolean
-            Return value Is Nothing OrElse TypeOf CObj(value) Is DBNull
+        Public Function IsNull(ByVal value As String) As Boolean
+            Return value Is Nothing
         End Function
 
         ''' <summary>
-        ''' True when the value is a number or text that converts to one, by the rules of Visual
-        ''' Basic's IsNumeric (so " 42 " and "1e3" count, "" and Nothing do not).
+        ''' Always False: an Integer id is never null, so callers test its range as well.
         ''' </summary>
         <Extension()>
-        Public Function IsNumeric(Of T)(ByVal value As T) As Boolean
+        Public Function IsNull(ByVal value As Integer) As Boolean
+            Return False
+        End Function
+
+        ''' <summary>
+        ''' True when the text converts to a number, by the rules of Visual Basic's IsNumeric
+        ''' (" 42 " and "1e3" do, "" and Nothing do not).
+        ''' </summary>
+        <Extension()>
+        Public Function IsNumeric(ByVal value As String) As Boolean
             Return Information.IsNumeric(value)
+        End Function
+
+        ''' <summary>
+        ''' Always True: an Integer is a number.
+        ''' </summary>
+        <Extension()>
+        Public Function IsNumeric(ByVal value As Integer) As Boolean
+            Return True
         End Function
 #End Region
 
