@@ -13,12 +13,18 @@ Namespace RendaVik.TalriRel.Utility
         ''' Currencies with three decimals (thousandths).
         ''' </summary>
         Private ReadOnly ThreeDecimalCurrencies As String() = {"BHD", "JOD", "KWD", "OMR", "TND"}
+        ''' <summary>
+        ''' Amounts from here up do not fit a Decimal and are rounded as doubles.
+        ''' </summary>
+        Private Const MaxDecimalAmount As Double = 7.9E+27
 
         ''' <summary>
-        ''' Money rounding: two decimals, halves away from zero (2.345 gives 2.35).
+        ''' Money rounding: two decimals, halves away from zero (2.345 gives 2.35). The value is
+        ''' rounded as the decimal it is written as, so 1.005 (stored as 1.00499...) gives 1.01.
         ''' </summary>
         Public Function RoundTo2(ByVal value As Double) As Double
-            Return Math.Round(value, 2, MidpointRounding.AwayFromZero)
+            If Double.IsNaN(value) OrElse Double.IsInfinity(value) OrElse Math.Abs(value) >= MaxDecimalAmount Then Return Math.Round(value, 2, MidpointRounding.AwayFromZero)
+            Return CDbl(Math.Round(CDec(value), 2, MidpointRounding.AwayFromZero))
         End Function
 
         ''' <summary>
@@ -27,9 +33,10 @@ Namespace RendaVik.TalriRel.Utility
         ''' </summary>
         Public Function GetAmountInCents(ByVal amount As Double, ByVal currencyCode As String) As Double
             Dim code As String = If(currencyCode, String.Empty).Trim().ToUpperInvariant()
-            If ZeroDecimalCurrencies.Contains(code) Then Return Math.Round(amount, MidpointRounding.AwayFromZero)
-            If ThreeDecimalCurrencies.Contains(code) Then Return Math.Round(amount * 100, MidpointRounding.AwayFromZero) * 10
-            Return Math.Round(amount * 100, MidpointRounding.AwayFromZero)
+            Dim value As Decimal = CDec(amount)
+            If ZeroDecimalCurrencies.Contains(code) Then Return CDbl(Math.Round(value, MidpointRounding.AwayFromZero))
+            If ThreeDecimalCurrencies.Contains(code) Then Return CDbl(Math.Round(value * 100D, MidpointRounding.AwayFromZero) * 10D)
+            Return CDbl(Math.Round(value * 100D, MidpointRounding.AwayFromZero))
         End Function
 
         ''' <summary>
