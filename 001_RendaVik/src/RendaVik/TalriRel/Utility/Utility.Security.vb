@@ -18,6 +18,10 @@ Namespace RendaVik.TalriRel.Utility
         Private _cipherPassphrase As String
         Private _cipherKey As Byte()
         Private _cipherIV As Byte()
+        ''' <summary>
+        ''' The key kept in the panel registry, once read (only used without the setting).
+        ''' </summary>
+        Private _storedPassphrase As String
 
         ''' <summary>
         ''' Encrypts text (any Unicode, as UTF-8) with AES-256 in CBC mode and returns it as Base64.
@@ -79,12 +83,15 @@ Namespace RendaVik.TalriRel.Utility
         Private Function EncryptionPassphrase() As String
             Dim passphrase As String = Setting("EncryptionKey")
             If passphrase IsNot Nothing Then Return passphrase
-            passphrase = GetRegistryKeyValueFromPanel("EncryptionKey")
-            If passphrase.Length = 0 Then
-                passphrase = Convert.ToBase64String(RandomBytes(32))
-                SetRegistryKeyInPanel("EncryptionKey", passphrase)
+            If _storedPassphrase Is Nothing Then
+                passphrase = GetRegistryKeyValueFromPanel("EncryptionKey")
+                If passphrase.Length = 0 Then
+                    passphrase = Convert.ToBase64String(RandomBytes(32))
+                    SetRegistryKeyInPanel("EncryptionKey", passphrase)
+                End If
+                _storedPassphrase = passphrase
             End If
-            Return passphrase
+            Return _storedPassphrase
         End Function
 #End Region
 

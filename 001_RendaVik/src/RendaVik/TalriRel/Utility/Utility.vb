@@ -108,11 +108,17 @@ Namespace RendaVik.TalriRel.Utility
 
         ''' <summary>
         ''' appSettings "LogFolder" (absolute, "~/..." or relative to the application folder), by
-        ''' default App_Data/Logs. The folder is created when missing. No trailing separator.
+        ''' default App_Data/Logs. The folder is created when missing; when it cannot be, the path
+        ''' is still returned (services build their log file names from it when they start) and
+        ''' the failure is reported to the trace listeners. No trailing separator.
         ''' </summary>
         Public Function GetLogFolder() As String
             Dim folder As String = ResolvePath(If(Setting("LogFolder"), Path.Combine(AppDataFolder(), "Logs")))
-            Directory.CreateDirectory(folder)
+            Try
+                Directory.CreateDirectory(folder)
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                Diagnostics.Trace.TraceError("The log folder '{0}' cannot be created: {1}", folder, ex.Message)
+            End Try
             Return folder.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar)
         End Function
 
