@@ -19,6 +19,7 @@ Namespace RendaVik.TalriRel.Utility
         ''' At most this much of a server's error page is kept.
         ''' </summary>
         Private Const MaxServerResponseLength As Integer = 2000
+        Private Const DefaultLogFileName As String = "TalriRel.log"
 
         ''' <summary>
         ''' Appends one line to a log file:
@@ -27,8 +28,8 @@ Namespace RendaVik.TalriRel.Utility
         ''' Nothing is written when writeEntry is False: callers pass IsExtendedLoggingEnabled() or a
         ''' debug flag there. The file's folder is created when missing; a Windows path naming a
         ''' drive ("C:\...") that this machine does not have is written into GetLogFolder() under the
-        ''' same file name. Logging never throws: a failure to write is reported to the trace
-        ''' listeners and the caller goes on.
+        ''' same file name, and an entry with no file name goes to TalriRel.log there. Logging never
+        ''' throws: a failure to write is reported to the trace listeners and the caller goes on.
         ''' </summary>
         ''' <param name="logFile">Full path of the log file.</param>
         ''' <param name="authToken">The caller's API token, of which only the last four characters are written.</param>
@@ -146,9 +147,11 @@ Namespace RendaVik.TalriRel.Utility
 
         ''' <summary>
         ''' The log file to write: backslashes made local, and a path on a Windows drive moved into
-        ''' the log folder when this machine has no such drive.
+        ''' the log folder when this machine has no such drive. Without a name the entry goes to
+        ''' TalriRel.log in the log folder.
         ''' </summary>
         Private Function LogFilePath(ByVal logFile As String) As String
+            If String.IsNullOrWhiteSpace(logFile) Then Return Path.Combine(GetLogFolder(), DefaultLogFileName)
             Dim file As String = ToLocalPath(logFile)
             If Path.DirectorySeparatorChar <> "\"c AndAlso Regex.IsMatch(file, "^[A-Za-z]:/") Then
                 file = Path.Combine(GetLogFolder(), Path.GetFileName(file))
