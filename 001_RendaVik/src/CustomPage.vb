@@ -1,0 +1,21 @@
+''' <summary>
+''' View state access for code outside the page (the audit-log control handler keeps the values
+''' of a page's controls in its view state).
+''' </summary>
+Partial Public Class CustomPage
+
+    ''' <summary>
+    ''' The value kept in the page's view state under the key, or Nothing.
+    ''' </summary>
+    Public Function GetViewState(ByVal Key As String) As Object
+        Return ViewState(Key)
+    End Function
+
+    ''' <summary>
+    ''' Keeps the value in the page's view state under the key.
+    ''' </summary>
+    Public Sub SetViewState(ByVal Key As String, ByVal Value As Object)
+        ViewState(Key) = Value
+    End Sub
+
+End Class
