@@ -1,0 +1,378 @@
+Imports System.Data.SqlClient
+Imports System.IO
+
+Namespace RendaVik.TalriRel.DBCore
+
+    ''' <summary>
+    ''' Companies (the provider is company 1, every reseller is a company), their settings and
+    ''' branding, staff and roles, languages, locales, modules, themes and skins, the audit log and the
+    ''' log of messages shown to users.
+    ''' </summary>
+    Public Class SystemSettings
+
+#Region "Companies"
+
+        ''' <summary>
+        ''' The company row (HB_tblCompanies): branding (CPLogo, CLoginLogo, CPBGImage, CPFaviconImage,
+        ''' CPBName, CName, CWURL, WhiteLabelURL, CopyRightText, ShowLogoOnHeader…), TimeZone, LocaleId,
+        ''' LanguageId, ResellerType and the other company columns. No row when the company does not exist.
+        ''' </summary>
+        Public Shared Function GetCompany(ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT * FROM HB_tblCompanies WHERE CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' The company whose control-panel address (CPURL) or white-label address contains the given
+        ''' "//host/" text, as a String. Company "1" when no company claims the address.
+        ''' </summary>
+        Public Shared Function GetCompanyByURL(ByVal URL As String) As String
+            If String.IsNullOrWhiteSpace(URL) Then Return "1"
+            Dim pattern As String = "%" & URL.Trim() & "%"
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT TOP 1 CompanyId FROM HB_tblCompanies " &
+                "WHERE IsActive = 1 AND (CPURL LIKE @Pattern OR WhiteLabelURL LIKE @Pattern) ORDER BY CompanyId",
+                General.Param("@Pattern", pattern))
+            If value Is Nothing Then Return "1"
+            Return value.ToString()
+        End Function
+
+        ''' <summary>
+        ''' The customer account that stands for a company: the account whose OwnerId is the company
+        ''' (for a reseller, its account with its parent company; for the provider, its own account).
+        ''' Staff sessions act as this customer. "0" when there is none.
+        ''' </summary>
+        Public Shared Function GetCompanyAdminCustomerId(ByVal CompanyId As Object) As String
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT TOP 1 CustomerId FROM HB_tblCustomers WHERE OwnerId = @CompanyId ORDER BY CustomerId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            If value Is Nothing Then Return "0"
+            Return value.ToString()
+        End Function
+
+        ''' <summary>
+        ''' A reseller company's client account in its parent company (the customer whose OwnerId is the
+        ''' reseller and who belongs to another company). Reseller subscriptions are sold to this account.
+        ''' "0" when there is none (the provider has none).
+        ''' </summary>
+        Public Shared Function GetResellerClientId(ByVal CompanyId As Object) As String
+            Dim id As Integer = General.ToInt(CompanyId)
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT TOP 1 CustomerId FROM HB_tblCustomers WHERE OwnerId = @CompanyId AND CompanyId <> @CompanyId ORDER BY CustomerId",
+                General.Param("@CompanyId", id))
+            If value Is Nothing Then Return "0"
+            Return value.ToString()
+        End Function
+
+        ''' <summary>
+        ''' The company's settings row (HB_tblCompanySettings: BillingOn, BillingSendInvEmail,
+        ''' PasswordPolicy, the module switches…).
+        ''' </summary>
+        Public Shared Function GetCompanySettings(ByVal CompanyId As Object) As SqlDataReader
+            Return GetCompanySettings(Nothing, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The company's settings row, read on the caller's command (its connection and transaction)
+        ''' when Cmd is given.
+        ''' </summary>
+        Public Shared Function GetCompanySettings(ByVal Cmd As SqlCommand, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Cmd,
+                "SELECT * FROM HB_tblCompanySettings WHERE CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' The company's settings as a DataRow, with the company's LanguageId added. Throws when the
+        ''' company has no settings row.
+        ''' </summary>
+        Public Shared Function GetCompanySettingsRow(ByVal CompanyId As Object) As DataRow
+            Dim id As Integer = General.ToInt(CompanyId)
+            Dim table As DataTable = General.FillTable(Nothing, "CompanySettings",
+                "SELECT s.*, c.LanguageId FROM HB_tblCompanySettings s " &
+                "INNER JOIN HB_tblCompanies c ON c.CompanyId = s.CompanyId WHERE s.CompanyId = @CompanyId",
+                General.Param("@CompanyId", id))
+            If table.Rows.Count = 0 Then
+                Throw New DataException("No record found: settings of company " & id & ".")
+            End If
+            Return table.Rows(0)
+        End Function
+
+        ''' <summary>
+        ''' The labels of the reseller sign-up page for a language (SubscriptionResellerLabel,
+        ''' CommissionResellerLabel). The table is empty when the language has none.
+        ''' </summary>
+        Public Shared Function GetResellerSignupSettings(ByVal LanguageId As Object) As DataTable
+            Return General.FillTable(Nothing, "ResellerSignupSettings",
+                "SELECT * FROM HB_tblResellerSignupSettings WHERE LanguageId = @LanguageId",
+                General.Param("@LanguageId", General.ToInt(LanguageId)))
+        End Function
+
+#End Region
+
+#Region "Staff and roles"
+
+        ''' <summary>
+        ''' The employee row (HB_tblEmployees): FirstName, LastName, PassportLogin, PassportPassword,
+        ''' CompanyId, RoleId, IsDefault, IsProviderAdminEmployee…
+        ''' </summary>
+        Public Shared Function GetEmployeeById(ByVal EmployeeId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT * FROM HB_tblEmployees WHERE EmployeeId = @EmployeeId",
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+        End Function
+
+        ''' <summary>
+        ''' The company's default employee (IsDefault), the account a provider lands on when opening a
+        ''' reseller's panel.
+        ''' </summary>
+        Public Shared Function GetDefaultEmployee(ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT TOP 1 * FROM HB_tblEmployees WHERE CompanyId = @CompanyId AND IsDefault = 1 ORDER BY EmployeeId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' True when the employee's role is read-only.
+        ''' </summary>
+        Public Shared Function IsReadOnlyRole(ByVal EmployeeId As Object) As Boolean
+            Return RoleFlag(EmployeeId, "IsReadOnly")
+        End Function
+
+        ''' <summary>
+        ''' True when the employee's role is the company's super-admin role.
+        ''' </summary>
+        Public Shared Function IsEmployeeRoleSuperAdmin(ByVal EmployeeId As Object) As Boolean
+            Return RoleFlag(EmployeeId, "IsSuperAdmin")
+        End Function
+
+        Private Shared Function RoleFlag(ByVal EmployeeId As Object, ByVal Column As String) As Boolean
+            ' Column is one of the two fixed names above, never caller text.
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT r." & Column & " FROM HB_tblEmployees e INNER JOIN HB_tblRoles r ON r.RoleId = e.RoleId WHERE e.EmployeeId = @EmployeeId",
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+            If value Is Nothing Then Return False
+            Return CBool(value)
+        End Function
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the company's roles (RoleId, RoleName, IsSuperAdmin,
+        ''' IsReadOnly), by name. Throws "No record found" when the company has no role.
+        ''' </summary>
+        Public Shared Sub GetRoles(ByVal Ds As DataSet, ByVal TableName As String, ByVal CompanyId As Object)
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT RoleId, RoleName, IsSuperAdmin, IsReadOnly FROM HB_tblRoles WHERE CompanyId = @CompanyId ORDER BY RoleName",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            If Ds.Tables(TableName).Rows.Count = 0 Then
+                Throw New DataException("No record found: roles of company " & CStr(CompanyId) & ".")
+            End If
+        End Sub
+
+#End Region
+
+#Region "Languages and locales"
+
+        ''' <summary>
+        ''' The language row (HB_tblLanguages: LanguageId, Code such as "en-us", Name).
+        ''' </summary>
+        Public Shared Function GetLanguage(ByVal LanguageId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT * FROM HB_tblLanguages WHERE LanguageId = @LanguageId",
+                General.Param("@LanguageId", General.ToInt(LanguageId)))
+        End Function
+
+        ''' <summary>
+        ''' The locale row (HB_tblLocales: LocaleId, Culture, Separater, GroupSeparater, FormatString).
+        ''' </summary>
+        Public Shared Function GetLocale(ByVal LocaleId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT * FROM HB_tblLocales WHERE LocaleId = @LocaleId",
+                General.Param("@LocaleId", General.ToInt(LocaleId)))
+        End Function
+
+        ''' <summary>
+        ''' The locale row of a culture name such as "en-us" (compared without regard to case).
+        ''' </summary>
+        Public Shared Function GetLocaleByCulture(ByVal Culture As String) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT TOP 1 * FROM HB_tblLocales WHERE Culture = @Culture ORDER BY LocaleId",
+                General.Param("@Culture", If(Culture, String.Empty).Trim()))
+        End Function
+
+#End Region
+
+#Region "Modules"
+
+        ''' <summary>
+        ''' The panel's modules (HB_tblModules: ModuleId 1-11, ModuleName, IsEnable).
+        ''' </summary>
+        Public Shared Function GetModules() As DataTable
+            Return General.FillTable(Nothing, "Modules", "SELECT * FROM HB_tblModules ORDER BY ModuleId")
+        End Function
+
+#End Region
+
+#Region "Themes and skins"
+
+        ''' <summary>
+        ''' Fills the DataSet's "Themes" table with the themes (ThemeId, ThemeName, IsDefaultTheme,
+        ''' Status) and returns the DataSet.
+        ''' </summary>
+        Public Shared Function LoadThemes(ByVal Ds As DataSet) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, "Themes", Nothing, "SELECT * FROM HB_tblThemes ORDER BY ThemeId")
+            Return Ds
+        End Function
+
+        ''' <summary>
+        ''' The theme a customer chose, or the default theme when the customer has none, as a String.
+        ''' Empty when there is neither.
+        ''' </summary>
+        Public Shared Function GetClientTheme(ByVal CustomerId As Object) As String
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT ThemeId FROM HB_tblCustomers WHERE CustomerId = @CustomerId",
+                General.Param("@CustomerId", General.ToInt(CustomerId)))
+            If value Is Nothing OrElse CInt(value) <= 0 Then
+                value = General.ExecuteScalar(Nothing, "SELECT TOP 1 ThemeId FROM HB_tblThemes WHERE IsDefaultTheme = 1 ORDER BY ThemeId")
+            End If
+            Return General.ToText(value)
+        End Function
+
+        ''' <summary>
+        ''' The company's skins (HB_tblSkins), one row each: SkinId, SkinTheme, the colour columns and
+        ''' PreConfigured.
+        ''' </summary>
+        Public Shared Function GetSkins(ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT * FROM HB_tblSkins WHERE CompanyId = @CompanyId ORDER BY SkinId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' The company's skins as a DataTable (the rows GetSkins reads).
+        ''' </summary>
+        Public Shared Function GetCompanySkins(ByVal CompanyId As Object) As DataTable
+            Return General.FillTable(Nothing, "Skins",
+                "SELECT * FROM HB_tblSkins WHERE CompanyId = @CompanyId ORDER BY SkinId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+#End Region
+
+#Region "Audit and messages"
+
+        ''' <summary>
+        ''' Writes one audit entry (HB_tblAuditLog). The event group, item and response type are the
+        ''' integer values of Utility.Constants.EventGroup, EventItem and ResponseType. AuditAccount is the
+        ''' caller's (encrypted) audit account text, stored as given. With Cmd the entry is written on the
+        ''' caller's connection and transaction.
+        ''' </summary>
+        Public Shared Sub InsertAuditLog(ByVal EventDate As Date,
+                                         ByVal EventGroup As Integer,
+                                         ByVal EventItem As Integer,
+                                         ByVal Title As String,
+                                         ByVal Data As String,
+                                         ByVal ResponseType As Integer,
+                                         ByVal AuditAccount As Object,
+                                         Optional ByVal Cmd As SqlCommand = Nothing)
+            General.ExecuteNonQuery(Cmd,
+                "INSERT INTO HB_tblAuditLog (EventDate, EventGroupId, EventItemId, Title, Data, ResponseTypeId, AuditAccount) " &
+                "VALUES (@EventDate, @EventGroupId, @EventItemId, @Title, @Data, @ResponseTypeId, @AuditAccount)",
+                General.Param("@EventDate", EventDate),
+                General.Param("@EventGroupId", EventGroup),
+                General.Param("@EventItemId", EventItem),
+                General.Param("@Title", If(Title, String.Empty)),
+                General.Param("@Data", If(Data, String.Empty)),
+                General.Param("@ResponseTypeId", ResponseType),
+                General.Param("@AuditAccount", If(AuditAccount Is Nothing OrElse IsDBNull(AuditAccount), Nothing, AuditAccount.ToString())))
+        End Sub
+
+        ''' <summary>
+        ''' Records an error message shown to a user (HB_tblMsg_Error): the message, the page, the
+        ''' culture and language of the session and the kind of account (Provider, Reseller, Customer,
+        ''' Contact).
+        ''' </summary>
+        Public Shared Sub SaveHB_tblMsg_Error(ByVal Cmd As SqlCommand,
+                                              ByVal MessageCode As String,
+                                              ByVal Message As String,
+                                              ByVal PageURL As String,
+                                              ByVal Culture As String,
+                                              ByVal Language As String,
+                                              ByVal AccountType As String)
+            General.ExecuteNonQuery(Cmd,
+                "INSERT INTO HB_tblMsg_Error (MessageCode, Message, PageURL, Culture, Language, AccountType, CreatedDate) " &
+                "VALUES (@MessageCode, @Message, @PageURL, @Culture, @Language, @AccountType, GETDATE())",
+                General.Param("@MessageCode", If(MessageCode, String.Empty)),
+                General.Param("@Message", If(Message, String.Empty)),
+                General.Param("@PageURL", If(PageURL, String.Empty)),
+                General.Param("@Culture", If(Culture, String.Empty)),
+                General.Param("@Language", If(Language, String.Empty)),
+                General.Param("@AccountType", If(AccountType, String.Empty)))
+        End Sub
+
+#End Region
+
+#Region "Uploads"
+
+        ''' <summary>
+        ''' The file types users may upload (by extension).
+        ''' </summary>
+        Private Shared ReadOnly AllowedUploadExtensions As String() = {
+            ".csv", ".txt", ".xls", ".xlsx", ".xml", ".json", ".pdf", ".doc", ".docx",
+            ".png", ".jpg", ".jpeg", ".gif", ".bmp", ".ico", ".zip", ".pfx", ".cer", ".crt"}
+
+        ''' <summary>
+        ''' The allowed types that are text, checked for markup.
+        ''' </summary>
+        Private Shared ReadOnly TextUploadExtensions As String() = {".csv", ".txt", ".xml", ".json"}
+
+        ''' <summary>
+        ''' Text whose presence near the start of an upload marks it as script or server markup.
+        ''' </summary>
+        Private Shared ReadOnly ForbiddenUploadMarkers As String() = {"<script", "<%", "<?php", "<!--#", "<html", "javascript:"}
+
+        ''' <summary>
+        ''' Decides whether an uploaded file may be stored: its name and the path it will be saved under
+        ''' must carry the same allowed extension, and its first bytes must be neither an executable
+        ''' (MZ / ELF header) nor, for text types, script or server markup. The stream's position is restored.
+        ''' AuditAccount names the uploader for the caller's records; it does not change the decision.
+        ''' </summary>
+        Public Shared Function IsFileUploadAllowed(ByVal Content As Stream, ByVal FileName As String, ByVal SavePath As String, ByVal AuditAccount As Object) As Boolean
+            If String.IsNullOrWhiteSpace(FileName) Then Return False
+            Dim ext As String = Path.GetExtension(FileName.Trim()).ToLowerInvariant()
+            If Array.IndexOf(AllowedUploadExtensions, ext) < 0 Then Return False
+            If Not String.IsNullOrWhiteSpace(SavePath) AndAlso Path.GetExtension(SavePath.Trim()).ToLowerInvariant() <> ext Then Return False
+            If FileName.IndexOf(ChrW(0)) >= 0 Then Return False
+            If Content Is Nothing Then Return True
+
+            Dim head(4095) As Byte
+            Dim count As Integer = 0
+            Dim startPosition As Long = 0
+            If Content.CanSeek Then startPosition = Content.Position
+            Try
+                Dim n As Integer
+                Do
+                    n = Content.Read(head, count, head.Length - count)
+                    count += n
+                Loop While n > 0 AndAlso count < head.Length
+            Finally
+                If Content.CanSeek Then Content.Position = startPosition
+            End Try
+
+            If count >= 2 AndAlso head(0) = AscW("M"c) AndAlso head(1) = AscW("Z"c) Then Return False
+            If count >= 4 AndAlso head(0) = &H7F AndAlso head(1) = AscW("E"c) AndAlso head(2) = AscW("L"c) AndAlso head(3) = AscW("F"c) Then Return False
+            If Array.IndexOf(TextUploadExtensions, ext) >= 0 Then
+                Dim headText As String = System.Text.Encoding.UTF8.GetString(head, 0, count).ToLowerInvariant()
+                For Each marker As String In ForbiddenUploadMarkers
+                    If headText.Contains(marker) Then Return False
+                Next
+            End If
+            Return True
+        End Function
+
+#End Region
+
+    End Class
+
+End Namespace
