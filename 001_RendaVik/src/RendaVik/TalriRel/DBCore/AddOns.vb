@@ -1,0 +1,33 @@
+Imports System.Data.SqlClient
+
+Namespace RendaVik.TalriRel.DBCore
+
+    ''' <summary>
+    ''' Add-on types of the catalogue (HB_tblAddOnTypes) and a reseller company's markup and
+    ''' commission on them (HB_tblResellerMarkups, ItemType 2).
+    ''' </summary>
+    Public Class AddOns
+
+        ''' <summary>
+        ''' The markup row kind of an add-on type in HB_tblResellerMarkups.
+        ''' </summary>
+        Friend Const MarkupItemAddOnType As Integer = 2
+
+        ''' <summary>
+        ''' The add-on type (AddOnTypeName, PackageTypeId, PlanAddOn…), with the company's Markup and
+        ''' ComissioninPercentage on it (0 when the company has none).
+        ''' </summary>
+        Public Shared Function GetAddonType(ByVal AddOnTypeId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT a.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
+                "FROM HB_tblAddOnTypes a " &
+                "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = a.AddOnTypeId AND m.CompanyId = @CompanyId " &
+                "WHERE a.AddOnTypeId = @AddOnTypeId",
+                General.Param("@ItemType", MarkupItemAddOnType),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)))
+        End Function
+
+    End Class
+
+End Namespace

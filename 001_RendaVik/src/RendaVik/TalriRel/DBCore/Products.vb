@@ -1,0 +1,65 @@
+Imports System.Data.SqlClient
+
+Namespace RendaVik.TalriRel.DBCore
+
+    ''' <summary>
+    ''' Packages (plans) of the catalogue (HB_tblPackages), the packages sold to customers
+    ''' (HB_tblSoldPackages) and a reseller company's markup and commission on a package
+    ''' (HB_tblResellerMarkups, ItemType 1).
+    ''' </summary>
+    Public Class Products
+
+        ''' <summary>
+        ''' The markup row kind of a package in HB_tblResellerMarkups.
+        ''' </summary>
+        Friend Const MarkupItemPackage As Integer = 1
+
+        ''' <summary>
+        ''' The package, with the company's Markup and ComissioninPercentage on it (0 when the company
+        ''' has none).
+        ''' </summary>
+        Public Shared Function GetProduct(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT p.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
+                "FROM HB_tblPackages p " &
+                "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = p.PackageId AND m.CompanyId = @CompanyId " &
+                "WHERE p.PackageId = @PackageId",
+                General.Param("@ItemType", MarkupItemPackage),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
+        ''' <summary>
+        ''' The provider (ProviderId of the package) of a sold package, as a String. Throws "No record
+        ''' found" when the sold package is not of that package type.
+        ''' </summary>
+        Public Shared Function GetProviderIDBySoldPackageID(ByVal PackageTypeId As Object, ByVal SoldPackageId As Object) As String
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT p.ProviderId FROM HB_tblSoldPackages sp INNER JOIN HB_tblPackages p ON p.PackageId = sp.PackageId " &
+                "WHERE sp.SoldPackageId = @SoldPackageId AND p.PackageTypeId = @PackageTypeId",
+                General.Param("@SoldPackageId", General.ToInt(SoldPackageId)),
+                General.Param("@PackageTypeId", General.ToInt(PackageTypeId)))
+            If value Is Nothing Then
+                Throw New DataException("No record found: sold package " & CStr(SoldPackageId) & " of package type " & CStr(PackageTypeId) & ".")
+            End If
+            Return value.ToString()
+        End Function
+
+        ''' <summary>
+        ''' Sets the quantity of the sold package behind a subscription of the package type.
+        ''' </summary>
+        Public Shared Sub UpdateSoldPackageQuantity(ByVal Cmd As SqlCommand, ByVal AccountId As Object, ByVal Quantity As Integer, ByVal PackageTypeId As Object)
+            Dim changed As Integer = General.ExecuteNonQuery(Cmd,
+                "UPDATE HB_tblSoldPackages SET Quantity = @Quantity, UpdatedDate = GETDATE() WHERE SoldPackageId IN " &
+                "(SELECT SoldPackageId FROM HB_tblSubscriptions WHERE Id = @AccountId AND PackageTypeId = @PackageTypeId)",
+                General.Param("@Quantity", Quantity),
+                General.Param("@AccountId", General.ToInt(AccountId)),
+                General.Param("@PackageTypeId", General.ToInt(PackageTypeId)))
+            If changed = 0 Then
+                Throw New DataException("No record found: subscription " & CStr(AccountId) & " of package type " & CStr(PackageTypeId) & ".")
+            End If
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,82 @@
+Imports System.Data.SqlClient
+
+Namespace RendaVik.TalriRel.DBCore
+
+    ''' <summary>
+    ''' Reseller hosting: the subscriptions of package type "2" (reseller / miscellaneous products),
+    ''' the reseller subscriptions that enable modules for a product-based reseller, the comments on an
+    ''' account and the reseller's commission ledger.
+    ''' </summary>
+    Public Class ResellerHosting
+
+        ''' <summary>
+        ''' The general information of a reseller-hosting account: Id, CustomerId, CompanyId,
+        ''' SoldPackageId, PackageId, ResellerId (the company the account's customer stands for, 0 for an
+        ''' ordinary customer), SubscriptionName, Quantity, CycleId and the state columns.
+        ''' </summary>
+        Public Shared Function GetResellerHostingGeneralInfo(ByVal AccountId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT s.Id, s.CustomerId, s.CompanyId, s.SoldPackageId, sp.PackageId, cu.OwnerId AS ResellerId, " &
+                "s.SubscriptionName, sp.Quantity, sp.CycleId, s.Status, s.IsPending, s.IsSuspended, s.IsCancelled, s.CreatedDate " &
+                "FROM HB_tblSubscriptions s " &
+                "INNER JOIN HB_tblSoldPackages sp ON sp.SoldPackageId = s.SoldPackageId " &
+                "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
+                "WHERE s.Id = @AccountId",
+                General.Param("@AccountId", General.ToInt(AccountId)))
+        End Function
+
+        ''' <summary>
+        ''' True when the reseller's client account holds a reseller subscription of the package type
+        ''' (Utility.Constants.PackageTypes value) that is not cancelled; with IgnorePendingSubscription,
+        ''' subscriptions still pending provisioning do not count.
+        ''' </summary>
+        Public Shared Function IsResellerSubscriptionExists(ByVal ResellerClientId As Object, ByVal PackageTypeId As Integer, ByVal IgnorePendingSubscription As Boolean) As Boolean
+            Dim customer As Integer = General.ToInt(ResellerClientId)
+            If customer <= 0 Then Return False
+            Dim sql As String =
+                "SELECT COUNT(*) FROM HB_tblSubscriptions WHERE CustomerId = @CustomerId AND PackageTypeId = @PackageTypeId " &
+                "AND ResellerPackage = 1 AND IsCancelled = 0"
+            If IgnorePendingSubscription Then sql &= " AND IsPending = 0"
+            Dim count As Object = General.ExecuteScalar(Nothing, sql,
+                General.Param("@CustomerId", customer),
+                General.Param("@PackageTypeId", PackageTypeId))
+            Return count IsNot Nothing AndAlso CInt(count) > 0
+        End Function
+
+        ''' <summary>
+        ''' Adds a comment to a reseller-hosting account's history (HB_tblResellerHostingComments).
+        ''' </summary>
+        Public Shared Sub AddRHComment(ByVal Cmd As SqlCommand, ByVal AccountId As Object, ByVal Comments As String, ByVal EmployeeId As Object)
+            General.ExecuteNonQuery(Cmd,
+                "INSERT INTO HB_tblResellerHostingComments (AccountId, Comments, EmployeeId, CreatedDate) " &
+                "VALUES (@AccountId, @Comments, @EmployeeId, GETDATE())",
+                General.Param("@AccountId", General.ToInt(AccountId)),
+                General.Param("@Comments", If(Comments, String.Empty)),
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+        End Sub
+
+        ''' <summary>
+        ''' Enters a movement in a reseller company's commission ledger (HB_tblResellerCommissionTrans).
+        ''' </summary>
+        ''' <param name="PGID">The payment group (currency) of the amount.</param>
+        ''' <param name="ReferenceId">What the movement belongs to, e.g. "1234_Cre" for a credit on invoice 1234.</param>
+        ''' <param name="TransTypeId">0 commission earned, 1 credit issued (taken back from the reseller).</param>
+        Public Shared Sub SaveResellerComissionTrans(ByVal Cmd As SqlCommand, ByVal CompanyId As Object, ByVal PGID As Object,
+                                                     ByVal EmployeeId As Object, ByVal Amount As Object, ByVal TransDate As Date,
+                                                     ByVal ReferenceId As String, ByVal Description As String, ByVal TransTypeId As Integer)
+            General.ExecuteNonQuery(Cmd,
+                "INSERT INTO HB_tblResellerCommissionTrans (CompanyId, PGID, EmployeeId, Amount, TransDate, ReferenceId, Description, TransTypeId) " &
+                "VALUES (@CompanyId, @PGID, @EmployeeId, @Amount, @TransDate, @ReferenceId, @Description, @TransTypeId)",
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@PGID", General.ToInt(PGID)),
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)),
+                General.Param("@Amount", Math.Round(Billing.ToDouble(Amount), 2)),
+                General.Param("@TransDate", TransDate),
+                General.Param("@ReferenceId", If(ReferenceId, String.Empty)),
+                General.Param("@Description", If(Description, String.Empty)),
+                General.Param("@TransTypeId", TransTypeId))
+        End Sub
+
+    End Class
+
+End Namespace
