@@ -1,0 +1,952 @@
+-- TalriRel database: schema and seed.
+-- The tables and columns the data layer (RendaVik.TalriRel.DBCore) reads and writes, then the data a new
+-- installation starts with: company 1 (the provider) with its settings, languages, locales, countries, time
+-- zones, modules, themes, an administrator and an API user of company 1, and the database version.
+-- There is no licence row and no licence key: a licence comes only from the activation server.
+-- Plain T-SQL that SQL Server accepts; the SQL Server stand-in (stubs/SqlServer) loads it into SQLite.
+-- Conventions: text columns are NOT NULL with an empty default (the code reads them into Strings), flags are
+-- BIT, money is FLOAT, every table's key is an INT IDENTITY unless the ids are fixed lookup values.
+
+-- ============================================================================================
+-- Companies, settings, staff
+-- ============================================================================================
+
+-- A company: the provider (1) and every reseller. ParentCompanyId is the company that sells to it (0 for
+-- the provider). ResellerType 1 = product-based reseller (modules follow its subscriptions), 0 = settings-based.
+-- CPURL is the company's control-panel address (matched against the request host, "//host/").
+CREATE TABLE HB_tblCompanies (
+    CompanyId INT IDENTITY(1,1) PRIMARY KEY,
+    ParentCompanyId INT NOT NULL DEFAULT 0,
+    CName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CPURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    WhiteLabelURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1,
+    ResellerType BIT NOT NULL DEFAULT 0,
+    TimeZone NVARCHAR(100) NOT NULL DEFAULT N'Pacific Standard Time',
+    LocaleId INT NOT NULL DEFAULT 1,
+    LanguageId INT NOT NULL DEFAULT 1,
+    CPLogo NVARCHAR(400) NOT NULL DEFAULT N'',
+    ShowLogoOnHeader BIT NOT NULL DEFAULT 0,
+    CLoginLogo NVARCHAR(400) NOT NULL DEFAULT N'',
+    CPBGImage NVARCHAR(400) NOT NULL DEFAULT N'',
+    CPFaviconImage NVARCHAR(400) NOT NULL DEFAULT N'',
+    CPBName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CWURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    CopyRightText NVARCHAR(400) NOT NULL DEFAULT N'',
+    Show4thLevelLoginLink BIT NOT NULL DEFAULT 0,
+    SendAppCrashEmailTo NVARCHAR(400) NOT NULL DEFAULT N'',
+    PurchaseResourcesExternalLink NVARCHAR(400) NOT NULL DEFAULT N'',
+    SendEmailOptionChecked BIT NOT NULL DEFAULT 0,
+    ExportFileAs NVARCHAR(10) NOT NULL DEFAULT N'0',
+    ShowCustomerNumber BIT NOT NULL DEFAULT 0,
+    PermenantDeleteCustomer BIT NOT NULL DEFAULT 0,
+    CustomerNumberTitle NVARCHAR(100) NOT NULL DEFAULT N'',
+    CCCPortalTitle NVARCHAR(200) NOT NULL DEFAULT N'',
+    PortalTitle NVARCHAR(200) NOT NULL DEFAULT N'',
+    SupportEmail NVARCHAR(256) NOT NULL DEFAULT N'',
+    Address1 NVARCHAR(200) NOT NULL DEFAULT N'',
+    City NVARCHAR(100) NOT NULL DEFAULT N'',
+    State NVARCHAR(100) NOT NULL DEFAULT N'',
+    PostalCode NVARCHAR(20) NOT NULL DEFAULT N'',
+    CountryId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- One settings row per company: the feature switches and the password policy
+-- ("enabled|uppercase|numeric|special|minimum length").
+CREATE TABLE HB_tblCompanySettings (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    BillingOn BIT NOT NULL DEFAULT 1,
+    BillingSendInvEmail BIT NOT NULL DEFAULT 1,
+    ShiftedVATEnabledForReseller BIT NOT NULL DEFAULT 0,
+    AdvancedBillingEnabled BIT NOT NULL DEFAULT 0,
+    WHMCSEnabled BIT NOT NULL DEFAULT 0,
+    HelpDeskEnabled BIT NOT NULL DEFAULT 0,
+    OnlineHelpEnabled BIT NOT NULL DEFAULT 1,
+    WebHostingEnabled BIT NOT NULL DEFAULT 1,
+    MiscProductEnabled BIT NOT NULL DEFAULT 1,
+    DedicatedProductEnabled BIT NOT NULL DEFAULT 1,
+    DataCenterEnabled BIT NOT NULL DEFAULT 0,
+    DirectoryServicesEnabled BIT NOT NULL DEFAULT 1,
+    DNSProvidersEnabled BIT NOT NULL DEFAULT 0,
+    DomainRegistrarsEnabled BIT NOT NULL DEFAULT 0,
+    SSLVendorsEnabled BIT NOT NULL DEFAULT 0,
+    MigrationDirectorEnabled BIT NOT NULL DEFAULT 0,
+    NetworkEyeEnabled BIT NOT NULL DEFAULT 0,
+    MimeCastEnabled BIT NOT NULL DEFAULT 0,
+    SectigoModule BIT NOT NULL DEFAULT 0,
+    CaldavikCustomPagesEnabled BIT NOT NULL DEFAULT 0,
+    ExchangeEnabled BIT NOT NULL DEFAULT 1,
+    WirelessEnabled BIT NOT NULL DEFAULT 1,
+    SharepointEnabled BIT NOT NULL DEFAULT 1,
+    CRMEnabled BIT NOT NULL DEFAULT 1,
+    LyncEnabled BIT NOT NULL DEFAULT 1,
+    VPSEnabled BIT NOT NULL DEFAULT 1,
+    Office365Enabled BIT NOT NULL DEFAULT 1,
+    RDSEnabled BIT NOT NULL DEFAULT 1,
+    WorkfoldersEnabled BIT NOT NULL DEFAULT 1,
+    SIPHostingEnabled BIT NOT NULL DEFAULT 1,
+    HostedVoiceEnabled BIT NOT NULL DEFAULT 1,
+    DefaultMailboxTemplateID INT NOT NULL DEFAULT 0,
+    CommissionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Commission Reseller',
+    SubscriptionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Subscription Reseller',
+    PasswordPolicy NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+-- The labels of the reseller sign-up page, per language.
+CREATE TABLE HB_tblResellerSignupSettings (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    LanguageId INT NOT NULL,
+    SubscriptionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'',
+    CommissionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+CREATE TABLE HB_tblRoles (
+    RoleId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    RoleName NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsSuperAdmin BIT NOT NULL DEFAULT 0,
+    IsReadOnly BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Staff of a company. PassportLogin and PassportPassword are stored encrypted (Utility.Encrypt).
+CREATE TABLE HB_tblEmployees (
+    EmployeeId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    RoleId INT NOT NULL DEFAULT 0,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    PrimaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    PassportLogin NVARCHAR(400) NOT NULL DEFAULT N'',
+    PassportPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    LinkedADUserId INT NOT NULL DEFAULT 0,
+    LocaleId INT NOT NULL DEFAULT 1,
+    LanguageId INT NOT NULL DEFAULT 1,
+    IsStillEmployee BIT NOT NULL DEFAULT 1,
+    IsDefault BIT NOT NULL DEFAULT 0,
+    IsProviderAdminEmployee BIT NOT NULL DEFAULT 0,
+    IsAPIUser BIT NOT NULL DEFAULT 0,
+    APIAllowedIPs NVARCHAR(1000) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Reference data
+-- ============================================================================================
+
+CREATE TABLE HB_tblLanguages (
+    LanguageId INT NOT NULL PRIMARY KEY,
+    Code NVARCHAR(20) NOT NULL,
+    Name NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- Number formats of a culture: Separater is the decimal separator, GroupSeparater the thousands separator.
+CREATE TABLE HB_tblLocales (
+    LocaleId INT NOT NULL PRIMARY KEY,
+    Culture NVARCHAR(20) NOT NULL,
+    Name NVARCHAR(100) NOT NULL DEFAULT N'',
+    Separater NVARCHAR(5) NOT NULL DEFAULT N'.',
+    GroupSeparater NVARCHAR(5) NOT NULL DEFAULT N',',
+    FormatString NVARCHAR(50) NOT NULL DEFAULT N'0,000.00',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblCountries (
+    CountryId INT NOT NULL PRIMARY KEY,
+    CountryName NVARCHAR(100) NOT NULL,
+    Country_ISO_2 NVARCHAR(2) NOT NULL,
+    Country_ISO_3 NVARCHAR(3) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- TimeZone holds the Windows time-zone id the code stores in a company's TimeZone.
+CREATE TABLE HB_tblTimeZones (
+    TimeZoneId INT NOT NULL PRIMARY KEY,
+    TimeZone NVARCHAR(100) NOT NULL,
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    UTCOffsetMinutes INT NOT NULL DEFAULT 0
+)
+GO
+
+-- The panel's modules, ModuleId 1-11 as Helper.LoadModulesInfo reads them.
+CREATE TABLE HB_tblModules (
+    ModuleId INT NOT NULL PRIMARY KEY,
+    ModuleName NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsEnable BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblThemes (
+    ThemeId INT IDENTITY(1,1) PRIMARY KEY,
+    ThemeName NVARCHAR(100) NOT NULL DEFAULT N'',
+    CssClass NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsDefaultTheme BIT NOT NULL DEFAULT 0,
+    Status BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A company's skins: the colours of a theme. PreConfigured 0 marks a custom skin whose style rules
+-- DBCore.Common.CreateTheme writes into css/themes/custom-themes.css.
+CREATE TABLE HB_tblSkins (
+    SkinId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    SkinName NVARCHAR(100) NOT NULL DEFAULT N'',
+    SkinTheme NVARCHAR(100) NOT NULL DEFAULT N'',
+    SkinColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    FontColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    SidebarAndBreadcrumbBackgroundColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    WizardActiveLinkColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    ButtonBackgroundColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    NavPillsBackgroundColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    BreadCrumbCustomSpanColor NVARCHAR(30) NOT NULL DEFAULT N'',
+    BorderColorOfLabelAfterCheckboxAndBeforeAfterRadio NVARCHAR(30) NOT NULL DEFAULT N'',
+    BorderRightAndBorderBottomColorOfLabelBeforeCheckbox NVARCHAR(30) NOT NULL DEFAULT N'',
+    AnchorColorOfContentNotDisabled NVARCHAR(30) NOT NULL DEFAULT N'',
+    BackgroundColorOfTableStripedStoreHeader NVARCHAR(30) NOT NULL DEFAULT N'',
+    BorderBottomColorOfExpandableItem NVARCHAR(30) NOT NULL DEFAULT N'',
+    BackgroundCodorOfLabelCount NVARCHAR(30) NOT NULL DEFAULT N'',
+    PreConfigured BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- ============================================================================================
+-- System: audit, messages, web-farm sharing, version, licence
+-- ============================================================================================
+
+-- EventGroupId, EventItemId and ResponseTypeId hold Utility.Constants.EventGroup / EventItem / ResponseType.
+CREATE TABLE HB_tblAuditLog (
+    AuditLogId INT IDENTITY(1,1) PRIMARY KEY,
+    EventDate DATETIME NOT NULL,
+    EventGroupId INT NOT NULL DEFAULT 0,
+    EventItemId INT NOT NULL DEFAULT 0,
+    Title NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Data NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    ResponseTypeId INT NOT NULL DEFAULT 0,
+    AuditAccount NVARCHAR(1000) NULL
+)
+GO
+
+-- Error messages shown to users.
+CREATE TABLE HB_tblMsg_Error (
+    MsgErrorId INT IDENTITY(1,1) PRIMARY KEY,
+    MessageCode NVARCHAR(50) NOT NULL DEFAULT N'',
+    Message NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    PageURL NVARCHAR(1000) NOT NULL DEFAULT N'',
+    Culture NVARCHAR(20) NOT NULL DEFAULT N'',
+    Language NVARCHAR(20) NOT NULL DEFAULT N'',
+    AccountType NVARCHAR(20) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Temporary data shared by the nodes of a web farm; TempDataTypeId is DBCore.Constants.TempDataType
+-- (1 session values, 2 shopping cart).
+CREATE TABLE HB_tblTempData (
+    TempId INT IDENTITY(1,1) PRIMARY KEY,
+    TempDataTypeId INT NOT NULL,
+    TempKey NVARCHAR(400) NOT NULL DEFAULT N'',
+    Data NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Registry values one node set, for the other nodes to apply.
+CREATE TABLE HB_tblRegistryUpdates (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    RegistryKey NVARCHAR(400) NOT NULL,
+    Value NVARCHAR(1000) NOT NULL DEFAULT N'',
+    SourceServer NVARCHAR(100) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The schema version: the core build without dots. The newest row counts.
+CREATE TABLE HB_tblDBVersion (
+    VersionId INT IDENTITY(1,1) PRIMARY KEY,
+    DBVersion NVARCHAR(20) NOT NULL,
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Licences as the activation server answered them: LicenseData holds the licence fields joined by "|"
+-- (DBCore.LicenseV2). The newest row with IsCurrent = 1 is the licence. Empty in a new installation.
+CREATE TABLE HB_tblLicenses (
+    LicenseId INT IDENTITY(1,1) PRIMARY KEY,
+    LicenseKey NVARCHAR(200) NOT NULL DEFAULT N'',
+    LicenseData NVARCHAR(MAX) NOT NULL,
+    IsActivated BIT NOT NULL DEFAULT 1,
+    IsCurrent BIT NOT NULL DEFAULT 1,
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The installation id, generated on first use (DBCore.LicenseV2.GetInstallationId).
+CREATE TABLE HB_tblInstallation (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    InstallationId NVARCHAR(64) NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Customers
+-- ============================================================================================
+
+-- A customer of a company. OwnerId <> 0: the customer stands for company OwnerId (a reseller's account with
+-- its parent company, or the provider's own account). The Client... columns are the customer's own
+-- white-label branding. PassportLogin and PassportPassword are stored encrypted.
+CREATE TABLE HB_tblCustomers (
+    CustomerId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    OwnerId INT NOT NULL DEFAULT 0,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    CompanyName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PrimaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    Address1 NVARCHAR(200) NOT NULL DEFAULT N'',
+    City NVARCHAR(100) NOT NULL DEFAULT N'',
+    State NVARCHAR(100) NOT NULL DEFAULT N'',
+    PostalCode NVARCHAR(20) NOT NULL DEFAULT N'',
+    CountryId INT NOT NULL DEFAULT 0,
+    LocaleId INT NOT NULL DEFAULT 1,
+    LanguageId INT NOT NULL DEFAULT 1,
+    PassportLogin NVARCHAR(400) NOT NULL DEFAULT N'',
+    PassportPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    StillCustomer BIT NOT NULL DEFAULT 1,
+    IsSuspend BIT NOT NULL DEFAULT 0,
+    IsTaxExempt BIT NOT NULL DEFAULT 0,
+    LinkedADUserId INT NOT NULL DEFAULT 0,
+    ThemeId INT NOT NULL DEFAULT 0,
+    ClientWhiteLabelURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    ClientCPLogo NVARCHAR(400) NOT NULL DEFAULT N'',
+    CLoginLogo NVARCHAR(400) NOT NULL DEFAULT N'',
+    ShowLogoOnHeader BIT NOT NULL DEFAULT 0,
+    ClientCPBName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ClientCPBackground NVARCHAR(400) NOT NULL DEFAULT N'',
+    ClientCWUrl NVARCHAR(400) NOT NULL DEFAULT N'',
+    ClientCopyRightText NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A customer's contacts. PrimaryEmail is stored encrypted.
+CREATE TABLE HB_tblCustomerContacts (
+    ContactId INT IDENTITY(1,1) PRIMARY KEY,
+    CustomerId INT NOT NULL,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    PrimaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Catalogue and subscriptions
+-- ============================================================================================
+
+-- Packages (plans). PackageTypeId holds Utility.Constants.PackageTypes.
+CREATE TABLE HB_tblPackages (
+    PackageId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    PackageName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ProviderId INT NOT NULL DEFAULT 0,
+    IsResellerPackage BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblAddOnTypes (
+    AddOnTypeId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    AddOnTypeName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PackageTypeId INT NOT NULL DEFAULT 0,
+    PlanAddOn BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblDomainTLDs (
+    TLDID INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL DEFAULT 1,
+    TLD NVARCHAR(50) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A TLD's price for a registration period (Years) in a payment group; CycleId identifies the price row.
+CREATE TABLE HB_tblDomainTLDPrices (
+    CycleId INT IDENTITY(1,1) PRIMARY KEY,
+    TLDID INT NOT NULL,
+    PGID INT NOT NULL,
+    Years INT NOT NULL DEFAULT 1,
+    Price FLOAT NOT NULL DEFAULT 0,
+    Discount FLOAT NOT NULL DEFAULT 0,
+    TransferPrice FLOAT NOT NULL DEFAULT 0,
+    RenewalPrice FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+-- A reseller company's markup and commission on a catalogue item. ItemType: 1 package, 2 add-on type, 3 TLD.
+CREATE TABLE HB_tblResellerMarkups (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    ItemType INT NOT NULL,
+    ItemId INT NOT NULL,
+    Markup FLOAT NOT NULL DEFAULT 0,
+    ComissioninPercentage FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+CREATE TABLE HB_tblOrderForms (
+    OrderFormId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    FormName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ShowMCHeaderFooter BIT NOT NULL DEFAULT 0,
+    ShowINETHeaderFooter BIT NOT NULL DEFAULT 0,
+    ShowUnified365HeaderFooter BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A package sold to a customer: what is billed (quantity, cycle, price).
+CREATE TABLE HB_tblSoldPackages (
+    SoldPackageId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    CycleId INT NOT NULL DEFAULT 0,
+    Quantity INT NOT NULL DEFAULT 1,
+    Price FLOAT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A subscription: one hosted service account of a customer, of any package type, billed by a sold package.
+-- The per-service tables of later issues hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+CREATE TABLE HB_tblSubscriptions (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageTypeId INT NOT NULL,
+    SoldPackageId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    SubscriptionName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 0,
+    IsPending BIT NOT NULL DEFAULT 0,
+    IsSuspended BIT NOT NULL DEFAULT 0,
+    IsCancelled BIT NOT NULL DEFAULT 0,
+    ResellerPackage BIT NOT NULL DEFAULT 0,
+    CreatedByEmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblResellerHostingComments (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    AccountId INT NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Billing
+-- ============================================================================================
+
+-- A payment group: a company's currency.
+CREATE TABLE HB_tblPaymentGroups (
+    PGID INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PGName NVARCHAR(100) NOT NULL DEFAULT N'',
+    CurrencySymbol NVARCHAR(10) NOT NULL DEFAULT N'',
+    CurrencyCode NVARCHAR(3) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Status: 0 unpaid, 1 paid, 2 partly paid, 3 cancelled. Amount includes tax.
+CREATE TABLE HB_tblInvoices (
+    InvoiceId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    InvoiceTypeId INT NOT NULL DEFAULT 0,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    PaidAmount FLOAT NOT NULL DEFAULT 0,
+    TaxType NVARCHAR(50) NOT NULL DEFAULT N'',
+    TaxRate FLOAT NOT NULL DEFAULT 0,
+    Tax2Type NVARCHAR(50) NOT NULL DEFAULT N'',
+    Tax2Rate FLOAT NOT NULL DEFAULT 0,
+    InvoiceDate DATETIME NOT NULL,
+    ServiceDate DATETIME NULL,
+    Status INT NOT NULL DEFAULT 0,
+    SendEmail BIT NOT NULL DEFAULT 1,
+    PGID INT NOT NULL DEFAULT 0,
+    Notes NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    IsSystemGenerated BIT NOT NULL DEFAULT 0,
+    IsShiftedVAT BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblInvoiceLogs (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    Status INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    LogDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- An invoice line. AccountId/PackageTypeId: the subscription (or sold add-on, type 15) billed; ItemId the
+-- sold package or add-on. IsProrated marks a one-off part-period line; CycleId 18 is a one-off cycle.
+CREATE TABLE HB_tblInvoiceDetails (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    PackageTypeId INT NOT NULL DEFAULT 0,
+    ItemId INT NOT NULL DEFAULT 0,
+    SetupFee FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    PercentageDiscount FLOAT NOT NULL DEFAULT 0,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    TotalAmount FLOAT NOT NULL DEFAULT 0,
+    InvoicedFromDate DATETIME NULL,
+    InvoicedToDate DATETIME NULL,
+    IsProrated BIT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    IsSetupFeeInvoiced BIT NOT NULL DEFAULT 0,
+    ParentDetailId INT NOT NULL DEFAULT 0,
+    IsRecurring BIT NOT NULL DEFAULT 1,
+    OInvoicedItemPrice FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemPercentageDiscount FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemAmount FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemTotal FLOAT NOT NULL DEFAULT 0,
+    Quantity INT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Invoice lines as archived for matching offline payments.
+CREATE TABLE HB_tblInvoiceDetailsArchive (
+    ArchiveId INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceDetailId INT NOT NULL,
+    InvoiceId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    PackageTypeId INT NOT NULL DEFAULT 0,
+    ItemId INT NOT NULL DEFAULT 0,
+    SetupFee FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    PercentageDiscount FLOAT NOT NULL DEFAULT 0,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    TotalAmount FLOAT NOT NULL DEFAULT 0,
+    InvoicedFromDate DATETIME NULL,
+    InvoicedToDate DATETIME NULL,
+    IsProrated BIT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    IsSetupFeeInvoiced BIT NOT NULL DEFAULT 0,
+    ParentDetailId INT NOT NULL DEFAULT 0,
+    IsRecurring BIT NOT NULL DEFAULT 1,
+    OInvoicedItemPrice FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemPercentageDiscount FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemAmount FLOAT NOT NULL DEFAULT 0,
+    OInvoicedItemTotal FLOAT NOT NULL DEFAULT 0,
+    Quantity INT NOT NULL DEFAULT 1,
+    ArchivedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblInvoiceDetailLogs (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceDetailId INT NOT NULL,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    IsDeleted BIT NOT NULL DEFAULT 0,
+    LogDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A credit given to a customer; RemainingAmount is what is left to apply to invoices.
+CREATE TABLE HB_tblCredits (
+    CreditId INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL DEFAULT 0,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    ReferenceNo NVARCHAR(100) NOT NULL DEFAULT N'',
+    Amount FLOAT NOT NULL DEFAULT 0,
+    RemainingAmount FLOAT NOT NULL DEFAULT 0,
+    CreditDate DATETIME NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    IsTaxIncluded BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A payment of an invoice (CreditId: the credit applied, 0 for other payments).
+CREATE TABLE HB_tblInvoicePayments (
+    PaymentId INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL,
+    CreditId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    PaymentDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N''
+)
+GO
+
+-- StatusId: DBCore.Constants.CommissionStatus (0 pending, 1 active, 2 paid, 3 cancelled).
+CREATE TABLE HB_tblResellerCommissions (
+    CommissionId INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    StatusId INT NOT NULL DEFAULT 0,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    CommissionDate DATETIME NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    PGID INT NOT NULL DEFAULT 0
+)
+GO
+
+CREATE TABLE HB_tblResellerCommissionDetails (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CommissionId INT NOT NULL,
+    InvoiceDetailId INT NOT NULL,
+    BaseAmount FLOAT NOT NULL DEFAULT 0,
+    CommissionPercentage FLOAT NOT NULL DEFAULT 0,
+    Markup FLOAT NOT NULL DEFAULT 0,
+    CommissionAmount FLOAT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 1
+)
+GO
+
+-- A reseller company's commission ledger. TransTypeId: 0 commission earned, 1 credit issued.
+CREATE TABLE HB_tblResellerCommissionTrans (
+    TransId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PGID INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Amount FLOAT NOT NULL DEFAULT 0,
+    TransDate DATETIME NOT NULL,
+    ReferenceId NVARCHAR(100) NOT NULL DEFAULT N'',
+    Description NVARCHAR(1000) NOT NULL DEFAULT N'',
+    TransTypeId INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A company's tax rates: for one country, or for all (CountryId 0). Rates in percent.
+CREATE TABLE HB_tblTaxRates (
+    TaxId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    TaxType NVARCHAR(50) NOT NULL DEFAULT N'',
+    TaxRate FLOAT NOT NULL DEFAULT 0,
+    Tax2Type NVARCHAR(50) NOT NULL DEFAULT N'',
+    Tax2Rate FLOAT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A company's Avalara AvaTax account (ServiceURL e.g. the AvaTax REST address).
+CREATE TABLE HB_tblAvalaraSettings (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    IsEnabled BIT NOT NULL DEFAULT 0,
+    ServiceURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    AccountId NVARCHAR(100) NOT NULL DEFAULT N'',
+    LicenseKey NVARCHAR(200) NOT NULL DEFAULT N'',
+    CompanyCode NVARCHAR(100) NOT NULL DEFAULT N'',
+    DefaultTaxCode NVARCHAR(50) NOT NULL DEFAULT N''
+)
+GO
+
+CREATE TABLE HB_tblAvalaraTransactions (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    InvoiceId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    TransactionCode NVARCHAR(100) NOT NULL DEFAULT N'',
+    TotalTax FLOAT NOT NULL DEFAULT 0,
+    Response NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Hosted Active Directory (as the panel records it)
+-- ============================================================================================
+
+CREATE TABLE HB_tblADUserAccountTypes (
+    AccountTypeId INT NOT NULL PRIMARY KEY,
+    AccountTypeName NVARCHAR(100) NOT NULL DEFAULT N'',
+    PasswordLength INT NOT NULL DEFAULT 10,
+    PasswordMustMeetComplexity BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblADUsers (
+    ADUserId INT IDENTITY(1,1) PRIMARY KEY,
+    ADDomainId INT NOT NULL DEFAULT 0,
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL DEFAULT 0,
+    UserLDAPURL NVARCHAR(1000) NOT NULL DEFAULT N'',
+    UPName NVARCHAR(400) NOT NULL DEFAULT N'',
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    AccountTypeId INT NOT NULL DEFAULT 1,
+    Enabled BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblADPasswordPolicies (
+    PolicyId INT IDENTITY(1,1) PRIMARY KEY,
+    HostedOrgId INT NOT NULL,
+    MinPasswordLength INT NOT NULL DEFAULT 8,
+    PasswordMustMeetComplexityRequirements BIT NOT NULL DEFAULT 1,
+    MaxPasswordAgeDays INT NOT NULL DEFAULT 0,
+    PasswordHistoryCount INT NOT NULL DEFAULT 0
+)
+GO
+
+-- ============================================================================================
+-- Seed
+-- ============================================================================================
+
+INSERT INTO HB_tblDBVersion (DBVersion, UpdatedDate) VALUES (N'851520', GETDATE())
+GO
+
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (1, N'en-us', N'English', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (2, N'de-de', N'Deutsch', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (3, N'fr-fr', N'Français', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (4, N'es-es', N'Español', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (5, N'nl-nl', N'Nederlands', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (6, N'it-it', N'Italiano', 1)
+INSERT INTO HB_tblLanguages (LanguageId, Code, Name, IsActive) VALUES (7, N'pt-br', N'Português (Brasil)', 1)
+GO
+
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (1, N'en-us', N'English (United States)', N'.', N',', N'0,000.00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (2, N'en-gb', N'English (United Kingdom)', N'.', N',', N'0,000.00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (3, N'de-de', N'Deutsch (Deutschland)', N',', N'.', N'0.000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (4, N'fr-fr', N'Français (France)', N',', N' ', N'0 000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (5, N'es-es', N'Español (España)', N',', N'.', N'0.000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (6, N'nl-nl', N'Nederlands (Nederland)', N',', N'.', N'0.000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (7, N'it-it', N'Italiano (Italia)', N',', N'.', N'0.000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (8, N'pt-br', N'Português (Brasil)', N',', N'.', N'0.000,00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (9, N'en-au', N'English (Australia)', N'.', N',', N'0,000.00', 1)
+INSERT INTO HB_tblLocales (LocaleId, Culture, Name, Separater, GroupSeparater, FormatString, IsActive) VALUES (10, N'en-in', N'English (India)', N'.', N',', N'0,000.00', 1)
+GO
+
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (1, N'United States', N'US', N'USA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (2, N'Canada', N'CA', N'CAN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (3, N'Mexico', N'MX', N'MEX')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (4, N'Brazil', N'BR', N'BRA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (5, N'Argentina', N'AR', N'ARG')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (6, N'United Kingdom', N'GB', N'GBR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (7, N'Ireland', N'IE', N'IRL')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (8, N'France', N'FR', N'FRA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (9, N'Germany', N'DE', N'DEU')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (10, N'Netherlands', N'NL', N'NLD')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (11, N'Belgium', N'BE', N'BEL')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (12, N'Luxembourg', N'LU', N'LUX')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (13, N'Switzerland', N'CH', N'CHE')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (14, N'Austria', N'AT', N'AUT')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (15, N'Italy', N'IT', N'ITA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (16, N'Spain', N'ES', N'ESP')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (17, N'Portugal', N'PT', N'PRT')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (18, N'Denmark', N'DK', N'DNK')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (19, N'Sweden', N'SE', N'SWE')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (20, N'Norway', N'NO', N'NOR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (21, N'Finland', N'FI', N'FIN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (22, N'Poland', N'PL', N'POL')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (23, N'Czechia', N'CZ', N'CZE')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (24, N'Hungary', N'HU', N'HUN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (25, N'Romania', N'RO', N'ROU')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (26, N'Greece', N'GR', N'GRC')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (27, N'Türkiye', N'TR', N'TUR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (28, N'Ukraine', N'UA', N'UKR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (29, N'Israel', N'IL', N'ISR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (30, N'United Arab Emirates', N'AE', N'ARE')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (31, N'Saudi Arabia', N'SA', N'SAU')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (32, N'Egypt', N'EG', N'EGY')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (33, N'South Africa', N'ZA', N'ZAF')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (34, N'Nigeria', N'NG', N'NGA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (35, N'Kenya', N'KE', N'KEN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (36, N'India', N'IN', N'IND')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (37, N'Pakistan', N'PK', N'PAK')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (38, N'China', N'CN', N'CHN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (39, N'Hong Kong', N'HK', N'HKG')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (40, N'Japan', N'JP', N'JPN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (41, N'South Korea', N'KR', N'KOR')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (42, N'Singapore', N'SG', N'SGP')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (43, N'Malaysia', N'MY', N'MYS')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (44, N'Thailand', N'TH', N'THA')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (45, N'Indonesia', N'ID', N'IDN')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (46, N'Philippines', N'PH', N'PHL')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (47, N'Viet Nam', N'VN', N'VNM')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (48, N'Australia', N'AU', N'AUS')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (49, N'New Zealand', N'NZ', N'NZL')
+INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (50, N'Russia', N'RU', N'RUS')
+GO
+
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (1, N'Dateline Standard Time', N'(UTC-12:00) International Date Line West', -720)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (2, N'Hawaiian Standard Time', N'(UTC-10:00) Hawaii', -600)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (3, N'Alaskan Standard Time', N'(UTC-09:00) Alaska', -540)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (4, N'Pacific Standard Time', N'(UTC-08:00) Pacific Time (US & Canada)', -480)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (5, N'US Mountain Standard Time', N'(UTC-07:00) Arizona', -420)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (6, N'Mountain Standard Time', N'(UTC-07:00) Mountain Time (US & Canada)', -420)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (7, N'Central Standard Time', N'(UTC-06:00) Central Time (US & Canada)', -360)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (8, N'Eastern Standard Time', N'(UTC-05:00) Eastern Time (US & Canada)', -300)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (9, N'Atlantic Standard Time', N'(UTC-04:00) Atlantic Time (Canada)', -240)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (10, N'E. South America Standard Time', N'(UTC-03:00) Brasilia', -180)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (11, N'Argentina Standard Time', N'(UTC-03:00) City of Buenos Aires', -180)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (12, N'UTC', N'(UTC) Coordinated Universal Time', 0)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (13, N'GMT Standard Time', N'(UTC+00:00) Dublin, Edinburgh, Lisbon, London', 0)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (14, N'W. Europe Standard Time', N'(UTC+01:00) Amsterdam, Berlin, Bern, Rome, Stockholm, Vienna', 60)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (15, N'Romance Standard Time', N'(UTC+01:00) Brussels, Copenhagen, Madrid, Paris', 60)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (16, N'Central Europe Standard Time', N'(UTC+01:00) Belgrade, Bratislava, Budapest, Ljubljana, Prague', 60)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (17, N'GTB Standard Time', N'(UTC+02:00) Athens, Bucharest', 120)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (18, N'FLE Standard Time', N'(UTC+02:00) Helsinki, Kyiv, Riga, Sofia, Tallinn, Vilnius', 120)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (19, N'South Africa Standard Time', N'(UTC+02:00) Harare, Pretoria', 120)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (20, N'Egypt Standard Time', N'(UTC+02:00) Cairo', 120)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (21, N'Russian Standard Time', N'(UTC+03:00) Moscow, St. Petersburg', 180)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (22, N'Arab Standard Time', N'(UTC+03:00) Kuwait, Riyadh', 180)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (23, N'Arabian Standard Time', N'(UTC+04:00) Abu Dhabi, Muscat', 240)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (24, N'Pakistan Standard Time', N'(UTC+05:00) Islamabad, Karachi', 300)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (25, N'India Standard Time', N'(UTC+05:30) Chennai, Kolkata, Mumbai, New Delhi', 330)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (26, N'SE Asia Standard Time', N'(UTC+07:00) Bangkok, Hanoi, Jakarta', 420)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (27, N'China Standard Time', N'(UTC+08:00) Beijing, Chongqing, Hong Kong, Urumqi', 480)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (28, N'Singapore Standard Time', N'(UTC+08:00) Kuala Lumpur, Singapore', 480)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (29, N'Tokyo Standard Time', N'(UTC+09:00) Osaka, Sapporo, Tokyo', 540)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (30, N'AUS Eastern Standard Time', N'(UTC+10:00) Canberra, Melbourne, Sydney', 600)
+INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (31, N'New Zealand Standard Time', N'(UTC+12:00) Auckland, Wellington', 720)
+GO
+
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (1, N'SharePoint', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (2, N'Exchange', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (3, N'Server Hosting', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (4, N'VPS', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (5, N'Skype for Business', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (6, N'Office 365', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (7, N'Remote Desktop Services', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (8, N'Work Folders', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (9, N'Work Folder Service Plan', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (10, N'SIP Hosting', 1)
+INSERT INTO HB_tblModules (ModuleId, ModuleName, IsEnable) VALUES (11, N'Hosted Voice', 1)
+GO
+
+SET IDENTITY_INSERT HB_tblThemes ON
+INSERT INTO HB_tblThemes (ThemeId, ThemeName, CssClass, IsDefaultTheme, Status) VALUES (1, N'Default', N'theme-default', 1, 1)
+INSERT INTO HB_tblThemes (ThemeId, ThemeName, CssClass, IsDefaultTheme, Status) VALUES (2, N'Dark', N'theme-dark', 0, 1)
+INSERT INTO HB_tblThemes (ThemeId, ThemeName, CssClass, IsDefaultTheme, Status) VALUES (3, N'Ocean', N'theme-ocean', 0, 1)
+SET IDENTITY_INSERT HB_tblThemes OFF
+GO
+
+INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)
+INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (2, N'Privileged user', 14, 1)
+INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (3, N'Service account', 26, 1)
+GO
+
+INSERT INTO HB_tblResellerSignupSettings (LanguageId, SubscriptionResellerLabel, CommissionResellerLabel) VALUES (1, N'Subscription Reseller', N'Commission Reseller')
+GO
+
+-- Company 1: the provider.
+SET IDENTITY_INSERT HB_tblCompanies ON
+INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, CPURL, WhiteLabelURL, IsActive, ResellerType, TimeZone, LocaleId, LanguageId,
+    CPLogo, ShowLogoOnHeader, CLoginLogo, CPBGImage, CPFaviconImage, CPBName, CWURL, CopyRightText, Show4thLevelLoginLink,
+    SendAppCrashEmailTo, PurchaseResourcesExternalLink, SendEmailOptionChecked, ExportFileAs, ShowCustomerNumber, PermenantDeleteCustomer,
+    CustomerNumberTitle, CCCPortalTitle, PortalTitle, SupportEmail, CountryId, CreatedDate)
+VALUES (1, 0, N'RendaVik, Inc.', N'', N'', 1, 0, N'Pacific Standard Time', 1, 1,
+    N'/App_Themes/Default/Images/icons/logo.png', 0, N'/App_Themes/Default/Images/icons/logo.png', N'', N'/images/Icons/favicon.ico', N'TalriRel', N'http://www.rendavik.example', N'&copy;&nbsp;RendaVik, Inc.', 0,
+    N'', N'', 0, N'0', 0, 0,
+    N'Customer Number', N'', N'', N'', 1, GETDATE())
+SET IDENTITY_INSERT HB_tblCompanies OFF
+GO
+
+INSERT INTO HB_tblCompanySettings (CompanyId, BillingOn, BillingSendInvEmail, ShiftedVATEnabledForReseller, AdvancedBillingEnabled, WHMCSEnabled,
+    HelpDeskEnabled, OnlineHelpEnabled, WebHostingEnabled, MiscProductEnabled, DedicatedProductEnabled, DataCenterEnabled, DirectoryServicesEnabled,
+    DNSProvidersEnabled, DomainRegistrarsEnabled, SSLVendorsEnabled, MigrationDirectorEnabled, NetworkEyeEnabled, MimeCastEnabled, SectigoModule,
+    CaldavikCustomPagesEnabled, ExchangeEnabled, WirelessEnabled, SharepointEnabled, CRMEnabled, LyncEnabled, VPSEnabled, Office365Enabled, RDSEnabled,
+    WorkfoldersEnabled, SIPHostingEnabled, HostedVoiceEnabled, DefaultMailboxTemplateID, CommissionResellerLabel, SubscriptionResellerLabel, PasswordPolicy)
+VALUES (1, 1, 1, 0, 0, 0,
+    0, 1, 1, 1, 1, 0, 1,
+    0, 0, 0, 0, 0, 0, 0,
+    0, 1, 1, 1, 1, 1, 1, 1, 1,
+    1, 1, 1, 0, N'Commission Reseller', N'Subscription Reseller', N'True|True|True|True|12')
+GO
+
+SET IDENTITY_INSERT HB_tblPaymentGroups ON
+INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, IsDefault) VALUES (1, 1, N'US Dollar', N'$', N'USD', 1)
+SET IDENTITY_INSERT HB_tblPaymentGroups OFF
+GO
+
+SET IDENTITY_INSERT HB_tblRoles ON
+INSERT INTO HB_tblRoles (RoleId, CompanyId, RoleName, IsSuperAdmin, IsReadOnly) VALUES (1, 1, N'Super Admin', 1, 0)
+INSERT INTO HB_tblRoles (RoleId, CompanyId, RoleName, IsSuperAdmin, IsReadOnly) VALUES (2, 1, N'Read Only', 0, 1)
+SET IDENTITY_INSERT HB_tblRoles OFF
+GO
+
+-- The administrator and the API user of company 1.
+-- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+SET IDENTITY_INSERT HB_tblEmployees ON
+INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
+    LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
+VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
+INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
+    LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
+VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
+SET IDENTITY_INSERT HB_tblEmployees OFF
+GO
+
+-- The provider's own customer account (OwnerId 1): the account staff of company 1 act as.
+-- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+SET IDENTITY_INSERT HB_tblCustomers ON
+INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName, CompanyName, PrimaryEmail, CountryId, LocaleId, LanguageId,
+    PassportLogin, PassportPassword, StillCustomer, CreatedDate)
+VALUES (1, 1, 1, N'RendaVik', N'Provider', N'RendaVik, Inc.', N'', 1, 1, 1, N'', N'', 1, GETDATE())
+SET IDENTITY_INSERT HB_tblCustomers OFF
+GO
+
+SET IDENTITY_INSERT HB_tblSkins ON
+INSERT INTO HB_tblSkins (SkinId, CompanyId, SkinName, SkinTheme, SkinColor, FontColor, SidebarAndBreadcrumbBackgroundColor, WizardActiveLinkColor,
+    ButtonBackgroundColor, NavPillsBackgroundColor, BreadCrumbCustomSpanColor, BorderColorOfLabelAfterCheckboxAndBeforeAfterRadio,
+    BorderRightAndBorderBottomColorOfLabelBeforeCheckbox, AnchorColorOfContentNotDisabled, BackgroundColorOfTableStripedStoreHeader,
+    BorderBottomColorOfExpandableItem, BackgroundCodorOfLabelCount, PreConfigured)
+VALUES (1, 1, N'Default', N'theme-default', N'#1f5c99', N'#ffffff', N'#f2f5f8', N'#1f5c99', N'#1f5c99', N'#1f5c99', N'#1f5c99', N'#1f5c99',
+    N'#1f5c99', N'#1f5c99', N'#e8eef5', N'#d0d8e0', N'#1f5c99', 1)
+INSERT INTO HB_tblSkins (SkinId, CompanyId, SkinName, SkinTheme, SkinColor, FontColor, SidebarAndBreadcrumbBackgroundColor, WizardActiveLinkColor,
+    ButtonBackgroundColor, NavPillsBackgroundColor, BreadCrumbCustomSpanColor, BorderColorOfLabelAfterCheckboxAndBeforeAfterRadio,
+    BorderRightAndBorderBottomColorOfLabelBeforeCheckbox, AnchorColorOfContentNotDisabled, BackgroundColorOfTableStripedStoreHeader,
+    BorderBottomColorOfExpandableItem, BackgroundCodorOfLabelCount, PreConfigured)
+VALUES (2, 1, N'Dark', N'theme-dark', N'#22262b', N'#e6e6e6', N'#2d3238', N'#4fa3e0', N'#4fa3e0', N'#4fa3e0', N'#4fa3e0', N'#4fa3e0',
+    N'#4fa3e0', N'#4fa3e0', N'#33383e', N'#444a51', N'#4fa3e0', 1)
+INSERT INTO HB_tblSkins (SkinId, CompanyId, SkinName, SkinTheme, SkinColor, FontColor, SidebarAndBreadcrumbBackgroundColor, WizardActiveLinkColor,
+    ButtonBackgroundColor, NavPillsBackgroundColor, BreadCrumbCustomSpanColor, BorderColorOfLabelAfterCheckboxAndBeforeAfterRadio,
+    BorderRightAndBorderBottomColorOfLabelBeforeCheckbox, AnchorColorOfContentNotDisabled, BackgroundColorOfTableStripedStoreHeader,
+    BorderBottomColorOfExpandableItem, BackgroundCodorOfLabelCount, PreConfigured)
+VALUES (3, 1, N'Ocean', N'theme-ocean', N'#006d77', N'#ffffff', N'#edf6f9', N'#006d77', N'#83c5be', N'#006d77', N'#006d77', N'#006d77',
+    N'#006d77', N'#006d77', N'#e0f0f1', N'#c5dfe1', N'#e29578', 1)
+SET IDENTITY_INSERT HB_tblSkins OFF
+GO
