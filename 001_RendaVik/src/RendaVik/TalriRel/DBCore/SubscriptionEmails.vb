@@ -66,10 +66,8 @@ Namespace RendaVik.TalriRel.DBCore
             If sender.Length = 0 AndAlso _companyId <> 1 Then
                 sender = General.ToText(General.ExecuteScalar(Nothing, "SELECT SupportEmail FROM HB_tblCompanies WHERE CompanyId = 1")).Trim()
             End If
-            If sender.Length = 0 Then
-                Dim smtp As System.Net.Configuration.SmtpSection = TryCast(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), System.Net.Configuration.SmtpSection)
-                If smtp IsNot Nothing Then sender = If(smtp.From, String.Empty).Trim()
-            End If
+            Dim smtp As System.Net.Configuration.SmtpSection = TryCast(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), System.Net.Configuration.SmtpSection)
+            If sender.Length = 0 AndAlso smtp IsNot Nothing Then sender = If(smtp.From, String.Empty).Trim()
             If sender.Length = 0 Then
                 Throw New InvalidOperationException("No sender address: set the company's SupportEmail or the SMTP ""from"" address.")
             End If
@@ -83,6 +81,13 @@ Namespace RendaVik.TalriRel.DBCore
                                HtmlBody &
                                "<p>" & HttpUtility.HtmlEncode(companyName) & "</p>"
                 Using client As New SmtpClient()
+                    ' Mono's SmtpClient reads only the network settings of the section; the pickup
+                    ' folder (mail written as .eml files) is applied here.
+                    If smtp IsNot Nothing AndAlso smtp.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory Then
+                        client.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory
+                        client.PickupDirectoryLocation = smtp.SpecifiedPickupDirectory.PickupDirectoryLocation
+                        If Not String.IsNullOrEmpty(client.PickupDirectoryLocation) Then System.IO.Directory.CreateDirectory(client.PickupDirectoryLocation)
+                    End If
                     client.Send(message)
                 End Using
             End Using
