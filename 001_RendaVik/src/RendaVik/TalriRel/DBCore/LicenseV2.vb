@@ -1,6 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.IO
-Imports System.Net
 
 Namespace RendaVik.TalriRel.DBCore
 
@@ -125,43 +123,17 @@ Namespace RendaVik.TalriRel.DBCore
             body("licenseKey") = If(LicenseKey, String.Empty)
             body("product") = If(Product, String.Empty)
             body("productData") = If(ProductData, String.Empty)
-            Dim payload As Byte() = System.Text.Encoding.UTF8.GetBytes(body.ToString(Newtonsoft.Json.Formatting.None))
-
-            Dim request As HttpWebRequest = CType(WebRequest.Create(url.Trim()), HttpWebRequest)
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            request.Accept = "text/plain, application/json"
-            request.Timeout = 60000
-            request.ContentLength = payload.Length
+            Dim answer As String
             Try
-                Using stream As Stream = request.GetRequestStream()
-                    stream.Write(payload, 0, payload.Length)
-                End Using
-                Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-                    Dim answer As String = ReadBody(response)
-                    If String.IsNullOrWhiteSpace(answer) Then
-                        Throw New InvalidOperationException("The licence server gave an empty answer.")
-                    End If
-                    Return answer.Trim()
-                End Using
-            Catch ex As WebException
-                Dim failed As HttpWebResponse = TryCast(ex.Response, HttpWebResponse)
-                If failed Is Nothing Then
-                    Throw New InvalidOperationException("The licence server could not be reached: " & ex.Message, ex)
-                End If
-                Dim message As String
-                Using failed
-                    message = ReadBody(failed).Trim()
-                    If message.Length = 0 Then message = CInt(failed.StatusCode) & " " & failed.StatusDescription
-                End Using
-                Throw New InvalidOperationException(message, ex)
+                answer = JsonHttp.Post(url, body)
+            Catch refused As JsonHttp.RefusedException
+                ' The server's own message, e.g. why the licence cannot be activated.
+                Throw New InvalidOperationException(refused.Message, refused)
             End Try
-        End Function
-
-        Private Shared Function ReadBody(ByVal Response As HttpWebResponse) As String
-            Using reader As New StreamReader(Response.GetResponseStream(), System.Text.Encoding.UTF8)
-                Return reader.ReadToEnd()
-            End Using
+            If String.IsNullOrWhiteSpace(answer) Then
+                Throw New InvalidOperationException("The licence server gave an empty answer.")
+            End If
+            Return answer.Trim()
         End Function
 
 #End Region

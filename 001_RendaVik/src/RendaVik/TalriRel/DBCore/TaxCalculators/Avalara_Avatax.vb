@@ -1,6 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.IO
-Imports System.Net
 Imports Newtonsoft.Json.Linq
 
 Namespace RendaVik.TalriRel.DBCore.TaxCalculators
@@ -198,38 +196,17 @@ Namespace RendaVik.TalriRel.DBCore.TaxCalculators
         Private Function Post(ByVal Path_ As String, ByVal Body As JObject) As String
             Dim url As String = _settings.Value(Of String)("serviceUrl")
             If String.IsNullOrWhiteSpace(url) Then Throw New InvalidOperationException("The AvaTax service address is not set.")
-            Dim payload As Byte() = System.Text.Encoding.UTF8.GetBytes(Body.ToString(Newtonsoft.Json.Formatting.None))
-            Dim request As HttpWebRequest = CType(WebRequest.Create(url & Path_), HttpWebRequest)
-            request.Method = "POST"
-            request.ContentType = "application/json"
-            request.Accept = "application/json"
-            request.Timeout = 60000
             Dim credentials As String = _settings.Value(Of String)("accountId") & ":" & _settings.Value(Of String)("licenseKey")
-            request.Headers(HttpRequestHeader.Authorization) = "Basic " & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(credentials))
-            request.ContentLength = payload.Length
             Try
-                Using stream As Stream = request.GetRequestStream()
-                    stream.Write(payload, 0, payload.Length)
-                End Using
-                Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-                    Using reader As New StreamReader(response.GetResponseStream())
-                        Return reader.ReadToEnd()
-                    End Using
-                End Using
-            Catch ex As WebException
-                Dim failed As HttpWebResponse = TryCast(ex.Response, HttpWebResponse)
-                If failed Is Nothing Then Throw New InvalidOperationException("AvaTax could not be reached: " & ex.Message, ex)
-                Dim message As String
-                Using reader As New StreamReader(failed.GetResponseStream())
-                    message = reader.ReadToEnd()
-                End Using
-                failed.Close()
+                Return JsonHttp.Post(url & Path_, Body, "Basic " & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(credentials)))
+            Catch refused As JsonHttp.RefusedException
+                Dim message As String = refused.Body
                 Try
                     Dim err As JObject = JObject.Parse(message)
                     If err("error") IsNot Nothing AndAlso err("error")("message") IsNot Nothing Then message = err("error")("message").ToString()
                 Catch parseError As Newtonsoft.Json.JsonException
                 End Try
-                Throw New InvalidOperationException("AvaTax refused the transaction: " & message, ex)
+                Throw New InvalidOperationException("AvaTax refused the transaction: " & message, refused)
             End Try
         End Function
 
