@@ -15,18 +15,14 @@ Namespace RendaVik.TalriRel.DBCore
         ''' DisplayName, AccountTypeId, Enabled…
         ''' </summary>
         Public Shared Function GetADUser(ByVal ADUserId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblADUsers WHERE ADUserId = @ADUserId",
-                General.Param("@ADUserId", General.ToInt(ADUserId)))
+            Return General.ReadRowById(Nothing, "HB_tblADUsers", "ADUserId", ADUserId)
         End Function
 
         ''' <summary>
         ''' The account type row: AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity.
         ''' </summary>
         Public Shared Function GetUserAccountType(ByVal AccountTypeId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblADUserAccountTypes WHERE AccountTypeId = @AccountTypeId",
-                General.Param("@AccountTypeId", General.ToInt(AccountTypeId)))
+            Return General.ReadRowById(Nothing, "HB_tblADUserAccountTypes", "AccountTypeId", AccountTypeId)
         End Function
 
         ''' <summary>

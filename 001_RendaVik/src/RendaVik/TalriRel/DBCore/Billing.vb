@@ -25,9 +25,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' The payment group (HB_tblPaymentGroups: PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode).
         ''' </summary>
         Public Shared Function GetPaymentGroupInfo(ByVal Cmd As SqlCommand, ByVal PGID As Object) As SqlDataReader
-            Return General.ExecuteReader(Cmd,
-                "SELECT * FROM HB_tblPaymentGroups WHERE PGID = @PGID",
-                General.Param("@PGID", General.ToInt(PGID)))
+            Return General.ReadRowById(Cmd, "HB_tblPaymentGroups", "PGID", PGID)
         End Function
 
 #End Region

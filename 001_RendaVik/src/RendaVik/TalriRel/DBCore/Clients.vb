@@ -14,9 +14,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' LocaleId, LanguageId, PassportLogin, PassportPassword, StillCustomer, LinkedADUserId…
         ''' </summary>
         Public Shared Function GetCustomerByCustomerId(ByVal CustomerId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblCustomers WHERE CustomerId = @CustomerId",
-                General.Param("@CustomerId", General.ToInt(CustomerId)))
+            Return General.ReadRowById(Nothing, "HB_tblCustomers", "CustomerId", CustomerId)
         End Function
 
         ''' <summary>

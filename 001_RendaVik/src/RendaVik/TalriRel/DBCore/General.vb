@@ -141,6 +141,14 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' Reads the row of a table by its integer key ("SELECT * FROM Table WHERE KeyColumn = @Id").
+        ''' Table and KeyColumn are the data layer's own constant names, never caller text.
+        ''' </summary>
+        Friend Shared Function ReadRowById(ByVal Cmd As SqlCommand, ByVal Table As String, ByVal KeyColumn As String, ByVal Id As Object) As SqlDataReader
+            Return ExecuteReader(Cmd, "SELECT * FROM " & Table & " WHERE " & KeyColumn & " = @Id", Param("@Id", ToInt(Id)))
+        End Function
+
+        ''' <summary>
         ''' Runs a query that must find a row. With no row the reader is closed and an exception
         ''' whose message contains "No record found" is thrown (callers test for that text).
         ''' </summary>

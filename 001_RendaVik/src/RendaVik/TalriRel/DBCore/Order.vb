@@ -12,9 +12,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' (ShowMCHeaderFooter, ShowINETHeaderFooter, ShowUnified365HeaderFooter).
         ''' </summary>
         Public Shared Function GetOrderForm(ByVal OrderFormId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblOrderForms WHERE OrderFormId = @OrderFormId",
-                General.Param("@OrderFormId", General.ToInt(OrderFormId)))
+            Return General.ReadRowById(Nothing, "HB_tblOrderForms", "OrderFormId", OrderFormId)
         End Function
 
     End Class

@@ -18,9 +18,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' LanguageId, ResellerType and the other company columns. No row when the company does not exist.
         ''' </summary>
         Public Shared Function GetCompany(ByVal CompanyId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblCompanies WHERE CompanyId = @CompanyId",
-                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            Return General.ReadRowById(Nothing, "HB_tblCompanies", "CompanyId", CompanyId)
         End Function
 
         ''' <summary>
@@ -78,9 +76,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' when Cmd is given.
         ''' </summary>
         Public Shared Function GetCompanySettings(ByVal Cmd As SqlCommand, ByVal CompanyId As Object) As SqlDataReader
-            Return General.ExecuteReader(Cmd,
-                "SELECT * FROM HB_tblCompanySettings WHERE CompanyId = @CompanyId",
-                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            Return General.ReadRowById(Cmd, "HB_tblCompanySettings", "CompanyId", CompanyId)
         End Function
 
         ''' <summary>
@@ -118,9 +114,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' CompanyId, RoleId, IsDefault, IsProviderAdminEmployee…
         ''' </summary>
         Public Shared Function GetEmployeeById(ByVal EmployeeId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblEmployees WHERE EmployeeId = @EmployeeId",
-                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+            Return General.ReadRowById(Nothing, "HB_tblEmployees", "EmployeeId", EmployeeId)
         End Function
 
         ''' <summary>
@@ -177,18 +171,14 @@ Namespace RendaVik.TalriRel.DBCore
         ''' The language row (HB_tblLanguages: LanguageId, Code such as "en-us", Name).
         ''' </summary>
         Public Shared Function GetLanguage(ByVal LanguageId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblLanguages WHERE LanguageId = @LanguageId",
-                General.Param("@LanguageId", General.ToInt(LanguageId)))
+            Return General.ReadRowById(Nothing, "HB_tblLanguages", "LanguageId", LanguageId)
         End Function
 
         ''' <summary>
         ''' The locale row (HB_tblLocales: LocaleId, Culture, Separater, GroupSeparater, FormatString).
         ''' </summary>
         Public Shared Function GetLocale(ByVal LocaleId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT * FROM HB_tblLocales WHERE LocaleId = @LocaleId",
-                General.Param("@LocaleId", General.ToInt(LocaleId)))
+            Return General.ReadRowById(Nothing, "HB_tblLocales", "LocaleId", LocaleId)
         End Function
 
         ''' <summary>
