@@ -117,13 +117,6 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' Runs a query on its own connection; the connection closes with the reader.
-        ''' </summary>
-        Friend Shared Function ExecuteReader(ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As SqlDataReader
-            Return ExecuteReader(Nothing, Sql, Parameters)
-        End Function
-
-        ''' <summary>
         ''' Runs a query on the caller's command, or on its own connection when Cmd is Nothing (that
         ''' connection then closes with the reader).
         ''' </summary>
