@@ -241,7 +241,7 @@ Partial Public Class Helper
                     Billing.InsertInvoiceDetail_Log(cmd, invoiceDetailId, InvoiceDetailPrice, "", EmployeeId, False)
                     Billing.UpdateInvoiceDetailArchive(cmd, invoiceDetailId, CompanyId)
                     If Not isResellerAccount Then
-                        Dim commissionId As String = Billing.InsertResellerComission(cmd, InvoiceId, CompanyId, CommissionStatus.Pending, TotalComission, Date.Now, "", pgid)
+                        Dim commissionId As String = Billing.InsertResellerComission(cmd, InvoiceId, CompanyId, DBCore.Constants.CommissionStatus.Pending, TotalComission, Date.Now, "", pgid)
                         Billing.InsertResellerComissionDetail(cmd, commissionId, invoiceDetailId, (InvoiceDetailPrice * (CurrentQuantity - OldQuantity)), ExistingCommissionInPercentage, existingMarkup, TotalComission, "", "1")
                     End If
                 Else

@@ -86,7 +86,7 @@ Public Class global_asax
         End Try
 
         Try
-            Dim dt As DataTable = DBCore.LoadBalancer.GetTempData(Constants.TempDataType.Session, Session.SessionID)
+            Dim dt As DataTable = DBCore.LoadBalancer.GetTempData(DBCore.Constants.TempDataType.Session, Session.SessionID)
             Dim sData As String = Utility.Decrypt(dt.Rows(0)("Data"))
             Dim allSessions() As String = sData.Split("√"c)
             For iSess As Integer = 0 To allSessions.Length - 1
