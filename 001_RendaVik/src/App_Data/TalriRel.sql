@@ -950,3 +950,43 @@ VALUES (3, 1, N'Ocean', N'theme-ocean', N'#006d77', N'#ffffff', N'#edf6f9', N'#0
     N'#006d77', N'#006d77', N'#e0f0f1', N'#c5dfe1', N'#e29578', 1)
 SET IDENTITY_INSERT HB_tblSkins OFF
 GO
+
+-- ============================================================================================
+-- BusinessObjects (RendaVik.TalriRel.BusinessObjects.CommonEF): session log and the bandwidth tiers
+-- of virtual network adapters. Added by the business-layer branch; no seed rows.
+-- ============================================================================================
+
+-- The session-log settings. Sign-ins are logged only while a row exists (none by default).
+CREATE TABLE Hb_tblSessionSettings (
+    Id INT IDENTITY(1,1) PRIMARY KEY
+)
+GO
+
+-- One sign-in: the account and its kind, where from, when the session started, was last used and ended.
+-- LoginId is the value of the "Login" cookie; signing out or switching accounts ends the latest entry with it.
+CREATE TABLE Hb_tblSessionDetails (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Account NVARCHAR(256) NOT NULL DEFAULT N'',
+    AccountType NVARCHAR(50) NOT NULL DEFAULT N'',
+    LoggedInViaADAccount BIT NOT NULL DEFAULT 0,
+    CompanyId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL DEFAULT 0,
+    StartDateTimeUtc DATETIME NOT NULL,
+    EndDateTimeUtc DATETIME NOT NULL,
+    LastInteractionDateTimeUtc DATETIME NOT NULL,
+    SessionId NVARCHAR(100) NOT NULL DEFAULT N'',
+    IP NVARCHAR(64) NOT NULL DEFAULT N'',
+    Activity NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    LoginId NVARCHAR(100) NOT NULL DEFAULT N'',
+    BrowserInfo NVARCHAR(512) NOT NULL DEFAULT N''
+)
+GO
+
+-- A bandwidth tier for a virtual machine's network adapter: reserved (MinMbps) and maximum (MaxMbps)
+-- bandwidth in megabits per second. A NIC added with TierId 0 has no limit.
+CREATE TABLE Hb_tblVPSVNICBandWidthTiers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    MinMbps INT NOT NULL DEFAULT 0,
+    MaxMbps INT NOT NULL DEFAULT 0
+)
+GO
