@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic
 
 Imports System.Data
 Imports System.Data.SqlTypes
