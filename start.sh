@@ -9,6 +9,7 @@ RUN=$ROOT/run
 HTTP_PORT=${HTTP_PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 SQL_PORT=${SQL_PORT:-14330}
+LICENSE_PORT=${LICENSE_PORT:-14331}
 
 if [ ! -f "$RUN/site/bin/App_global.asax.dll" ] || [ -n "$(find 001_RendaVik 002_ASP 003_Resources stubs -newer "$RUN/site/bin/App_global.asax.dll" -type f \( -name '*.vb' -o -name '*.cs' -o -name '*.*proj' -o -name '*.as?x' -o -name 'Web.config' -o -name '*.sql' \) -not -path '*/obj/*' -not -path '*/bin/*' | head -1)" ]; then
   dotnet build TalriRel.sln -c Release -nologo -v q
@@ -17,7 +18,9 @@ mkdir -p "$RUN/nginx/logs" "$RUN/nginx/tmp" "$RUN/logs" "$RUN/mail"
 
 # The site's settings point at this run's ports and folders.
 sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
-       -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" "$RUN/site/Web.config"
+       -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" \
+       -e "s|http://127.0.0.1:[0-9]*/activate|http://127.0.0.1:$LICENSE_PORT/activate|" \
+       -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
 SQL_DLL=stubs/SqlServer/bin/Release/net10.0/SqlServer.dll
@@ -26,6 +29,10 @@ if [ ! -f "$RUN/TalriRel.db" ]; then
 fi
 nohup dotnet "$SQL_DLL" --port "$SQL_PORT" --db "$RUN/TalriRel.db" > "$RUN/logs/sqlserver.log" 2>&1 &
 echo $! > "$RUN/sqlserver.pid"
+
+# The licence-activation server's stand-in: it refuses every activation.
+nohup dotnet stubs/LicenseServer/bin/Release/net10.0/LicenseServer.dll "$LICENSE_PORT" > "$RUN/logs/licenseserver.log" 2>&1 &
+echo $! > "$RUN/licenseserver.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &
