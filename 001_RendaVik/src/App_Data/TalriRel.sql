@@ -732,6 +732,51 @@ CREATE TABLE HB_tblADPasswordPolicies (
 GO
 
 -- ============================================================================================
+-- VPS servers and guests (RemoteServer.VPS.HyperV)
+-- ============================================================================================
+
+-- A server that hosts VPS guests (a Hyper-V host, or another platform), commanded through the agent at
+-- AgentURL (http://host:port/). ProviderId is BusinessObjects.Constants.VPSProvider: 1 Hyper-V, 2 VMware,
+-- 3 CloudStack, 4 DigitalOcean, 5 AtmosphereOnline, 6 Alternative.
+CREATE TABLE HB_tblVPSServers (
+    VPSServerId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ProviderId INT NOT NULL DEFAULT 1,
+    AgentURL NVARCHAR(400) NOT NULL DEFAULT N''
+)
+GO
+
+-- A sealed (generalised) guest image VPSs are made from. SealedImageTypeId 2 = a Linux guest, 1 = Windows.
+-- CopyFileType is passed to the host with every file copied into a guest made from the image.
+CREATE TABLE HB_tblVPSSealedImages (
+    SealedImageId INT IDENTITY(1,1) PRIMARY KEY,
+    ImageName NVARCHAR(200) NOT NULL DEFAULT N'',
+    SealedImageTypeId INT NOT NULL DEFAULT 1,
+    CopyFileType NVARCHAR(50) NOT NULL DEFAULT N''
+)
+GO
+
+-- A VPS: the virtual machine VMID/VMName on server VPSServerId, its folder on that server (floppy image and
+-- configuration files are written there), the image it was made from and the state the panel shows:
+-- VPSState 1 = on (as last asked), 2 = error (VPSStateDescription says why); CurrentJobInstanceId is the job of
+-- the last state change asked of the server, '' when none is followed.
+CREATE TABLE HB_tblVPSAccounts (
+    VPSId INT IDENTITY(1,1) PRIMARY KEY,
+    VPSServerId INT NOT NULL DEFAULT 0,
+    VMID NVARCHAR(100) NOT NULL DEFAULT N'',
+    VMName NVARCHAR(200) NOT NULL DEFAULT N'',
+    OnDiskVHDFolderName NVARCHAR(400) NOT NULL DEFAULT N'',
+    OperatingSystem NVARCHAR(200) NOT NULL DEFAULT N'',
+    SealedImageId INT NOT NULL DEFAULT 0,
+    SealedImageTypeId INT NOT NULL DEFAULT 1,
+    CurrentJobInstanceId NVARCHAR(100) NOT NULL DEFAULT N'',
+    VPSState INT NOT NULL DEFAULT 1,
+    VPSStateDescription NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    UpdatedDate DATETIME NULL
+)
+GO
+
+-- ============================================================================================
 -- Seed
 -- ============================================================================================
 
