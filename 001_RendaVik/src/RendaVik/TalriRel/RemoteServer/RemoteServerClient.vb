@@ -52,7 +52,7 @@ Namespace RendaVik.TalriRel.RemoteServer
             Catch ex As DBCore.JsonHttp.RefusedException
                 Throw New RemoteServerException(ex.StatusCode, AgentMessage(ex.Body, ex.Message), Operation, ex)
             Catch ex As InvalidOperationException
-                Throw New RemoteServerException(0, "The remote server's agent at " & Me.Url & " could not be reached: " & ex.Message, Operation, ex)
+                Throw New RemoteServerException(0, "The remote server's agent at " & Me.Url & " could not be reached: " & If(ex.InnerException, ex).Message, Operation, ex)
             End Try
             Try
                 Return JObject.Parse(body)

@@ -94,7 +94,13 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
                 Case Else
                     Throw New ArgumentException("The state change " & CInt(State) & " is not one a VPS server carries out.", NameOf(State))
             End Select
-            Dim answer As JObject = _Agent.ChangeObject("vm", RemoteServerClient.TextOf(vm, "id"), New JObject(New JProperty("state", target)), needs, WithJob:=True)
+            Dim answer As JObject
+            Try
+                answer = _Agent.ChangeObject("vm", RemoteServerClient.TextOf(vm, "id"), New JObject(New JProperty("state", target)), needs, WithJob:=True)
+            Catch ex As RemoteServerException When ex.StatusCode = 409
+                Throw New InvalidOperationException("The virtual machine " & RemoteServerClient.TextOf(vm, "name") & " is " & RemoteServerClient.TextOf(vm, "state") &
+                                                    "; " & If(State = MachineRequestStates.Reset, "a reset", "a guest shutdown") & " needs it running.", ex)
+            End Try
             Return RemoteServerClient.TextOf(CType(answer("job"), JObject), "id")
         End Function
 
