@@ -40,15 +40,14 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' <summary>A netplan file already copied into a Linux guest, to install and apply.</summary>
         Friend NetworkFileInGuest As String = String.Empty
 
-        Private Sub New()
+        ''' <summary>
+        ''' Settings with the network data of the adapters (either list may be Nothing).
+        ''' </summary>
+        Friend Sub New(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), Optional ByVal NewAdapter As Boolean = False)
+            If IPData IsNot Nothing Then Adapters.AddRange(IPData)
+            If DNSData IsNot Nothing Then DNS.AddRange(DNSData)
+            Me.NewAdapter = NewAdapter
         End Sub
-
-        Friend Shared Function ForImage(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData)) As GuestConfiguration
-            Dim config As New GuestConfiguration()
-            If IPData IsNot Nothing Then config.Adapters.AddRange(IPData)
-            If DNSData IsNot Nothing Then config.DNS.AddRange(DNSData)
-            Return config
-        End Function
 
 #Region "Scripts"
 

@@ -240,10 +240,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' added to the machine.
         ''' </summary>
         Public Function CreateVFDFromTemplate(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal SealedImageTypeId As String, ByVal Password As String) As String
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.Password = If(Password, String.Empty)
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {.Password = If(Password, String.Empty)}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -251,11 +248,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' </summary>
         Public Function CreateVFDFromTemplateForPassword(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal Password As String, ByVal SealedImageTypeId As String, ByVal DefaultUser As String) As String
             If String.IsNullOrEmpty(Password) Then Return "False|No password was given."
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.Password = Password
-            config.DefaultUser = If(DefaultUser, String.Empty)
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {.Password = Password, .DefaultUser = If(DefaultUser, String.Empty)}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -264,11 +257,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' </summary>
         Public Function CreateVFDFromTemplateFoVMrHostNameChange(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal Password As String, ByVal VMHostName As String, ByVal SealedImageTypeId As String) As String
             If String.IsNullOrWhiteSpace(VMHostName) Then Return "False|No host name was given."
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.Password = If(Password, String.Empty)
-            config.HostName = VMHostName
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {.Password = If(Password, String.Empty), .HostName = VMHostName}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -276,10 +265,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' </summary>
         Public Function CreateVFDFromToApplyKey(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal LicenseKey As String, ByVal SealedImageTypeId As String) As String
             If String.IsNullOrWhiteSpace(LicenseKey) Then Return "False|No licence key was given."
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.LicenseKey = LicenseKey
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {.LicenseKey = LicenseKey}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -289,10 +275,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         Public Function CreateVFDToChangeRDPPort(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal RDPPort As String, ByVal SealedImageTypeId As String) As String
             Dim port As Integer
             If Not Integer.TryParse(If(RDPPort, String.Empty).Trim(), port) OrElse port < 1 OrElse port > 65535 Then Return "False|""" & RDPPort & """ is not a port number."
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.RemotePort = port.ToString()
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {.RemotePort = port.ToString()}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -300,13 +283,11 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' password, remote-access port and licence key when given (empty and 0 leave them).
         ''' </summary>
         Public Function CreateVFDForExpandDisk(ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData), ByVal VFDPath As String, ByVal NewAdapter As Boolean, ByVal Password As String, ByVal SealedImageTypeId As String, ByVal RDPPort As Integer, ByVal LicenseKey As String, ByVal ExpandDisk As Boolean) As String
-            Dim config As GuestConfiguration = GuestConfiguration.ForImage(IPData, DNSData)
-            config.NewAdapter = NewAdapter
-            config.Password = If(Password, String.Empty)
-            config.RemotePort = If(RDPPort > 0, RDPPort.ToString(), String.Empty)
-            config.LicenseKey = If(LicenseKey, String.Empty)
-            config.ExpandDisk = ExpandDisk
-            Return WriteVFD(config, VFDPath, SealedImageTypeId)
+            Return WriteVFD(New GuestConfiguration(IPData, DNSData, NewAdapter) With {
+                .Password = If(Password, String.Empty),
+                .RemotePort = If(RDPPort > 0, RDPPort.ToString(), String.Empty),
+                .LicenseKey = If(LicenseKey, String.Empty),
+                .ExpandDisk = ExpandDisk}, VFDPath, SealedImageTypeId)
         End Function
 
         ''' <summary>
@@ -317,7 +298,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
             Try
                 If String.IsNullOrWhiteSpace(VMFolder) Then Return "False|The virtual machine has no folder on the server."
                 Dim filePath As String = VMFolder.TrimEnd("\"c, "/"c) & "\01-NetworkSettings.yaml"
-                _Agent.PutObject("file", filePath, New JObject(New JProperty("content", GuestConfiguration.ForImage(IPData, DNSData).Netplan())))
+                _Agent.PutObject("file", filePath, New JObject(New JProperty("content", New GuestConfiguration(IPData, DNSData).Netplan())))
                 Return "True|" & filePath
             Catch ex As Exception
                 Return Failed(ex)
@@ -350,13 +331,13 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
                     _Agent.PutObject("file", networkFile, New JObject(New JProperty("content", NetworkConfig)))
                 End If
 
-                Dim config As GuestConfiguration = GuestConfiguration.ForImage(Nothing, Nothing)
-                config.Password = If(Password, String.Empty)
-                config.DefaultUser = If(DefaultUser, String.Empty)
-                config.HostName = If(VMHostName, String.Empty)
-                config.LicenseKey = If(LicenseKey, String.Empty)
-                config.RemotePort = If(RDPPort, String.Empty)
-                config.LogFile = If(LogFilePath, String.Empty)
+                Dim config As New GuestConfiguration(Nothing, Nothing) With {
+                    .Password = If(Password, String.Empty),
+                    .DefaultUser = If(DefaultUser, String.Empty),
+                    .HostName = If(VMHostName, String.Empty),
+                    .LicenseKey = If(LicenseKey, String.Empty),
+                    .RemotePort = If(RDPPort, String.Empty),
+                    .LogFile = If(LogFilePath, String.Empty)}
                 If networkFile.Length > 0 Then config.NetworkFileInGuest = guestFolder & FileName(networkFile)
                 _Agent.PutObject("file", BatchFilePath, New JObject(New JProperty("content", config.Script(SealedImageTypeId))))
 
