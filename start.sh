@@ -10,6 +10,7 @@ HTTP_PORT=${HTTP_PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 SQL_PORT=${SQL_PORT:-14330}
 LICENSE_PORT=${LICENSE_PORT:-14331}
+AGENT_PORT=${AGENT_PORT:-14332}
 
 if [ ! -f "$RUN/site/bin/App_global.asax.dll" ] || [ -n "$(find 001_RendaVik 002_ASP 003_Resources stubs -newer "$RUN/site/bin/App_global.asax.dll" -type f \( -name '*.vb' -o -name '*.cs' -o -name '*.*proj' -o -name '*.as?x' -o -name 'Web.config' -o -name '*.sql' \) -not -path '*/obj/*' -not -path '*/bin/*' | head -1)" ]; then
   dotnet build TalriRel.sln -c Release -nologo -v q
@@ -20,6 +21,7 @@ mkdir -p "$RUN/nginx/logs" "$RUN/nginx/tmp" "$RUN/logs" "$RUN/mail"
 sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" \
        -e "s|http://127.0.0.1:[0-9]*/activate|http://127.0.0.1:$LICENSE_PORT/activate|" \
+       -e "s|\"RemoteAgentURL\" value=\"[^\"]*\"|\"RemoteAgentURL\" value=\"http://127.0.0.1:$AGENT_PORT/\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -33,6 +35,11 @@ echo $! > "$RUN/sqlserver.pid"
 # The licence-activation server's stand-in: it refuses every activation.
 nohup dotnet stubs/LicenseServer/bin/Release/net10.0/LicenseServer.dll "$LICENSE_PORT" > "$RUN/logs/licenseserver.log" 2>&1 &
 echo $! > "$RUN/licenseserver.pid"
+
+# The one stand-in agent for the remote servers the panel commands (Hyper-V, directory, mail...).
+nohup dotnet stubs/RemoteAgent/bin/Release/net10.0/RemoteAgent.dll --port "$AGENT_PORT" --store "$RUN/remoteagent.json" \
+  --files "$RUN/remoteagent-files" > "$RUN/logs/remoteagent.log" 2>&1 &
+echo $! > "$RUN/remoteagent.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &
