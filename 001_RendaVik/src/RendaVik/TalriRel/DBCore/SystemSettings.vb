@@ -18,7 +18,40 @@ Namespace RendaVik.TalriRel.DBCore
         ''' LanguageId, ResellerType and the other company columns. No row when the company does not exist.
         ''' </summary>
         Public Shared Function GetCompany(ByVal CompanyId As Object) As SqlDataReader
-            Return General.ReadRowById(Nothing, "HB_tblCompanies", "CompanyId", CompanyId)
+            Return GetCompany(Nothing, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The company row, read on the caller's command (its connection and transaction) when Cmd
+        ''' is given.
+        ''' </summary>
+        Public Shared Function GetCompany(ByVal Cmd As SqlCommand, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ReadRowById(Cmd, "HB_tblCompanies", "CompanyId", CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The active companies, one row each by id: CompanyID, CompanyName, FirstName and LastName (the
+        ''' company's contact) and ResellerType. Company 1, the provider, is the first row.
+        ''' </summary>
+        Public Shared Function GetOwners() As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT CompanyId AS CompanyID, CompanyName, FirstName, LastName, ResellerType " &
+                "FROM HB_tblCompanies WHERE IsActive = @IsActive ORDER BY CompanyId",
+                General.Param("@IsActive", True))
+        End Function
+
+        ''' <summary>
+        ''' The format the company exports its Excel lists in (HB_tblCompanies.ExportFileAs): an
+        ''' ExportCallsTo value, or 0 to keep each export as its page writes it (also when the company
+        ''' does not exist or the setting is not a number).
+        ''' </summary>
+        Public Shared Function GetCompanyExportFileAs(ByVal CompanyId As Object) As Integer
+            Dim value As String = General.ToText(General.ExecuteScalar(Nothing,
+                "SELECT ExportFileAs FROM HB_tblCompanies WHERE CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))).Trim()
+            Dim format As Integer
+            If Integer.TryParse(value, format) Then Return format
+            Return 0
         End Function
 
         ''' <summary>
@@ -96,6 +129,39 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' Whether a prorated first invoice of the company also bills the next full cycle
+        ''' (HB_tblCompanySettings.AddNextCycleInProratedBill); False when the company has no settings.
+        ''' </summary>
+        Public Shared Function GetAddNextCycleInProratedBillSetting(ByVal CompanyId As Object) As Boolean
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT AddNextCycleInProratedBill FROM HB_tblCompanySettings WHERE CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            Return value IsNot Nothing AndAlso CBool(value)
+        End Function
+
+        ''' <summary>
+        ''' Whether the access template that applies to an account allows a permission, named as the
+        ''' AccessTemplates property (e.g. "ClientCanBuyServicesinCCC"). IdKind "0": Id is a customer
+        ''' (its template, see AccessTemplates); "1": Id is a reseller company (the template of its
+        ''' client account with its parent company). An unknown permission name throws.
+        ''' </summary>
+        Public Shared Function GetAccessTemplatePermission(ByVal Id As Object, ByVal IdKind As String, ByVal PermissionName As String) As Boolean
+            Dim templates As AccessTemplates
+            If General.ToText(IdKind).Trim() = "1" Then
+                templates = New AccessTemplates(Id, GetResellerClientId(Id), True, 0)
+            Else
+                Dim companyId As Object = General.ExecuteScalar(Nothing,
+                    "SELECT CompanyId FROM HB_tblCustomers WHERE CustomerId = @CustomerId",
+                    General.Param("@CustomerId", General.ToInt(Id)))
+                If companyId Is Nothing Then
+                    Throw New DataException("No record found: customer " & General.ToText(Id) & ".")
+                End If
+                templates = New AccessTemplates(companyId, Id, False, 0)
+            End If
+            Return templates.IsAllowed(PermissionName)
+        End Function
+
+        ''' <summary>
         ''' The labels of the reseller sign-up page for a language (SubscriptionResellerLabel,
         ''' CommissionResellerLabel). The table is empty when the language has none.
         ''' </summary>
@@ -139,6 +205,18 @@ Namespace RendaVik.TalriRel.DBCore
         ''' </summary>
         Public Shared Function IsEmployeeRoleSuperAdmin(ByVal EmployeeId As Object) As Boolean
             Return RoleFlag(EmployeeId, "IsSuperAdmin")
+        End Function
+
+        ''' <summary>
+        ''' True when the employee works for a sub-reseller: a reseller company whose parent is itself
+        ''' a reseller (not the provider, company 1).
+        ''' </summary>
+        Public Shared Function IsSubResellerEmployee(ByVal EmployeeId As Object) As Boolean
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT c.ParentCompanyId FROM HB_tblEmployees e INNER JOIN HB_tblCompanies c ON c.CompanyId = e.CompanyId " &
+                "WHERE e.EmployeeId = @EmployeeId",
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+            Return General.ToInt(value) > 1
         End Function
 
         Private Shared Function RoleFlag(ByVal EmployeeId As Object, ByVal Column As String) As Boolean
@@ -188,6 +266,22 @@ Namespace RendaVik.TalriRel.DBCore
             Return General.ExecuteReader(Nothing,
                 "SELECT TOP 1 * FROM HB_tblLocales WHERE Culture = @Culture ORDER BY LocaleId",
                 General.Param("@Culture", If(Culture, String.Empty).Trim()))
+        End Function
+
+#End Region
+
+#Region "Time zones"
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the time zones for a picker, by UTC offset: Text
+        ''' (the display name, e.g. "(UTC+01:00) Amsterdam, Berlin…"), Value (the Windows time-zone id
+        ''' a company's TimeZone holds) and UTCOffsetMinutes. Returns the DataSet.
+        ''' </summary>
+        Public Shared Function GetTimeZoneUTC(ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT DisplayName AS [Text], TimeZone AS [Value], UTCOffsetMinutes FROM HB_tblTimeZones ORDER BY UTCOffsetMinutes, DisplayName")
+            Return Ds
         End Function
 
 #End Region
