@@ -18,7 +18,15 @@ Namespace RendaVik.TalriRel.DBCore
         ''' ComissioninPercentage on it (0 when the company has none).
         ''' </summary>
         Public Shared Function GetAddonType(ByVal AddOnTypeId As Object, ByVal CompanyId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
+            Return GetAddonType(Nothing, AddOnTypeId, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The add-on type with the company's markup and commission, read on the caller's command (its
+        ''' connection and transaction) when Cmd is given.
+        ''' </summary>
+        Public Shared Function GetAddonType(ByVal Cmd As SqlCommand, ByVal AddOnTypeId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Cmd,
                 "SELECT a.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
                 "FROM HB_tblAddOnTypes a " &
                 "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = a.AddOnTypeId AND m.CompanyId = @CompanyId " &

@@ -30,6 +30,27 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Package prices"
+
+        ''' <summary>
+        ''' One price of a package (HB_tblPackagePrices), by its id (the value of the package's cycle
+        ''' pickers, which callers hold as "CycleId"): PackagePriceId, PackageId, PGID, CycleId (the
+        ''' billing cycle it is charged per: 4 monthly, 8 yearly, 18 one-time…), SetupPrice, Price and
+        ''' PercentageDiscount. Only prices of packages the company sells are found: its own packages
+        ''' and its parent company's. No row otherwise.
+        ''' </summary>
+        Public Shared Function GetPackagePrice(ByVal PackagePriceId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT pp.PackagePriceId, pp.PackageId, pp.PGID, pp.CycleId, pp.SetupPrice, pp.Price, pp.PercentageDiscount " &
+                "FROM HB_tblPackagePrices pp INNER JOIN HB_tblPackages p ON p.PackageId = pp.PackageId " &
+                "WHERE pp.PackagePriceId = @PackagePriceId AND (p.CompanyId = @CompanyId OR " &
+                "p.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))",
+                General.Param("@PackagePriceId", General.ToInt(PackagePriceId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+#End Region
+
 #Region "Invoices"
 
         ''' <summary>

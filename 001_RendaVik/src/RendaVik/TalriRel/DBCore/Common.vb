@@ -3,8 +3,8 @@ Imports System.IO
 Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
-    ''' Company-wide helpers of the data layer: the panel's base address and the custom theme style
-    ''' sheet.
+    ''' Company-wide helpers of the data layer: the panel's base address, copies of exported
+    ''' workbooks and the custom theme style sheet.
     ''' </summary>
     Public Class Common
 
@@ -43,6 +43,33 @@ Namespace RendaVik.TalriRel.DBCore
             End Try
             Dim appPath As String = If(request.ApplicationPath, "/")
             Return request.Url.GetLeftPart(UriPartial.Authority) & appPath.TrimEnd("/"c) & "/"
+        End Function
+
+#End Region
+
+#Region "Exports"
+
+        ''' <summary>
+        ''' Saves a copy of an exported Excel workbook in the application's Cache/Temp folder under a
+        ''' name of its own (BaseName, then the time of the copy, then the workbook's extension), so a
+        ''' later export of the same list does not replace the file being downloaded. Returns the new
+        ''' file's name. Throws when the workbook does not exist.
+        ''' </summary>
+        Public Shared Function SaveExcelFile(ByVal FilePath As String, ByVal BaseName As String) As String
+            If String.IsNullOrWhiteSpace(FilePath) OrElse Not File.Exists(FilePath) Then
+                Throw New FileNotFoundException("The exported workbook does not exist.", FilePath)
+            End If
+            Dim safeName As New Text.StringBuilder()
+            For Each c As Char In If(BaseName, String.Empty).Trim()
+                If Char.IsLetterOrDigit(c) OrElse c = "-"c OrElse c = "_"c Then safeName.Append(c)
+            Next
+            If safeName.Length = 0 Then safeName.Append("Export")
+            Dim folder As String = Path.Combine(Utility.Utility.GetBaseFolderPath(), "Cache", "Temp")
+            Directory.CreateDirectory(folder)
+            Dim fileName As String = safeName.ToString() & "_" & Date.Now.ToString("yyyyMMddHHmmssfff", Globalization.CultureInfo.InvariantCulture) &
+                Path.GetExtension(FilePath).ToLowerInvariant()
+            File.Copy(FilePath, Path.Combine(folder, fileName), True)
+            Return fileName
         End Function
 
 #End Region

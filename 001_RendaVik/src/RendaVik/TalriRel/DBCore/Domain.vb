@@ -19,7 +19,23 @@ Namespace RendaVik.TalriRel.DBCore
         ''' it (0 when the company has none).
         ''' </summary>
         Public Shared Function GetAllFromHB_tblDomainTLDsAgainst_TLDID(ByVal TLDID As Object, ByVal CompanyId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
+            Return GetTLDByTLDId(Nothing, TLDID, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The TLD row with the company's Markup and ComissioninPercentage on it (0 when the company
+        ''' has none), as GetAllFromHB_tblDomainTLDsAgainst_TLDID reads it.
+        ''' </summary>
+        Public Shared Function GetTLDByTLDId(ByVal TLDID As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return GetTLDByTLDId(Nothing, TLDID, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The TLD row with the company's markup and commission, read on the caller's command (its
+        ''' connection and transaction) when Cmd is given.
+        ''' </summary>
+        Public Shared Function GetTLDByTLDId(ByVal Cmd As SqlCommand, ByVal TLDID As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Cmd,
                 "SELECT t.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
                 "FROM HB_tblDomainTLDs t " &
                 "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = t.TLDID AND m.CompanyId = @CompanyId " &

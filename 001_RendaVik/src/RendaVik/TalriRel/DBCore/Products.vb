@@ -19,7 +19,15 @@ Namespace RendaVik.TalriRel.DBCore
         ''' has none).
         ''' </summary>
         Public Shared Function GetProduct(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
+            Return GetProduct(Nothing, PackageId, CompanyId)
+        End Function
+
+        ''' <summary>
+        ''' The package with the company's markup and commission, read on the caller's command (its
+        ''' connection and transaction) when Cmd is given.
+        ''' </summary>
+        Public Shared Function GetProduct(ByVal Cmd As SqlCommand, ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Cmd,
                 "SELECT p.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
                 "FROM HB_tblPackages p " &
                 "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = p.PackageId AND m.CompanyId = @CompanyId " &
@@ -27,6 +35,15 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@ItemType", MarkupItemPackage),
                 General.Param("@CompanyId", General.ToInt(CompanyId)),
                 General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
+        ''' <summary>
+        ''' The package types (HB_tblPackageTypes), by id: PackageTypeId (Utility.Constants.PackageTypes),
+        ''' PackageTypeName, Trans_Id (the resource key of the type's display name) and IsActive.
+        ''' </summary>
+        Public Shared Function GetPackageTypesDT() As DataTable
+            Return General.FillTable(Nothing, "PackageTypes",
+                "SELECT PackageTypeId, PackageTypeName, Trans_Id, IsActive FROM HB_tblPackageTypes ORDER BY PackageTypeId")
         End Function
 
         ''' <summary>
