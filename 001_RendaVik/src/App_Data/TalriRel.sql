@@ -14,10 +14,15 @@
 -- A company: the provider (1) and every reseller. ParentCompanyId is the company that sells to it (0 for
 -- the provider). ResellerType 1 = product-based reseller (modules follow its subscriptions), 0 = settings-based.
 -- CPURL is the company's control-panel address (matched against the request host, "//host/").
+-- CompanyName, FirstName and LastName: the company's legal name and its contact (the owner lists show them).
+-- ExportFileAs: DBCore.ExportCallsTo (1 Excel 2003, 2 Excel 2007), 0 exports as each page writes them.
 CREATE TABLE HB_tblCompanies (
     CompanyId INT IDENTITY(1,1) PRIMARY KEY,
     ParentCompanyId INT NOT NULL DEFAULT 0,
     CName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CompanyName NVARCHAR(200) NOT NULL DEFAULT N'',
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
     CPURL NVARCHAR(400) NOT NULL DEFAULT N'',
     WhiteLabelURL NVARCHAR(400) NOT NULL DEFAULT N'',
     IsActive BIT NOT NULL DEFAULT 1,
@@ -54,7 +59,9 @@ CREATE TABLE HB_tblCompanies (
 GO
 
 -- One settings row per company: the feature switches and the password policy
--- ("enabled|uppercase|numeric|special|minimum length").
+-- ("enabled|uppercase|numeric|special|minimum length"). The hosted-service switches count only where the
+-- installation's module (HB_tblModules) is on too (DBCore.ModuleInfo). AddNextCycleInProratedBill: a prorated
+-- first invoice also bills the next full cycle.
 CREATE TABLE HB_tblCompanySettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     BillingOn BIT NOT NULL DEFAULT 1,
@@ -77,6 +84,9 @@ CREATE TABLE HB_tblCompanySettings (
     MimeCastEnabled BIT NOT NULL DEFAULT 0,
     SectigoModule BIT NOT NULL DEFAULT 0,
     CaldavikCustomPagesEnabled BIT NOT NULL DEFAULT 0,
+    SalesEnabled BIT NOT NULL DEFAULT 0,
+    SDNEnabled BIT NOT NULL DEFAULT 0,
+    AddNextCycleInProratedBill BIT NOT NULL DEFAULT 0,
     ExchangeEnabled BIT NOT NULL DEFAULT 1,
     WirelessEnabled BIT NOT NULL DEFAULT 1,
     SharepointEnabled BIT NOT NULL DEFAULT 1,
@@ -304,7 +314,8 @@ GO
 
 -- A customer of a company. OwnerId <> 0: the customer stands for company OwnerId (a reseller's account with
 -- its parent company, or the provider's own account). The Client... columns are the customer's own
--- white-label branding. PassportLogin and PassportPassword are stored encrypted.
+-- white-label branding. PassportLogin and PassportPassword are stored encrypted. AccessTemplateId: the customer's
+-- access template (0: the company's default template, or none).
 CREATE TABLE HB_tblCustomers (
     CustomerId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -327,6 +338,7 @@ CREATE TABLE HB_tblCustomers (
     IsTaxExempt BIT NOT NULL DEFAULT 0,
     LinkedADUserId INT NOT NULL DEFAULT 0,
     ThemeId INT NOT NULL DEFAULT 0,
+    AccessTemplateId INT NOT NULL DEFAULT 0,
     ClientWhiteLabelURL NVARCHAR(400) NOT NULL DEFAULT N'',
     ClientCPLogo NVARCHAR(400) NOT NULL DEFAULT N'',
     CLoginLogo NVARCHAR(400) NOT NULL DEFAULT N'',
@@ -350,9 +362,38 @@ CREATE TABLE HB_tblCustomerContacts (
 )
 GO
 
+-- An access template: a company's named set of allowed permissions for the customer accounts it is given to
+-- (DBCore.AccessTemplates; the permission ids are listed there). IsDefault marks the template of customers that
+-- have none of their own. A customer with no template and no company default may do everything.
+CREATE TABLE HB_tblAccessTemplates (
+    AccessTemplateId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    TemplateName NVARCHAR(200) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- One row per permission an access template allows.
+CREATE TABLE HB_tblAccessTemplatePermissions (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    AccessTemplateId INT NOT NULL,
+    PermissionId INT NOT NULL
+)
+GO
+
 -- ============================================================================================
 -- Catalogue and subscriptions
 -- ============================================================================================
+
+-- The package types (Utility.Constants.PackageTypes). Trans_Id is the resource key of the type's display name.
+CREATE TABLE HB_tblPackageTypes (
+    PackageTypeId INT NOT NULL PRIMARY KEY,
+    PackageTypeName NVARCHAR(100) NOT NULL DEFAULT N'',
+    Trans_Id NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
 
 -- Packages (plans). PackageTypeId holds Utility.Constants.PackageTypes.
 CREATE TABLE HB_tblPackages (
@@ -364,6 +405,20 @@ CREATE TABLE HB_tblPackages (
     IsResellerPackage BIT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The prices of a package, one per payment group and billing cycle. CycleId is the billing cycle (4 monthly,
+-- 8 yearly, 18 one-time… see Utility.ProratedBill); the cycle pickers hold PackagePriceId.
+CREATE TABLE HB_tblPackagePrices (
+    PackagePriceId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    PGID INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL,
+    SetupPrice FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    PercentageDiscount FLOAT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
 )
 GO
 
@@ -696,6 +751,45 @@ CREATE TABLE HB_tblAvalaraTransactions (
 GO
 
 -- ============================================================================================
+-- Hosted Exchange and virtual servers (as the panel records them)
+-- ============================================================================================
+
+-- The groups of Exchange servers new Exchange organisations are placed on. ProviderId: the kind of Exchange
+-- deployment the group runs.
+CREATE TABLE HB_tblExchangeServerGroups (
+    ServerGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ProviderId INT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The network adapters of a VPS's virtual machine (VPSId: the subscription). NICId is the adapter's name;
+-- DNSAddresses and IPAddresses are comma-separated lists; NICType is the adapter kind flag the VPS pages pass;
+-- BandwidthTierId 0 means no bandwidth limit; PortId is the host's id of the adapter and VMBackupId the id it was
+-- created with.
+CREATE TABLE HB_tblVPSAccountsNICSettings (
+    NICSettingId INT IDENTITY(1,1) PRIMARY KEY,
+    VPSId INT NOT NULL,
+    NICId NVARCHAR(100) NOT NULL DEFAULT N'',
+    VLanId NVARCHAR(10) NOT NULL DEFAULT N'',
+    SwitchName NVARCHAR(200) NOT NULL DEFAULT N'',
+    NICType BIT NOT NULL DEFAULT 0,
+    DNSAddresses NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IPAddresses NVARCHAR(1000) NOT NULL DEFAULT N'',
+    SubnetMask NVARCHAR(50) NOT NULL DEFAULT N'',
+    Gateway NVARCHAR(50) NOT NULL DEFAULT N'',
+    MACAddress NVARCHAR(50) NOT NULL DEFAULT N'',
+    BandwidthTierId INT NOT NULL DEFAULT 0,
+    PortId NVARCHAR(400) NOT NULL DEFAULT N'',
+    VMBackupId NVARCHAR(64) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
 -- Hosted Active Directory (as the panel records it)
 -- ============================================================================================
 
@@ -864,6 +958,24 @@ INSERT INTO HB_tblThemes (ThemeId, ThemeName, CssClass, IsDefaultTheme, Status) 
 SET IDENTITY_INSERT HB_tblThemes OFF
 GO
 
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (1, N'Web Hosting', N'strSharedHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (2, N'Miscellaneous Products', N'strMiscProductTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (3, N'Active Directory', N'strADHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (5, N'Dedicated Servers', N'strDedicatedServersTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (8, N'SSL Certificates', N'strSSLCertificatesTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (10, N'Domain Names', N'strDomainRegistrationTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (14, N'Dynamics CRM', N'strDynamicCRMHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (16, N'Hosted Exchange', N'strExchangeHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (17, N'SharePoint', N'strSharePointdHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (18, N'Skype for Business', N'strsfbLyncHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (19, N'Virtual Servers', N'strVPSHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (20, N'Hosted Voice', N'strHostedVoice', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (21, N'Microsoft 365', N'strO365HostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (22, N'Remote Desktop Services', N'strRDSHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (23, N'Work Folders', N'strWFHostingTitle', 1)
+INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (24, N'SIP Hosting', N'strSIPHostingTitle', 1)
+GO
+
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (2, N'Privileged user', 14, 1)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (3, N'Service account', 26, 1)
@@ -874,11 +986,11 @@ GO
 
 -- Company 1: the provider.
 SET IDENTITY_INSERT HB_tblCompanies ON
-INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, CPURL, WhiteLabelURL, IsActive, ResellerType, TimeZone, LocaleId, LanguageId,
+INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, CompanyName, FirstName, LastName, CPURL, WhiteLabelURL, IsActive, ResellerType, TimeZone, LocaleId, LanguageId,
     CPLogo, ShowLogoOnHeader, CLoginLogo, CPBGImage, CPFaviconImage, CPBName, CWURL, CopyRightText, Show4thLevelLoginLink,
     SendAppCrashEmailTo, PurchaseResourcesExternalLink, SendEmailOptionChecked, ExportFileAs, ShowCustomerNumber, PermenantDeleteCustomer,
     CustomerNumberTitle, CCCPortalTitle, PortalTitle, SupportEmail, CountryId, CreatedDate)
-VALUES (1, 0, N'RendaVik, Inc.', N'', N'', 1, 0, N'Pacific Standard Time', 1, 1,
+VALUES (1, 0, N'RendaVik, Inc.', N'RendaVik, Inc.', N'Panel', N'Administrator', N'', N'', 1, 0, N'Pacific Standard Time', 1, 1,
     N'/App_Themes/Default/Images/icons/logo.png', 0, N'/App_Themes/Default/Images/icons/logo.png', N'', N'/images/Icons/favicon.ico', N'TalriRel', N'http://www.rendavik.example', N'&copy;&nbsp;RendaVik, Inc.', 0,
     N'', N'', 0, N'0', 0, 0,
     N'Customer Number', N'', N'', N'', 1, GETDATE())
