@@ -11,7 +11,7 @@ Imports RendaVik.TalriRel.BusinessObjects
 ''' Base page for the panel's pages. Sort state, page index and total count live in ViewState. The
 ''' page size is read and written through Helper.
 ''' </summary>
-Public Class CustomPage
+Public Class CommonPage
     Inherits System.Web.UI.Page
 
     ''' <summary>

@@ -1,8 +1,9 @@
 ''' <summary>
-''' View state access for code outside the page (the audit-log control handler keeps the values
-''' of a page's controls in its view state).
+''' The base page the panel's pages and helpers name: CommonPage, with view state open to code
+''' outside the page (the audit-log control handler keeps the values of a page's controls in it).
 ''' </summary>
-Partial Public Class CustomPage
+Public Class CustomPage
+    Inherits CommonPage
 
     ''' <summary>
     ''' The value kept in the page's view state under the key, or Nothing.

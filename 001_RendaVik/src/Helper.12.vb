@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.RemoteServer.VPS.HyperV
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Constants
 Imports System.Web.UI.WebControls
-Imports RendaVik.TalriRel.BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects, RendaVik.TalriRel.DBCore.Constants
 
 ''' <summary>
 ''' This class has to be refactored in a way so that

@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic
 Imports System.Web
 Imports System.Web.Mail
 Imports System.Web.Security
