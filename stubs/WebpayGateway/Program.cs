@@ -5,7 +5,8 @@
 // It listens on 127.0.0.1 only, speaks TLS with a server certificate it makes at start (signed by a
 // CA it also makes at start) and requires a client certificate (any). On each connection it reads
 // transaction bundles (one NAME=VALUE line per field, the value percent-encoded, closed by a line
-// END) and answers each with a bundle, following the client's protocol:
+// END; read and written with the client library's own TransactionBundle) and answers each with a
+// bundle, following the client's protocol:
 //   - a request with a TRANSACTIONTYPE other than STATUS starts a transaction: the answer is a
 //     fresh TXNREFERENCE;
 //   - the completion (the client sends that answer back: a known TXNREFERENCE, no TRANSACTIONTYPE)
@@ -22,7 +23,6 @@
 
 using System;
 using System.Collections.Concurrent;
-using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.Security;
@@ -32,6 +32,7 @@ using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using System.Threading;
 using System.Threading.Tasks;
+using webpay.client;
 
 static class WebpayGateway
 {
@@ -90,20 +91,17 @@ static class WebpayGateway
                 bool keepAlive = false;
                 while (true)
                 {
-                    Bundle request = Bundle.Read(ssl);
-                    if (request == null)
-                    {
-                        return;
-                    }
-                    Bundle reply = Answer(request);
+                    // Ends with an IOException when the client closes the connection.
+                    TransactionBundle request = TransactionBundle.getTransactionBundle(ssl);
+                    TransactionBundle reply = Answer(request);
                     // Once a request on this connection asked for KEEPALIVE, the connection stays
                     // open (the completion that follows carries only the answer's fields).
-                    keepAlive |= "TRUE".Equals(request.Get("KEEPALIVE"), StringComparison.OrdinalIgnoreCase);
+                    keepAlive |= "TRUE".Equals(request.getValue("KEEPALIVE"), StringComparison.OrdinalIgnoreCase);
                     if (keepAlive)
                     {
-                        reply.Set("SERVERKEEPALIVE", "TRUE");
+                        reply.setValue("SERVERKEEPALIVE", "TRUE");
                     }
-                    byte[] data = Encoding.UTF8.GetBytes(reply.ToWire());
+                    byte[] data = Encoding.UTF8.GetBytes(reply.toEndString());
                     ssl.Write(data, 0, data.Length);
                     ssl.Flush();
                     if (!keepAlive)
@@ -112,24 +110,28 @@ static class WebpayGateway
                     }
                 }
             }
-            catch (Exception e) when (e is IOException || e is System.Security.Authentication.AuthenticationException || e is ObjectDisposedException)
+            catch (System.Security.Authentication.AuthenticationException e)
             {
-                Console.WriteLine("Connection ended: " + e.Message);
+                Console.WriteLine("Refused a connection: " + e.Message);
+            }
+            catch (Exception e) when (e is IOException || e is ObjectDisposedException)
+            {
+                // The connection is closed or broken; nothing more comes on it.
             }
         }
     }
 
-    private static Bundle Answer(Bundle request)
+    private static TransactionBundle Answer(TransactionBundle request)
     {
-        string type = request.Get("TRANSACTIONTYPE");
-        string reference = request.Get("TXNREFERENCE");
+        string type = request.getValue("TRANSACTIONTYPE");
+        string reference = request.getValue("TXNREFERENCE");
         Transaction transaction;
 
         // A request (a new transaction or STATUS) names the client; the completion is the client's
         // copy of the answer to its request, so it carries only what that answer held.
-        if (type != null && string.IsNullOrEmpty(request.Get("CLIENTID")))
+        if (type != null && string.IsNullOrEmpty(request.getValue("CLIENTID")))
         {
-            return Bundle.WithError("CLIENTID is missing");
+            return Error("CLIENTID is missing");
         }
 
         if (type != null && !type.Equals("STATUS", StringComparison.OrdinalIgnoreCase))
@@ -137,15 +139,15 @@ static class WebpayGateway
             transaction = new Transaction(Interlocked.Increment(ref lastReference).ToString(), type, request);
             Transactions[transaction.Reference] = transaction;
             Console.WriteLine(transaction.Reference + " " + type + " started");
-            Bundle started = new Bundle();
-            started.Set("TXNREFERENCE", transaction.Reference);
+            TransactionBundle started = new TransactionBundle();
+            started.setValue("TXNREFERENCE", transaction.Reference);
             return started;
         }
 
         // The completion (no TRANSACTIONTYPE) and a STATUS request name a transaction by reference.
         if (string.IsNullOrEmpty(reference) || !Transactions.TryGetValue(reference, out transaction))
         {
-            return Bundle.WithError(type == null && string.IsNullOrEmpty(reference)
+            return Error(type == null && string.IsNullOrEmpty(reference)
                 ? "TRANSACTIONTYPE is missing"
                 : "Unknown transaction reference " + reference);
         }
@@ -154,6 +156,13 @@ static class WebpayGateway
             Console.WriteLine(transaction.Reference + " " + transaction.Type + " declined");
         }
         return transaction.Result();
+    }
+
+    private static TransactionBundle Error(string text)
+    {
+        TransactionBundle error = new TransactionBundle();
+        error.setValue("ERROR", text);
+        return error;
     }
 
     /// <summary>
@@ -202,7 +211,7 @@ static class WebpayGateway
         private readonly object gate = new object();
         private bool declined;
 
-        public Transaction(string reference, string type, Bundle request)
+        public Transaction(string reference, string type, TransactionBundle request)
         {
             this.Reference = reference;
             this.Type = type;
@@ -214,7 +223,7 @@ static class WebpayGateway
         public string Type { get; }
 
         /// <summary>The fields the client sent when it started the transaction.</summary>
-        public Bundle Request { get; }
+        public TransactionBundle Request { get; }
 
         /// <summary>Declines the transaction; false when it was already declined.</summary>
         public bool Decline()
@@ -230,100 +239,14 @@ static class WebpayGateway
             }
         }
 
-        public Bundle Result()
+        public TransactionBundle Result()
         {
-            Bundle result = new Bundle();
-            result.Set("TXNREFERENCE", this.Reference);
-            result.Set("RESULT", "1");
-            result.Set("RESPONSECODE", "05");
-            result.Set("RESPONSETEXT", "DECLINED");
+            TransactionBundle result = new TransactionBundle();
+            result.setValue("TXNREFERENCE", this.Reference);
+            result.setValue("RESULT", "1");
+            result.setValue("RESPONSECODE", "05");
+            result.setValue("RESPONSETEXT", "DECLINED");
             return result;
-        }
-    }
-
-    /// <summary>
-    /// The named fields of one request or reply. On the wire: NAME=VALUE lines, the value
-    /// percent-encoded, closed by a line END.
-    /// </summary>
-    private sealed class Bundle
-    {
-        private readonly List<string> names = new List<string>();
-        private readonly Dictionary<string, string> values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-
-        public static Bundle WithError(string text)
-        {
-            Bundle bundle = new Bundle();
-            bundle.Set("ERROR", text);
-            return bundle;
-        }
-
-        public string Get(string name)
-        {
-            string value;
-            return this.values.TryGetValue(name, out value) ? value : null;
-        }
-
-        public void Set(string name, string value)
-        {
-            if (!this.values.ContainsKey(name))
-            {
-                this.names.Add(name);
-            }
-            this.values[name] = value;
-        }
-
-        public string ToWire()
-        {
-            StringBuilder sb = new StringBuilder();
-            foreach (string name in this.names)
-            {
-                sb.Append(name).Append('=').Append(Uri.EscapeDataString(this.values[name])).Append('\n');
-            }
-            return sb.Append("END\n").ToString();
-        }
-
-        /// <summary>Reads one bundle; null when the connection closes before it starts.</summary>
-        public static Bundle Read(Stream stream)
-        {
-            Bundle bundle = new Bundle();
-            bool any = false;
-            while (true)
-            {
-                string line = ReadLine(stream);
-                if (line == null)
-                {
-                    if (!any)
-                    {
-                        return null;
-                    }
-                    throw new IOException("The connection closed inside a bundle");
-                }
-                any = true;
-                if (line == "END")
-                {
-                    return bundle;
-                }
-                int equals = line.IndexOf('=');
-                if (equals > 0)
-                {
-                    bundle.Set(line.Substring(0, equals), Uri.UnescapeDataString(line.Substring(equals + 1)));
-                }
-            }
-        }
-
-        private static string ReadLine(Stream stream)
-        {
-            MemoryStream line = new MemoryStream();
-            int b;
-            while ((b = stream.ReadByte()) != -1)
-            {
-                if (b == '\n')
-                {
-                    return Encoding.UTF8.GetString(line.ToArray()).TrimEnd('\r');
-                }
-                line.WriteByte((byte)b);
-            }
-            return line.Length == 0 ? null : Encoding.UTF8.GetString(line.ToArray());
         }
     }
 }
