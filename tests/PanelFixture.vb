@@ -1,0 +1,29 @@
+Imports System.Configuration
+Imports System.Reflection
+
+''' <summary>
+''' The SQL Server stand-in with a fresh database made from the panel's shipped schema and seed, and the
+''' panel's "TalriRel" connection string pointed at it.
+''' </summary>
+Public Class PanelFixture
+    Inherits SqlServerFixture
+
+    Public Sub New()
+        MyBase.New(RepoPath("001_RendaVik/src/App_Data/TalriRel.sql"))
+        Dim settings As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("TalriRel")
+        Dim readOnlyField As FieldInfo = GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance)
+        readOnlyField.SetValue(settings, False)
+        settings.ConnectionString = ConnectionString
+    End Sub
+
+    ''' <summary>Runs a statement against the panel's database.</summary>
+    Public Sub Execute(sql As String, ParamArray values As Object())
+        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            connection.Open()
+            command.ExecuteNonQuery()
+        End Using
+    End Sub
+End Class
