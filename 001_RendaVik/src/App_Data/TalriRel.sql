@@ -61,7 +61,11 @@ GO
 -- One settings row per company: the feature switches and the password policy
 -- ("enabled|uppercase|numeric|special|minimum length"). The hosted-service switches count only where the
 -- installation's module (HB_tblModules) is on too (DBCore.ModuleInfo). AddNextCycleInProratedBill: a prorated
--- first invoice also bills the next full cycle.
+-- first invoice also bills the next full cycle. RowsPerPage: the rows a grid page shows until the user picks a size.
+-- KC...: the KeyCloak (OpenID Connect) sign-in of the panel: KCIssuer (the realm's address), KCCId (client id) and
+-- KCCS (client secret) are stored encrypted (Utility.Encrypt); KCAR, KCSOK: the sign-in's switches (KCSOK: signing
+-- out of the panel also signs out of KeyCloak); SkipKeyCloakIPAddresses: client addresses that sign in without
+-- KeyCloak; KCAuthUsingCPAccount: KeyCloak accounts are matched to panel accounts.
 CREATE TABLE HB_tblCompanySettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     BillingOn BIT NOT NULL DEFAULT 1,
@@ -101,7 +105,15 @@ CREATE TABLE HB_tblCompanySettings (
     DefaultMailboxTemplateID INT NOT NULL DEFAULT 0,
     CommissionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Commission Reseller',
     SubscriptionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Subscription Reseller',
-    PasswordPolicy NVARCHAR(100) NOT NULL DEFAULT N''
+    PasswordPolicy NVARCHAR(100) NOT NULL DEFAULT N'',
+    RowsPerPage INT NOT NULL DEFAULT 10,
+    KCIssuer NVARCHAR(1000) NOT NULL DEFAULT N'',
+    KCCId NVARCHAR(1000) NOT NULL DEFAULT N'',
+    KCCS NVARCHAR(1000) NOT NULL DEFAULT N'',
+    KCAR BIT NOT NULL DEFAULT 1,
+    KCSOK BIT NOT NULL DEFAULT 1,
+    SkipKeyCloakIPAddresses NVARCHAR(1000) NOT NULL DEFAULT N'',
+    KCAuthUsingCPAccount BIT NOT NULL DEFAULT 0
 )
 GO
 
@@ -142,6 +154,53 @@ CREATE TABLE HB_tblEmployees (
     IsAPIUser BIT NOT NULL DEFAULT 0,
     APIAllowedIPs NVARCHAR(1000) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The permissions (powers) a staff role grants, one row each (DBCore.SystemSettings.AccessAllowedList). The ids are
+-- the access-template permission ids (DBCore.AccessTemplates). A super-admin role grants every permission and
+-- needs no rows.
+CREATE TABLE HB_tblRolePermissions (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    RoleId INT NOT NULL,
+    PermissionId INT NOT NULL
+)
+GO
+
+-- The sort a user last chose for a grid of a page (DBCore.SystemSettings.GetSortPreferences). Account is the
+-- user's "LoginType|Email|CustomerId" (the first three fields of the session's audit account); SortDirection
+-- is "asc" or "desc".
+CREATE TABLE HB_tblSortPreferences (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PageUrl NVARCHAR(400) NOT NULL,
+    GridName NVARCHAR(200) NOT NULL,
+    Account NVARCHAR(600) NOT NULL,
+    SortExpression NVARCHAR(200) NOT NULL DEFAULT N'',
+    SortDirection NVARCHAR(10) NOT NULL DEFAULT N'asc',
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The two-factor sign-in settings of a company (DBCore.MFA). SMSEnabled: codes may be sent by text message.
+CREATE TABLE HB_tbl2FASettings (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    SMSEnabled BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- The tokens of an account signed in through KeyCloak (DBCore.KeyCloak), one row per account. UserName is the
+-- session's audit account; KCT (access token), KCRT (refresh token) and IDT (id token) are stored encrypted.
+-- AuthLevel is the sign-in's level; LogInDate when the account signed in; UpdatedDate when the tokens were
+-- last saved.
+CREATE TABLE HB_tblKeyCloakAuthUsers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    UserName NVARCHAR(600) NOT NULL,
+    AuthLevel INT NOT NULL DEFAULT 0,
+    KCT NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    KCRT NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    IDT NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    LogInDate DATETIME NOT NULL,
+    UpdatedDate DATETIME NOT NULL
 )
 GO
 
@@ -432,6 +491,46 @@ CREATE TABLE HB_tblAddOnTypes (
 )
 GO
 
+-- The prices of an add-on type, one per payment group and billing cycle (as HB_tblPackagePrices for packages).
+CREATE TABLE HB_tblAddOnPrices (
+    AddOnPriceId INT IDENTITY(1,1) PRIMARY KEY,
+    AddOnTypeId INT NOT NULL,
+    PGID INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL,
+    SetupPrice FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The components of a Remote Desktop Services package (applications, desktops, user licences), each priced per
+-- payment group and billing cycle.
+CREATE TABLE HB_tblRDSPackagePrices (
+    RDSPackagePriceId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ComponentName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PGId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    SetupPrice FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+-- The Microsoft 365 (CSP) offers of a Microsoft 365 package, each priced per payment group and billing cycle.
+-- OfferId is Microsoft's offer id.
+CREATE TABLE HB_tblO365PackageOffers (
+    PackageOfferId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    OfferId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    PGId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    SetupPrice FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
 CREATE TABLE HB_tblDomainTLDs (
     TLDID INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL DEFAULT 1,
@@ -475,12 +574,13 @@ CREATE TABLE HB_tblOrderForms (
 )
 GO
 
--- A package sold to a customer: what is billed (quantity, cycle, price).
+-- A package sold to a customer: what is billed (quantity, cycle, price) and in which payment group (PGID).
 CREATE TABLE HB_tblSoldPackages (
     SoldPackageId INT IDENTITY(1,1) PRIMARY KEY,
     PackageId INT NOT NULL,
     CustomerId INT NOT NULL,
     CompanyId INT NOT NULL,
+    PGID INT NOT NULL DEFAULT 0,
     CycleId INT NOT NULL DEFAULT 0,
     Quantity INT NOT NULL DEFAULT 1,
     Price FLOAT NOT NULL DEFAULT 0,
@@ -519,6 +619,71 @@ CREATE TABLE HB_tblResellerHostingComments (
 )
 GO
 
+-- An add-on sold on a subscription (AccountId): what is billed (quantity, cycle, price) and in which payment
+-- group. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+CREATE TABLE HB_tblSoldAddOns (
+    SoldAddOnId INT IDENTITY(1,1) PRIMARY KEY,
+    AddOnTypeId INT NOT NULL,
+    AccountId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    PGID INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    Quantity INT NOT NULL DEFAULT 1,
+    Price FLOAT NOT NULL DEFAULT 0,
+    Status INT NOT NULL DEFAULT 1,
+    IsCancelled BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A Microsoft 365 subscription's tenant (SubscriptionId: the subscription): the CSP partner profile it is sold
+-- through, the country and the culture (e.g. en-us) of its offers, and whether its billing is deferred.
+CREATE TABLE HB_tblO365Hosting (
+    O365HostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    PartnerProfileId INT NOT NULL DEFAULT 0,
+    CountryId INT NOT NULL DEFAULT 0,
+    LocaleId NVARCHAR(20) NOT NULL DEFAULT N'',
+    DeferBilling BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A SIP hosting subscription (SubscriptionId: the subscription) and the country of its numbers.
+CREATE TABLE HB_tblSIPHosting (
+    SIPHostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The users and mailboxes of a Microsoft 365 tenant (O365HostingId) as last read from Microsoft 365, keyed by
+-- their object id. MemberOf is a JSON array of the names of the user's groups; the mailbox columns hold JSON of
+-- RendaVik.O365.DataModels.Constants.MailboxDelegate (an array), AutomaticReply, CalendarPermission and
+-- BookingOption; an empty text means not read. Read by BusinessObjects.O365.UserOperations and MailboxOperations.
+CREATE TABLE HB_tblO365SyncedUsers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    ObjectId NVARCHAR(64) NOT NULL,
+    MemberOf NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    SyncedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblO365SyncedMailboxes (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    ObjectId NVARCHAR(64) NOT NULL,
+    MailboxDelegates NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    AutomaticReplies NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CalendarPermissions NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    BookingOptions NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    SyncedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- ============================================================================================
 -- Billing
 -- ============================================================================================
@@ -531,6 +696,56 @@ CREATE TABLE HB_tblPaymentGroups (
     CurrencySymbol NVARCHAR(10) NOT NULL DEFAULT N'',
     CurrencyCode NVARCHAR(3) NOT NULL DEFAULT N'',
     IsDefault BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- A SEPA direct-debit mandate a customer signed through the SEPA gateway (DBCore.Billing.SaveSEPAMandates), one
+-- row per EMandateId: the request the panel sent (entrance code, language, sequence type, maximum amount, the
+-- issuer's authentication address, purchase id), the gateway's status answer (StatusResponse, the raw JSON) and,
+-- when the debtor's bank accepted it, the acceptance report (debtor, creditor, validation reference, message ids).
+-- IsAccepted: an acceptance report came back; IsFailed: none did. IsB2B: a business-to-business mandate (with a
+-- maximum amount); IsDefault: the customer's default way to pay.
+CREATE TABLE HB_tblSEPAMandates (
+    MandateId INT IDENTITY(1,1) PRIMARY KEY,
+    CustomerId INT NOT NULL DEFAULT 0,
+    CompanyId INT NOT NULL DEFAULT 0,
+    PublicKey NVARCHAR(1000) NOT NULL DEFAULT N'',
+    DebtorBankId NVARCHAR(50) NOT NULL DEFAULT N'',
+    EMandateId NVARCHAR(100) NOT NULL,
+    DebtorReference NVARCHAR(100) NOT NULL DEFAULT N'',
+    DebtorAccountName NVARCHAR(200) NOT NULL DEFAULT N'',
+    DebtorIBAN NVARCHAR(50) NOT NULL DEFAULT N'',
+    DebtorSignerName NVARCHAR(200) NOT NULL DEFAULT N'',
+    IsAccepted BIT NOT NULL DEFAULT 0,
+    IsB2B BIT NOT NULL DEFAULT 0,
+    EntranceCode NVARCHAR(100) NOT NULL DEFAULT N'',
+    Language NVARCHAR(10) NOT NULL DEFAULT N'',
+    SequenceType NVARCHAR(10) NOT NULL DEFAULT N'',
+    StatusResponse NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    MaxAmount NVARCHAR(50) NOT NULL DEFAULT N'',
+    Status NVARCHAR(50) NOT NULL DEFAULT N'',
+    TransactionId NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsFailed BIT NOT NULL DEFAULT 0,
+    IssuerAuthenticationUrl NVARCHAR(1000) NOT NULL DEFAULT N'',
+    PurchaseId NVARCHAR(100) NOT NULL DEFAULT N'',
+    AcceptedDateTime NVARCHAR(50) NOT NULL DEFAULT N'',
+    CreditorId NVARCHAR(100) NOT NULL DEFAULT N'',
+    CreditorName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CreditorCountry NVARCHAR(10) NOT NULL DEFAULT N'',
+    EMandateReason NVARCHAR(200) NOT NULL DEFAULT N'',
+    MandateRequestId NVARCHAR(100) NOT NULL DEFAULT N'',
+    ValidationReference NVARCHAR(200) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0,
+    InvoiceId NVARCHAR(50) NOT NULL DEFAULT N'',
+    Amount NVARCHAR(50) NOT NULL DEFAULT N'',
+    EmployeeId NVARCHAR(50) NOT NULL DEFAULT N'',
+    ReturnUrl NVARCHAR(1000) NOT NULL DEFAULT N'',
+    MessageId NVARCHAR(100) NOT NULL DEFAULT N'',
+    MessageNameId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OriginalMandateId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OriginalMessageId NVARCHAR(100) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 

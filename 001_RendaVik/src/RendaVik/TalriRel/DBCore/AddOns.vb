@@ -3,8 +3,8 @@ Imports System.Data.SqlClient
 Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
-    ''' Add-on types of the catalogue (HB_tblAddOnTypes) and a reseller company's markup and
-    ''' commission on them (HB_tblResellerMarkups, ItemType 2).
+    ''' Add-on types of the catalogue (HB_tblAddOnTypes), their prices (HB_tblAddOnPrices) and a
+    ''' reseller company's markup and commission on them (HB_tblResellerMarkups, ItemType 2).
     ''' </summary>
     Public Class AddOns
 
@@ -33,6 +33,19 @@ Namespace RendaVik.TalriRel.DBCore
                 "WHERE a.AddOnTypeId = @AddOnTypeId",
                 General.Param("@ItemType", MarkupItemAddOnType),
                 General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)))
+        End Function
+
+        ''' <summary>
+        ''' The payment groups the add-on type is priced in (those of its HB_tblAddOnPrices rows), each
+        ''' once: PGID, PGName, CurrencySymbol, CurrencyCode and IsDefault, the company's default group
+        ''' first. No row when the add-on type has no price.
+        ''' </summary>
+        Public Shared Function GetAddonPaymentGroups(ByVal AddOnTypeId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
+                "WHERE pg.PGID IN (SELECT ap.PGID FROM HB_tblAddOnPrices ap WHERE ap.AddOnTypeId = @AddOnTypeId) " &
+                "ORDER BY pg.IsDefault DESC, pg.PGID",
                 General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)))
         End Function
 

@@ -38,6 +38,19 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The payment groups the package is priced in (those of its HB_tblPackagePrices rows), each once:
+        ''' PGID, PGName, CurrencySymbol, CurrencyCode and IsDefault, the company's default group first.
+        ''' No row when the package has no price.
+        ''' </summary>
+        Public Shared Function GetPackagePaymentGroups(ByVal PackageId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
+                "WHERE pg.PGID IN (SELECT pp.PGID FROM HB_tblPackagePrices pp WHERE pp.PackageId = @PackageId) " &
+                "ORDER BY pg.IsDefault DESC, pg.PGID",
+                General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
+        ''' <summary>
         ''' The package types (HB_tblPackageTypes), by id: PackageTypeId (Utility.Constants.PackageTypes),
         ''' PackageTypeName, Trans_Id (the resource key of the type's display name) and IsActive.
         ''' </summary>

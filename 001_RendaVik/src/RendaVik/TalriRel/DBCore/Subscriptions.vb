@@ -223,6 +223,47 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Subscriptions in a payment group"
+
+        ''' <summary>
+        ''' The company's subscriptions, not cancelled, of the package (of the package type) that are
+        ''' billed in the payment group: Id, SubscriptionName, CustomerId, SoldPackageId, PGID and the
+        ''' group's PGName. A payment group with rows here may not be taken off the package.
+        ''' </summary>
+        Public Shared Function GetProductSubscriptionAgainstPGId(ByVal PackageTypeId As Object, ByVal PackageId As Object,
+                                                                 ByVal CompanyId As Object, ByVal PGId As Object) As DataTable
+            Return General.FillTable(Nothing, "ProductSubscriptions",
+                "SELECT s.Id, s.SubscriptionName, s.CustomerId, s.SoldPackageId, sp.PGID, pg.PGName " &
+                "FROM HB_tblSubscriptions s " &
+                "INNER JOIN HB_tblSoldPackages sp ON sp.SoldPackageId = s.SoldPackageId " &
+                "INNER JOIN HB_tblPaymentGroups pg ON pg.PGID = sp.PGID " &
+                "WHERE s.PackageTypeId = @PackageTypeId AND sp.PackageId = @PackageId AND s.CompanyId = @CompanyId " &
+                "AND sp.PGID = @PGID AND s.IsCancelled = 0 ORDER BY s.Id",
+                General.Param("@PackageTypeId", General.ToInt(PackageTypeId)),
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@PGID", General.ToInt(PGId)))
+        End Function
+
+        ''' <summary>
+        ''' The company's sold add-ons, not cancelled, of the add-on type that are billed in the payment
+        ''' group (HB_tblSoldAddOns): SoldAddOnId, AccountId (the subscription), CustomerId, PGID and the
+        ''' group's PGName. A payment group with rows here may not be taken off the add-on type.
+        ''' </summary>
+        Public Shared Function GetAddonSubscriptionAgainstPGId(ByVal AddOnTypeId As Object, ByVal CompanyId As Object, ByVal PGId As Object) As DataTable
+            Return General.FillTable(Nothing, "AddonSubscriptions",
+                "SELECT sa.SoldAddOnId, sa.AccountId, sa.CustomerId, sa.PGID, pg.PGName " &
+                "FROM HB_tblSoldAddOns sa " &
+                "INNER JOIN HB_tblPaymentGroups pg ON pg.PGID = sa.PGID " &
+                "WHERE sa.AddOnTypeId = @AddOnTypeId AND sa.CompanyId = @CompanyId AND sa.PGID = @PGID AND sa.IsCancelled = 0 " &
+                "ORDER BY sa.SoldAddOnId",
+                General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@PGID", General.ToInt(PGId)))
+        End Function
+
+#End Region
+
 #Region "Status of one subscription"
 
         ''' <summary>
