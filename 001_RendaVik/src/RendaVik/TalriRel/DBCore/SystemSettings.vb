@@ -5,8 +5,8 @@ Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
     ''' Companies (the provider is company 1, every reseller is a company), their settings and
-    ''' branding, staff and roles, languages, locales, modules, themes and skins, the audit log and the
-    ''' log of messages shown to users.
+    ''' branding, staff and roles, payment groups, grid settings, languages, locales, modules, themes
+    ''' and skins, the audit log and the log of messages shown to users.
     ''' </summary>
     Public Class SystemSettings
 
@@ -219,6 +219,41 @@ Namespace RendaVik.TalriRel.DBCore
             Return General.ToInt(value) > 1
         End Function
 
+        ''' <summary>
+        ''' The permission ids that bound what a staff member may do (the powers of the member's role,
+        ''' HB_tblRolePermissions), as one text with a comma before and after every id (",25,440,"), so
+        ''' that a caller tests an id with Contains(",25,"). A super-admin role grants every id from 1 to
+        ''' HighestPermissionId. An unknown employee, one who has left, and a role without permissions
+        ''' give an empty text, which holds no id.
+        ''' </summary>
+        Public Shared Function AccessAllowedList(ByVal EmployeeId As Object) As String
+            Dim role As DataTable = General.FillTable(Nothing, "Role",
+                "SELECT r.RoleId, r.IsSuperAdmin FROM HB_tblEmployees e INNER JOIN HB_tblRoles r ON r.RoleId = e.RoleId " &
+                "WHERE e.EmployeeId = @EmployeeId AND e.IsStillEmployee = 1",
+                General.Param("@EmployeeId", General.ToInt(EmployeeId)))
+            If role.Rows.Count = 0 Then Return String.Empty
+
+            Dim ids As New List(Of Integer)
+            If CBool(role.Rows(0)("IsSuperAdmin")) Then
+                ids.AddRange(Enumerable.Range(1, HighestPermissionId))
+            Else
+                Using dr As SqlDataReader = General.ExecuteReader(Nothing,
+                    "SELECT DISTINCT PermissionId FROM HB_tblRolePermissions WHERE RoleId = @RoleId ORDER BY PermissionId",
+                    General.Param("@RoleId", CInt(role.Rows(0)("RoleId"))))
+                    While dr.Read()
+                        ids.Add(General.ToInt(dr("PermissionId")))
+                    End While
+                End Using
+            End If
+            If ids.Count = 0 Then Return String.Empty
+            Return "," & String.Join(",", ids) & ","
+        End Function
+
+        ''' <summary>
+        ''' The highest permission id of the panel (access templates and staff roles share the ids).
+        ''' </summary>
+        Public Const HighestPermissionId As Integer = 1000
+
         Private Shared Function RoleFlag(ByVal EmployeeId As Object, ByVal Column As String) As Boolean
             ' Column is one of the two fixed names above, never caller text.
             Dim value As Object = General.ExecuteScalar(Nothing,
@@ -240,6 +275,103 @@ Namespace RendaVik.TalriRel.DBCore
                 Throw New DataException("No record found: roles of company " & CStr(CompanyId) & ".")
             End If
         End Sub
+
+#End Region
+
+#Region "Payment groups"
+
+        ''' <summary>
+        ''' The payment group (HB_tblPaymentGroups: PGID, CompanyId, PGName, CurrencySymbol,
+        ''' CurrencyCode, IsDefault). No row when there is none.
+        ''' </summary>
+        Public Shared Function GetPaymentGroup(ByVal PGId As Object) As SqlDataReader
+            Return General.ReadRowById(Nothing, "HB_tblPaymentGroups", "PGID", PGId)
+        End Function
+
+        ''' <summary>
+        ''' The name of the payment group (PGName), or NameIfMissing when there is no such group.
+        ''' </summary>
+        Public Shared Function GetPaymentGroup(ByVal PGId As Object, ByVal NameIfMissing As String) As String
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT PGName FROM HB_tblPaymentGroups WHERE PGID = @PGID",
+                General.Param("@PGID", General.ToInt(PGId)))
+            If value Is Nothing Then Return NameIfMissing
+            Return value.ToString()
+        End Function
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the company's payment groups (PGID, PGName,
+        ''' CurrencySymbol, CurrencyCode, IsDefault), the default first, and returns the DataSet. Throws
+        ''' "No record found" when the company has none.
+        ''' </summary>
+        Public Shared Function GetPaymentGroupsOfCompany(ByVal CompanyId As Object, ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            Dim id As Integer = General.ToInt(CompanyId)
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT PGID, PGName, CurrencySymbol, CurrencyCode, IsDefault FROM HB_tblPaymentGroups " &
+                "WHERE CompanyId = @CompanyId ORDER BY IsDefault DESC, PGName",
+                General.Param("@CompanyId", id))
+            If Ds.Tables(TableName).Rows.Count = 0 Then
+                Throw New DataException("No record found: payment groups of company " & id & ".")
+            End If
+            Return Ds
+        End Function
+
+#End Region
+
+#Region "Grids"
+
+        ''' <summary>
+        ''' The rows a grid page shows for the company's users until they pick a size
+        ''' (HB_tblCompanySettings.RowsPerPage): the company's setting, else the provider's (company 1),
+        ''' else 10.
+        ''' </summary>
+        Public Shared Function GetRowsPerPage(ByVal CompanyId As Object) As Integer
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT RowsPerPage FROM HB_tblCompanySettings WHERE CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId, 1)))
+            If value Is Nothing AndAlso General.ToInt(CompanyId, 1) <> 1 Then
+                value = General.ExecuteScalar(Nothing, "SELECT RowsPerPage FROM HB_tblCompanySettings WHERE CompanyId = 1")
+            End If
+            Dim rows As Integer = General.ToInt(value)
+            Return If(rows > 0, rows, DefaultRowsPerPage)
+        End Function
+
+        ''' <summary>
+        ''' The rows a grid page shows when no company setting says otherwise.
+        ''' </summary>
+        Public Const DefaultRowsPerPage As Integer = 10
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the sort the account last chose for the grid of
+        ''' the page (HB_tblSortPreferences): SortExpression and SortDirection ("asc" or "desc"); no row
+        ''' when it chose none.
+        ''' </summary>
+        ''' <param name="AuditAccount">The session's audit account (encrypted, as Session("AuditAccount") holds it).</param>
+        Public Shared Sub GetSortPreferences(ByVal PageUrl As String, ByVal GridName As String, ByVal AuditAccount As Object,
+                                             ByVal Ds As DataSet, ByVal TableName As String)
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT TOP 1 SortExpression, SortDirection FROM HB_tblSortPreferences " &
+                "WHERE PageUrl = @PageUrl AND GridName = @GridName AND Account = @Account ORDER BY UpdatedDate DESC, Id DESC",
+                General.Param("@PageUrl", If(PageUrl, String.Empty).Trim()),
+                General.Param("@GridName", If(GridName, String.Empty).Trim()),
+                General.Param("@Account", SortPreferenceAccount(AuditAccount)))
+        End Sub
+
+        ''' <summary>
+        ''' The account a sort preference belongs to: "LoginType|Email|CustomerId", the first three
+        ''' fields of the (decrypted) audit account. Text that is not encrypted is taken as it is.
+        ''' </summary>
+        Friend Shared Function SortPreferenceAccount(ByVal AuditAccount As Object) As String
+            Dim text As String = General.ToText(AuditAccount)
+            Try
+                text = Utility.Utility.Decrypt(text)
+            Catch ex As FormatException
+            Catch ex As System.Security.Cryptography.CryptographicException
+            End Try
+            Dim fields As String() = text.Split("|"c)
+            Return String.Join("|", fields.Take(3))
+        End Function
 
 #End Region
 
