@@ -26,6 +26,14 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The customer account a reseller company holds with its parent company (the account its
+        ''' reseller subscriptions are sold to), as text; "0" when there is none (the provider has none).
+        ''' </summary>
+        Public Shared Function GetCustomerAccountOfReseller(ByVal CompanyId As Object) As String
+            Return SystemSettings.GetResellerClientId(CompanyId)
+        End Function
+
+        ''' <summary>
         ''' True when the reseller's client account holds a reseller subscription of the package type
         ''' (Utility.Constants.PackageTypes value) that is not cancelled; with IgnorePendingSubscription,
         ''' subscriptions still pending provisioning do not count.
