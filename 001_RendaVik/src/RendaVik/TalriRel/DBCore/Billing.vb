@@ -345,6 +345,96 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "SEPA mandates"
+
+        ''' <summary>
+        ''' Saves a SEPA direct-debit mandate after the debtor came back from the bank
+        ''' (HB_tblSEPAMandates): the row with the EMandateId is replaced, or added when there is none.
+        ''' With Cmd it is written on the caller's connection and transaction.
+        ''' </summary>
+        ''' <remarks>
+        ''' The SEPA pages keep the request in Session("SEPAParams"), its values joined by "×", in this
+        ''' order: 0 PublicKey, 2 MaxAmount, 3 EntranceCode, 4 Language, 5 DebtorBankId, 8
+        ''' IssuerAuthenticationUrl, 9 EMandateId, 10 TransactionId, 11 CustomerId, 12 PurchaseId, 13 IsB2B
+        ''' (1/0), 14 DebtorIBAN, 15 CompanyId, 16 IsDefault (1/0), 17 InvoiceId, 18 Amount, 19 EmployeeId,
+        ''' 20 ReturnUrl (Helper.ParseSEPAResponse passes them here); the debtor, creditor and message
+        ''' values come from the gateway's acceptance report.
+        ''' </remarks>
+        ''' <param name="IsAccepted">"1" when the gateway returned an acceptance report, "0" otherwise.</param>
+        ''' <param name="SequenceType">"Rcur" (recurring debits) or "Ooff" (one debit).</param>
+        ''' <param name="StatusResponse">The gateway's status answer (JSON), or empty.</param>
+        ''' <param name="Status">The status the bank's return address carried.</param>
+        ''' <param name="IsFailed">True when no acceptance report came back.</param>
+        Public Shared Sub SaveSEPAMandates(ByVal Cmd As SqlCommand, ByVal CustomerId As Object, ByVal PublicKey As String,
+                                           ByVal DebtorBankId As String, ByVal EMandateId As String, ByVal DebtorReference As String,
+                                           ByVal DebtorAccountName As String, ByVal DebtorIBAN As String, ByVal DebtorSignerName As String,
+                                           ByVal IsAccepted As String, ByVal IsB2B As Boolean, ByVal EntranceCode As String,
+                                           ByVal Language As String, ByVal SequenceType As String, ByVal StatusResponse As String,
+                                           ByVal MaxAmount As String, ByVal Status As String, ByVal TransactionId As String,
+                                           ByVal IsFailed As Boolean, ByVal IssuerAuthenticationUrl As String, ByVal PurchaseId As String,
+                                           ByVal AcceptedDateTime As String, ByVal CompanyId As Object, ByVal CreditorId As String,
+                                           ByVal CreditorName As String, ByVal CreditorCountry As String, ByVal EMandateReason As String,
+                                           ByVal MandateRequestId As String, ByVal ValidationReference As String, ByVal IsDefault As Boolean,
+                                           ByVal InvoiceId As String, ByVal Amount As String, ByVal EmployeeId As String, ByVal ReturnUrl As String,
+                                           ByVal MessageId As String, ByVal MessageNameId As String, ByVal OriginalMandateId As String,
+                                           ByVal OriginalMessageId As String)
+            If String.IsNullOrWhiteSpace(EMandateId) Then
+                Throw New ArgumentException("A SEPA mandate needs its EMandateId.", NameOf(EMandateId))
+            End If
+            Dim columns As String() = {
+                "CustomerId", "CompanyId", "PublicKey", "DebtorBankId", "DebtorReference", "DebtorAccountName", "DebtorIBAN",
+                "DebtorSignerName", "IsAccepted", "IsB2B", "EntranceCode", "Language", "SequenceType", "StatusResponse", "MaxAmount",
+                "Status", "TransactionId", "IsFailed", "IssuerAuthenticationUrl", "PurchaseId", "AcceptedDateTime", "CreditorId",
+                "CreditorName", "CreditorCountry", "EMandateReason", "MandateRequestId", "ValidationReference", "IsDefault",
+                "InvoiceId", "Amount", "EmployeeId", "ReturnUrl", "MessageId", "MessageNameId", "OriginalMandateId", "OriginalMessageId"}
+            Dim values As Object() = {
+                General.ToInt(CustomerId), General.ToInt(CompanyId), Text(PublicKey), Text(DebtorBankId), Text(DebtorReference),
+                Text(DebtorAccountName), Text(DebtorIBAN), Text(DebtorSignerName), General.ToText(IsAccepted).Trim() = "1", IsB2B,
+                Text(EntranceCode), Text(Language), Text(SequenceType), Text(StatusResponse), Text(MaxAmount), Text(Status),
+                Text(TransactionId), IsFailed, Text(IssuerAuthenticationUrl), Text(PurchaseId), Text(AcceptedDateTime), Text(CreditorId),
+                Text(CreditorName), Text(CreditorCountry), Text(EMandateReason), Text(MandateRequestId), Text(ValidationReference),
+                IsDefault, Text(InvoiceId), Text(Amount), Text(EmployeeId), Text(ReturnUrl), Text(MessageId), Text(MessageNameId),
+                Text(OriginalMandateId), Text(OriginalMessageId)}
+
+            Dim parameters As New List(Of SqlParameter)
+            For i As Integer = 0 To columns.Length - 1
+                parameters.Add(General.Param("@" & columns(i), values(i)))
+            Next
+            parameters.Add(General.Param("@EMandateId", EMandateId.Trim()))
+
+            ' The column names are the fixed list above, never caller text.
+            Dim assignments As New List(Of String)
+            For Each column As String In columns
+                assignments.Add(column & " = @" & column)
+            Next
+            Dim changed As Integer = General.ExecuteNonQuery(Cmd,
+                "UPDATE HB_tblSEPAMandates SET " & String.Join(", ", assignments) & ", UpdatedDate = GETDATE() WHERE EMandateId = @EMandateId",
+                CloneParameters(parameters))
+            If changed = 0 Then
+                General.ExecuteNonQuery(Cmd,
+                    "INSERT INTO HB_tblSEPAMandates (EMandateId, " & String.Join(", ", columns) & ", CreatedDate, UpdatedDate) " &
+                    "VALUES (@EMandateId, @" & String.Join(", @", columns) & ", GETDATE(), GETDATE())",
+                    CloneParameters(parameters))
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Fresh copies of parameters (a SqlParameter belongs to one command's collection at a time).
+        ''' </summary>
+        Private Shared Function CloneParameters(ByVal Parameters As List(Of SqlParameter)) As SqlParameter()
+            Dim copies As New List(Of SqlParameter)
+            For Each p As SqlParameter In Parameters
+                copies.Add(General.Param(p.ParameterName, If(IsDBNull(p.Value), Nothing, p.Value)))
+            Next
+            Return copies.ToArray()
+        End Function
+
+        Private Shared Function Text(ByVal Value As String) As String
+            Return If(Value, String.Empty).Trim()
+        End Function
+
+#End Region
+
 #Region "Reseller commissions"
 
         ''' <summary>
