@@ -57,7 +57,7 @@ Partial Public Class Helper
 
         If PackageTypeId = 22 Then
 
-            Dim rdsHostingDAL As New RDSHosting()
+            Dim rdsHostingDAL As New Hosting.SaaSHosting.RDSHosting()
             Dim dtRDSComponents As DataTable = rdsHostingDAL.GETRDSPackagePrice(PackageId)
             Dim dtComponent = dtRDSComponents.DefaultView.ToTable(True, {"PGId"})
 
