@@ -4,7 +4,7 @@ Imports RendaVik.TalriRel.DBCore
 Imports System.Web.Script.Services
 Imports System.Web.Services.Protocols
 Imports System.Web.Script.Serialization
-Imports RendaVik.O365.DataModels
+Imports RendaVik.O365.DataModels, RendaVik
 Imports System.IO
 Imports System.Runtime.Serialization.Json
 Imports Newtonsoft.Json
