@@ -42,11 +42,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' first. No row when the add-on type has no price.
         ''' </summary>
         Public Shared Function GetAddonPaymentGroups(ByVal AddOnTypeId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
-                "WHERE pg.PGID IN (SELECT ap.PGID FROM HB_tblAddOnPrices ap WHERE ap.AddOnTypeId = @AddOnTypeId) " &
-                "ORDER BY pg.IsDefault DESC, pg.PGID",
-                General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)))
+            Return Billing.GetPricedPaymentGroups("HB_tblAddOnPrices", "AddOnTypeId", AddOnTypeId)
         End Function
 
     End Class

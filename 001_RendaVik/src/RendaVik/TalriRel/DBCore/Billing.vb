@@ -28,6 +28,20 @@ Namespace RendaVik.TalriRel.DBCore
             Return General.ReadRowById(Cmd, "HB_tblPaymentGroups", "PGID", PGID)
         End Function
 
+        ''' <summary>
+        ''' The payment groups a catalogue item is priced in, each once: PGID, PGName, CurrencySymbol,
+        ''' CurrencyCode and IsDefault, the default group first. PriceTable and KeyColumn are the data
+        ''' layer's own constant names of the item's price table (with a PGID column) and key, never
+        ''' caller text.
+        ''' </summary>
+        Friend Shared Function GetPricedPaymentGroups(ByVal PriceTable As String, ByVal KeyColumn As String, ByVal Id As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
+                "WHERE pg.PGID IN (SELECT PGID FROM " & PriceTable & " WHERE " & KeyColumn & " = @Id) " &
+                "ORDER BY pg.IsDefault DESC, pg.PGID",
+                General.Param("@Id", General.ToInt(Id)))
+        End Function
+
 #End Region
 
 #Region "Package prices"

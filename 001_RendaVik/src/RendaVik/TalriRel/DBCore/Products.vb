@@ -43,11 +43,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' No row when the package has no price.
         ''' </summary>
         Public Shared Function GetPackagePaymentGroups(ByVal PackageId As Object) As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
-                "WHERE pg.PGID IN (SELECT pp.PGID FROM HB_tblPackagePrices pp WHERE pp.PackageId = @PackageId) " &
-                "ORDER BY pg.IsDefault DESC, pg.PGID",
-                General.Param("@PackageId", General.ToInt(PackageId)))
+            Return Billing.GetPricedPaymentGroups("HB_tblPackagePrices", "PackageId", PackageId)
         End Function
 
         ''' <summary>
