@@ -38,6 +38,15 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The payment groups the package is priced in (those of its HB_tblPackagePrices rows), each once:
+        ''' PGID, PGName, CurrencySymbol, CurrencyCode and IsDefault, the company's default group first.
+        ''' No row when the package has no price.
+        ''' </summary>
+        Public Shared Function GetPackagePaymentGroups(ByVal PackageId As Object) As SqlDataReader
+            Return Billing.GetPricedPaymentGroups("HB_tblPackagePrices", "PackageId", PackageId)
+        End Function
+
+        ''' <summary>
         ''' The package types (HB_tblPackageTypes), by id: PackageTypeId (Utility.Constants.PackageTypes),
         ''' PackageTypeName, Trans_Id (the resource key of the type's display name) and IsActive.
         ''' </summary>
