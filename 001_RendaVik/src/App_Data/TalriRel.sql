@@ -16,6 +16,8 @@
 -- CPURL is the company's control-panel address (matched against the request host, "//host/").
 -- CompanyName, FirstName and LastName: the company's legal name and its contact (the owner lists show them).
 -- ExportFileAs: DBCore.ExportCallsTo (1 Excel 2003, 2 Excel 2007), 0 exports as each page writes them.
+-- Billing..., Sales..., Support...: the e-mail address, phone and mail signature of each department (a reseller's
+-- are set when it is created, BusinessObjects.ResellerCustomer); new-lead notices go to SalesEmail.
 CREATE TABLE HB_tblCompanies (
     CompanyId INT IDENTITY(1,1) PRIMARY KEY,
     ParentCompanyId INT NOT NULL DEFAULT 0,
@@ -54,6 +56,18 @@ CREATE TABLE HB_tblCompanies (
     State NVARCHAR(100) NOT NULL DEFAULT N'',
     PostalCode NVARCHAR(20) NOT NULL DEFAULT N'',
     CountryId INT NOT NULL DEFAULT 0,
+    Address2 NVARCHAR(200) NOT NULL DEFAULT N'',
+    Province NVARCHAR(100) NOT NULL DEFAULT N'',
+    Phone NVARCHAR(50) NOT NULL DEFAULT N'',
+    Fax NVARCHAR(50) NOT NULL DEFAULT N'',
+    BillingEmail NVARCHAR(256) NOT NULL DEFAULT N'',
+    BillingPhone NVARCHAR(50) NOT NULL DEFAULT N'',
+    BillingSignature NVARCHAR(1000) NOT NULL DEFAULT N'',
+    SalesEmail NVARCHAR(256) NOT NULL DEFAULT N'',
+    SalesPhone NVARCHAR(50) NOT NULL DEFAULT N'',
+    SalesSignature NVARCHAR(1000) NOT NULL DEFAULT N'',
+    SupportPhone NVARCHAR(50) NOT NULL DEFAULT N'',
+    SupportSignature NVARCHAR(1000) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -135,7 +149,10 @@ CREATE TABLE HB_tblRoles (
 )
 GO
 
--- Staff of a company. PassportLogin and PassportPassword are stored encrypted (Utility.Encrypt).
+-- Staff of a company. PassportLogin and PassportPassword are stored encrypted (Utility.Encrypt), the login in
+-- lower case (DBCore.SystemSettings.EncryptLogin). IsAPIUser: the account signs in to the API (the SOAP header
+-- MPAuthenticationHeader), not to the pages; APIAllowedIPs: the client addresses it may call from, comma
+-- separated (empty: any).
 CREATE TABLE HB_tblEmployees (
     EmployeeId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -375,6 +392,11 @@ GO
 -- its parent company, or the provider's own account). The Client... columns are the customer's own
 -- white-label branding. PassportLogin and PassportPassword are stored encrypted. AccessTemplateId: the customer's
 -- access template (0: the company's default template, or none).
+-- PassportLogin is encrypted in lower case (DBCore.SystemSettings.EncryptLogin), so logins match in any case.
+-- WHMCS_UserId: the billing system's client id (0: none). TimeZone: a Windows time-zone id (empty: the
+-- company's). DefaultPGID: the payment group (currency) new orders are billed in (0: the company's default).
+-- StillCustomer 0: cancelled; IsSuspend with SuspendReason: suspended; StatusChangedByEmployeeId and
+-- StatusChangedDate: who last cancelled, suspended or resumed the account, and when.
 CREATE TABLE HB_tblCustomers (
     CustomerId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -406,11 +428,30 @@ CREATE TABLE HB_tblCustomers (
     ClientCPBackground NVARCHAR(400) NOT NULL DEFAULT N'',
     ClientCWUrl NVARCHAR(400) NOT NULL DEFAULT N'',
     ClientCopyRightText NVARCHAR(400) NOT NULL DEFAULT N'',
+    Address2 NVARCHAR(200) NOT NULL DEFAULT N'',
+    Province NVARCHAR(100) NOT NULL DEFAULT N'',
+    Phone NVARCHAR(50) NOT NULL DEFAULT N'',
+    PhoneCountryCode NVARCHAR(10) NOT NULL DEFAULT N'',
+    Mobile NVARCHAR(50) NOT NULL DEFAULT N'',
+    Fax NVARCHAR(50) NOT NULL DEFAULT N'',
+    SecondaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsPendingForSetup BIT NOT NULL DEFAULT 0,
+    SuspendReason NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IsFraud BIT NOT NULL DEFAULT 0,
+    BillingDay INT NOT NULL DEFAULT 1,
+    CustomerNumber NVARCHAR(50) NOT NULL DEFAULT N'',
+    VATNumber NVARCHAR(50) NOT NULL DEFAULT N'0',
+    WHMCS_UserId INT NOT NULL DEFAULT 0,
+    TimeZone NVARCHAR(100) NOT NULL DEFAULT N'',
+    DefaultPGID INT NOT NULL DEFAULT 0,
+    StatusChangedByEmployeeId INT NOT NULL DEFAULT 0,
+    StatusChangedDate DATETIME NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 
--- A customer's contacts. PrimaryEmail is stored encrypted.
+-- A customer's contacts. PrimaryEmail is stored encrypted in lower case (DBCore.SystemSettings.EncryptLogin):
+-- a contact signs in with it.
 CREATE TABLE HB_tblCustomerContacts (
     ContactId INT IDENTITY(1,1) PRIMARY KEY,
     CustomerId INT NOT NULL,
@@ -1086,6 +1127,45 @@ CREATE TABLE HB_tblVPSAccounts (
 GO
 
 -- ============================================================================================
+-- Sales
+-- ============================================================================================
+
+-- The kinds of sales lead; a web form names its kind by LeadTypeName (BusinessObjects.Sales.LeadType).
+CREATE TABLE HB_tblLeadTypes (
+    LeadTypeId INT NOT NULL PRIMARY KEY,
+    LeadTypeName NVARCHAR(100) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A sales lead of a company from a public web form (BusinessObjects.Sales.Lead). IsEnterprisePaid and
+-- IsCloudPBXPaid: the lead paid for the Enterprise or the Cloud PBX offer; IsBulkEmailEnabled: the address
+-- receives bulk mail (0 once unsubscribed).
+CREATE TABLE HB_tblLeads (
+    LeadId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    LeadTypeId INT NOT NULL DEFAULT 0,
+    LeadSubject NVARCHAR(400) NOT NULL DEFAULT N'',
+    LeadFirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LeadLastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LeadEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    LeadBusinessPhone NVARCHAR(50) NOT NULL DEFAULT N'',
+    LeadMobilePhone NVARCHAR(50) NOT NULL DEFAULT N'',
+    LeadCompanyName NVARCHAR(200) NOT NULL DEFAULT N'',
+    LeadAddress1 NVARCHAR(200) NOT NULL DEFAULT N'',
+    LeadAddress2 NVARCHAR(200) NOT NULL DEFAULT N'',
+    LeadCity NVARCHAR(100) NOT NULL DEFAULT N'',
+    LeadZIPPostalCode NVARCHAR(20) NOT NULL DEFAULT N'',
+    LeadWebsite NVARCHAR(400) NOT NULL DEFAULT N'',
+    LeadDescription NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    IsEnterprisePaid BIT NOT NULL DEFAULT 0,
+    IsCloudPBXPaid BIT NOT NULL DEFAULT 0,
+    IsBulkEmailEnabled BIT NOT NULL DEFAULT 1,
+    LeadDateCreated DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
 -- Seed
 -- ============================================================================================
 
@@ -1244,6 +1324,14 @@ GO
 INSERT INTO HB_tblResellerSignupSettings (LanguageId, SubscriptionResellerLabel, CommissionResellerLabel) VALUES (1, N'Subscription Reseller', N'Commission Reseller')
 GO
 
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (1, N'Contact Us', 1)
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (2, N'Free Trial', 1)
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (3, N'Quote Request', 1)
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (26, N'Enterprise', 1)
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (27, N'Cloud PBX', 1)
+INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (28, N'Teams Signup', 1)
+GO
+
 -- Company 1: the provider.
 SET IDENTITY_INSERT HB_tblCompanies ON
 INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, CompanyName, FirstName, LastName, CPURL, WhiteLabelURL, IsActive, ResellerType, TimeZone, LocaleId, LanguageId,
@@ -1281,14 +1369,17 @@ SET IDENTITY_INSERT HB_tblRoles OFF
 GO
 
 -- The administrator and the API user of company 1.
--- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The administrator's PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The API user signs in as "apiuser" with the password "ApiUser-Pass1", from 127.0.0.1 only: both are stored
+-- encrypted with the EncryptionKey that Web.config ships (an installation that changes the key sets them again,
+-- e.g. with the API's ResetEmployeePassword before the change). Change the password after installing.
 SET IDENTITY_INSERT HB_tblEmployees ON
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
 VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
-VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
+VALUES (2, 1, 1, N'API', N'User', N'', N'+Kdzwqvy6YU7cZyHwGMUaA==', N'jb0BrCe2Mfct/DkD8fwnjg==', 0, 1, 1, 1, 0, 0, 1, N'127.0.0.1', GETDATE())
 SET IDENTITY_INSERT HB_tblEmployees OFF
 GO
 

@@ -529,6 +529,49 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "API users and sign-in"
+
+        ''' <summary>
+        ''' The API user whose login and password these are: an employee marked IsAPIUser, still
+        ''' employed, of an active company. The row holds EmployeeId, CompanyId, FirstName, LastName and
+        ''' APIAllowedIPs (the client addresses the user may call from, comma separated; empty: any).
+        ''' No row when the credentials match no such user. Logins are compared without regard to case,
+        ''' passwords exactly (both are stored encrypted, see <see cref="EncryptLogin"/>).
+        ''' </summary>
+        Public Shared Function AuthenticateAPIRequest(ByVal UserName As Object, ByVal UserPassword As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT e.EmployeeId, e.CompanyId, e.FirstName, e.LastName, e.APIAllowedIPs FROM HB_tblEmployees e " &
+                "INNER JOIN HB_tblCompanies c ON c.CompanyId = e.CompanyId " &
+                "WHERE e.PassportLogin = @Login AND e.PassportPassword = @Password " &
+                "AND e.IsAPIUser = 1 AND e.IsStillEmployee = 1 AND c.IsActive = 1",
+                General.Param("@Login", EncryptLogin(General.ToText(UserName))),
+                General.Param("@Password", Utility.Utility.Encrypt(General.ToText(UserPassword))))
+        End Function
+
+        ''' <summary>
+        ''' Sets a new password for the employee who signs in with the login. Throws "No records found"
+        ''' when no employee still employed has that login, and ArgumentException for an empty password.
+        ''' </summary>
+        Public Shared Sub ResetEmployeePassword(ByVal LoginName As String, ByVal NewPassword As String)
+            If String.IsNullOrEmpty(NewPassword) Then Throw New ArgumentException("The new password is empty.", NameOf(NewPassword))
+            Dim changed As Integer = General.ExecuteNonQuery(Nothing,
+                "UPDATE HB_tblEmployees SET PassportPassword = @Password WHERE PassportLogin = @Login AND IsStillEmployee = 1",
+                General.Param("@Password", Utility.Utility.Encrypt(NewPassword)),
+                General.Param("@Login", EncryptLogin(LoginName)))
+            If changed = 0 Then Throw New DataException("No records found: no employee signs in as '" & LoginName & "'.")
+        End Sub
+
+        ''' <summary>
+        ''' A login as the panel stores it (PassportLogin of employees and customers): trimmed, in lower
+        ''' case, encrypted with Utility.Encrypt. Equal logins in any case give equal stored values, so a
+        ''' login is found by comparing the stored value.
+        ''' </summary>
+        Public Shared Function EncryptLogin(ByVal Login As String) As String
+            Return Utility.Utility.Encrypt(If(Login, String.Empty).Trim().ToLowerInvariant())
+        End Function
+
+#End Region
+
 #Region "Uploads"
 
         ''' <summary>
