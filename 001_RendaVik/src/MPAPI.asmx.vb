@@ -23,6 +23,8 @@ Imports RendaVik.TalriRel.DataModels.Hosting
 Imports RendaVik.TalriRel.RemoteServer
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.O365.DataModels
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
+Imports Utility = RendaVik.TalriRel.Utility
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

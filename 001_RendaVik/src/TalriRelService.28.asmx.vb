@@ -8,7 +8,7 @@ Imports System.Web
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Collections.Generic
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.FIDO2.Models
 Imports RendaVik.O365.DataModels.Entities.CSP.Input
@@ -326,7 +326,7 @@ Partial Public Class TalriRelService
                                                                  If Session("CustomerId") Is Nothing Then
                                                                      Return Nothing
                                                                  End If
-                                                                 Return HelperMethods.GetDashboardStats(CompanyId, CustomerId)
+                                                                 Return GetStats(CompanyId, False, CustomerId)
                                                              End Function)
     End Function
 
@@ -337,7 +337,7 @@ Partial Public Class TalriRelService
                                                                  If Session("CustomerId") Is Nothing Then
                                                                      Return Nothing
                                                                  End If
-                                                                 Return HelperMethods.GetUsageReportStats(CompanyId, CustomerId)
+                                                                 Return GetUsageReportStats(CompanyId, CustomerId)
                                                              End Function)
     End Function
 

@@ -10,8 +10,8 @@ Imports RendaVik.TalriRel.Utility.Extensions
 Imports RendaVik.TalriRel.DataModels
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports BusinessObjects
-Imports BusinessObjects.Constants
+Imports RendaVik.TalriRel.BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects.Constants
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -1,6 +1,6 @@
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Extensions
@@ -8,7 +8,7 @@ Imports RendaVik.TalriRel.DataModels
 Imports RendaVik.TalriRel.RemoteServer
 Imports System.Data.SqlClient
 Imports System.Web
-Imports ResponseCodes = BusinessObjects.Constants.ResponseCodes
+Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
 Imports EventGroup = RendaVik.TalriRel.Utility.Constants.EventGroup
 Imports EventItem = RendaVik.TalriRel.Utility.Constants.EventItem
 Imports ResponseType = RendaVik.TalriRel.Utility.Constants.ResponseType

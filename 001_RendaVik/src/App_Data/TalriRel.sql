@@ -651,6 +651,25 @@ CREATE TABLE HB_tblSubscriptions (
 )
 GO
 
+-- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
+-- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
+CREATE TABLE HB_tblServiceQueue (
+    QueueId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AccountId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    Action NVARCHAR(50) NOT NULL,
+    PackageId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ProcessedDate DATETIME NULL
+)
+GO
+
 CREATE TABLE HB_tblResellerHostingComments (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     AccountId INT NOT NULL,
@@ -924,7 +943,27 @@ CREATE TABLE HB_tblInvoicePayments (
     Amount FLOAT NOT NULL DEFAULT 0,
     PaymentDate DATETIME NOT NULL DEFAULT (GETDATE()),
     EmployeeId INT NOT NULL DEFAULT 0,
-    Comments NVARCHAR(MAX) NOT NULL DEFAULT N''
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CardId INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A customer's stored payment card (CardId is what payments made with it keep). CardNumber holds the card's
+-- last four digits only; GatewayToken (encrypted) is the payment gateway's reference for charging it.
+-- IsEnabled 0: kept for the records of past payments but no longer offered.
+CREATE TABLE HB_tblCreditCards (
+    CardId INT IDENTITY(1,1) PRIMARY KEY,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    CardType NVARCHAR(50) NOT NULL DEFAULT N'',
+    CardHolderName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CardNumber NVARCHAR(4) NOT NULL DEFAULT N'',
+    ExpiryMonth INT NOT NULL DEFAULT 0,
+    ExpiryYear INT NOT NULL DEFAULT 0,
+    GatewayToken NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0,
+    IsEnabled BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 
@@ -1057,6 +1096,8 @@ CREATE TABLE HB_tblADUserAccountTypes (
 )
 GO
 
+-- A directory user of a hosted organisation. OnPremisesSID: the user's SID in the customer's own directory when the
+-- AD Sync agent brought the user from there (empty otherwise).
 CREATE TABLE HB_tblADUsers (
     ADUserId INT IDENTITY(1,1) PRIMARY KEY,
     ADDomainId INT NOT NULL DEFAULT 0,
@@ -1067,6 +1108,22 @@ CREATE TABLE HB_tblADUsers (
     DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
     AccountTypeId INT NOT NULL DEFAULT 1,
     Enabled BIT NOT NULL DEFAULT 1,
+    OnPremisesSID NVARCHAR(200) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A hosted organisation (organisational unit) of Active Directory hosting: the subscription it belongs to and the
+-- customer and company that own it. ADSyncEnabled: its directory is synchronised from the customer's own Active
+-- Directory by the AD Sync agent, which last did so at LastADSyncDate.
+CREATE TABLE HB_tblHostedOrgs (
+    HostedOrgId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ADSyncEnabled BIT NOT NULL DEFAULT 0,
+    LastADSyncDate DATETIME NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1123,6 +1180,24 @@ CREATE TABLE HB_tblVPSAccounts (
     VPSState INT NOT NULL DEFAULT 1,
     VPSStateDescription NVARCHAR(MAX) NOT NULL DEFAULT N'',
     UpdatedDate DATETIME NULL
+)
+GO
+
+-- ============================================================================================
+-- Spam filters
+-- ============================================================================================
+
+-- A spam-filter server (ServerType "OSS" for the open-source filter) and the agent it is commanded through
+-- (AgentURL). SecurityKey (encrypted) is the secret the server sends to ask for a re-initialisation;
+-- LastReinitDate when it last did (DBCore.SPAMFilters.Common).
+CREATE TABLE HB_tblSpamFilterServers (
+    ServerId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerName NVARCHAR(200) NOT NULL,
+    ServerType NVARCHAR(20) NOT NULL DEFAULT N'OSS',
+    AgentURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    SecurityKey NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1,
+    LastReinitDate DATETIME NULL
 )
 GO
 

@@ -19,6 +19,14 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The hosted organisation row (HB_tblHostedOrgs): HostedOrgId, SubscriptionId, CustomerID (the
+        ''' owning customer), CompanyId, OrganizationName. No row when there is none.
+        ''' </summary>
+        Public Shared Function GetHostedOrg(ByVal HostedOrgId As Object) As SqlDataReader
+            Return General.ReadRowById(Nothing, "HB_tblHostedOrgs", "HostedOrgId", HostedOrgId)
+        End Function
+
+        ''' <summary>
         ''' The account type row: AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity.
         ''' </summary>
         Public Shared Function GetUserAccountType(ByVal AccountTypeId As Object) As SqlDataReader

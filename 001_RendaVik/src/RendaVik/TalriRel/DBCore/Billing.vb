@@ -261,6 +261,46 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Stored cards"
+
+        ''' <summary>
+        ''' A stored payment card of one of the company's customers (HB_tblCreditCards: CardId,
+        ''' CustomerId, CardType, CardHolderName, CardNumber — the last four digits —, ExpiryMonth,
+        ''' ExpiryYear, IsDefault, IsEnabled). No row when the card is not of the company's customers.
+        ''' </summary>
+        Public Shared Function GetCreditCardDetail(ByVal CardId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT CardId, CustomerId, CompanyId, CardType, CardHolderName, CardNumber, ExpiryMonth, ExpiryYear, IsDefault, IsEnabled " &
+                "FROM HB_tblCreditCards WHERE CardId = @CardId AND CompanyId = @CompanyId",
+                General.Param("@CardId", General.ToInt(CardId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' Deletes a stored card. A card that paid invoices is kept for the records of those payments:
+        ''' deleting it throws InvalidOperationException (disable it instead).
+        ''' </summary>
+        Public Shared Sub DelteCreditCards(ByVal CardId As Object)
+            Dim id As Integer = General.ToInt(CardId)
+            If General.ToInt(General.ExecuteScalar(Nothing, "SELECT COUNT(*) FROM HB_tblInvoicePayments WHERE CardId = @CardId",
+                                                   General.Param("@CardId", id))) > 0 Then
+                Throw New InvalidOperationException("Card " & id & " paid invoices and is kept for their records.")
+            End If
+            General.ExecuteNonQuery(Nothing, "DELETE FROM HB_tblCreditCards WHERE CardId = @CardId", General.Param("@CardId", id))
+        End Sub
+
+        ''' <summary>
+        ''' Offers a stored card for payments again (Enabled True) or no longer; a disabled card is no
+        ''' longer the customer's default.
+        ''' </summary>
+        Public Shared Sub DisableCreditCard(ByVal CardId As Object, ByVal Enabled As Boolean)
+            General.ExecuteNonQuery(Nothing,
+                "UPDATE HB_tblCreditCards SET IsEnabled = @Enabled, IsDefault = CASE WHEN @Enabled = 1 THEN IsDefault ELSE 0 END WHERE CardId = @CardId",
+                General.Param("@Enabled", Enabled), General.Param("@CardId", General.ToInt(CardId)))
+        End Sub
+
+#End Region
+
 #Region "Credits and balance"
 
         ''' <summary>

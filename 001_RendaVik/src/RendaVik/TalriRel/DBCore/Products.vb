@@ -51,9 +51,19 @@ Namespace RendaVik.TalriRel.DBCore
         ''' PackageTypeName, Trans_Id (the resource key of the type's display name) and IsActive.
         ''' </summary>
         Public Shared Function GetPackageTypesDT() As DataTable
-            Return General.FillTable(Nothing, "PackageTypes",
-                "SELECT PackageTypeId, PackageTypeName, Trans_Id, IsActive FROM HB_tblPackageTypes ORDER BY PackageTypeId")
+            Return General.FillTable(Nothing, "PackageTypes", PackageTypesQuery)
         End Function
+
+        ''' <summary>
+        ''' The package types (as GetPackageTypesDT) in the named table of the DataSet, which is returned.
+        ''' </summary>
+        Public Shared Function GetPackageTypes(ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, TableName, Nothing, PackageTypesQuery)
+            Return Ds
+        End Function
+
+        Private Const PackageTypesQuery As String = "SELECT PackageTypeId, PackageTypeName, Trans_Id, IsActive FROM HB_tblPackageTypes ORDER BY PackageTypeId"
 
         ''' <summary>
         ''' The provider (ProviderId of the package) of a sold package, as a String. Throws "No record

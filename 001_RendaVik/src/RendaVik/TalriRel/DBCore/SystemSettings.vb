@@ -400,6 +400,27 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@Culture", If(Culture, String.Empty).Trim()))
         End Function
 
+        ''' <summary>
+        ''' The active languages a company's pages can be shown in, by name: LanguageId, LanguageCode
+        ''' (e.g. "en-us"), LanguageName, and the two as one text "English (en-us)" in the column the
+        ''' language pickers read, named "LanguageName & ' (' & LanguageCode & ')'". Every company offers
+        ''' the installation's active languages; CompanyId names the company asking.
+        ''' </summary>
+        Public Shared Function GetLanguages(ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT l.LanguageId, l.Code AS LanguageCode, l.Name AS LanguageName, l.Name + N' (' + l.Code + N')' AS [LanguageName & ' (' & LanguageCode & ')'] " &
+                "FROM HB_tblLanguages l INNER JOIN HB_tblCompanies c ON c.CompanyId = @CompanyId WHERE l.IsActive = 1 ORDER BY l.Name",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' The active countries, by name: CountryId, CountryName, Country_ISO_2, Country_ISO_3.
+        ''' </summary>
+        Public Shared Function GetCountries() As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT CountryId, CountryName, Country_ISO_2, Country_ISO_3 FROM HB_tblCountries WHERE IsActive = 1 ORDER BY CountryName")
+        End Function
+
 #End Region
 
 #Region "Time zones"
@@ -414,6 +435,26 @@ Namespace RendaVik.TalriRel.DBCore
             General.FillDataSet(Ds, TableName, Nothing,
                 "SELECT DisplayName AS [Text], TimeZone AS [Value], UTCOffsetMinutes FROM HB_tblTimeZones ORDER BY UTCOffsetMinutes, DisplayName")
             Return Ds
+        End Function
+
+        ''' <summary>
+        ''' The time zones for a picker, by UTC offset: TimeZoneId, TimeZoneTime (the display name, e.g.
+        ''' "(UTC+01:00) Amsterdam, Berlin…") and TimeZone (the Windows time-zone id).
+        ''' </summary>
+        Public Shared Function GetTimeZones() As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT TimeZoneId, DisplayName AS TimeZoneTime, TimeZone FROM HB_tblTimeZones ORDER BY UTCOffsetMinutes, DisplayName")
+        End Function
+
+        ''' <summary>
+        ''' The time zone a company works in (its TimeZone): TimeZoneId, TimeZoneTime, TimeZone. No row when
+        ''' the company's time zone is not in the list.
+        ''' </summary>
+        Public Shared Function GetCompanyDefaultTimezone(ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT t.TimeZoneId, t.DisplayName AS TimeZoneTime, t.TimeZone FROM HB_tblTimeZones t " &
+                "INNER JOIN HB_tblCompanies c ON c.TimeZone = t.TimeZone WHERE c.CompanyId = @CompanyId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
         End Function
 
 #End Region
@@ -568,6 +609,18 @@ Namespace RendaVik.TalriRel.DBCore
         ''' </summary>
         Public Shared Function EncryptLogin(ByVal Login As String) As String
             Return Utility.Utility.Encrypt(If(Login, String.Empty).Trim().ToLowerInvariant())
+        End Function
+
+        ''' <summary>
+        ''' The address of the passwordless (FIDO2 / WebAuthn) sign-in service, without a trailing "/"
+        ''' (appSetting "PasswordlessAuthAppUrl"). Throws ConfigurationErrorsException when it is not set.
+        ''' </summary>
+        Public Shared Function PasswordlessAuthAppUrl() As String
+            Dim url As String = ConfigurationManager.AppSettings("PasswordlessAuthAppUrl")
+            If String.IsNullOrWhiteSpace(url) Then
+                Throw New ConfigurationErrorsException("The passwordless sign-in service's address (appSetting ""PasswordlessAuthAppUrl"") is not set.")
+            End If
+            Return url.Trim().TrimEnd("/"c)
         End Function
 
 #End Region
