@@ -64,6 +64,30 @@ Partial Public Class Helper
         Return HttpContext.Current.Session("IsSubReseller")
     End Function
 
+    ''' <summary>
+    ''' The signed-in member of staff when it is a sub-reseller's (its EmployeeId, which the
+    ''' sub-reseller's lists and figures are narrowed by), else "0".
+    ''' </summary>
+    Public Shared ReadOnly Property SubResellerId As String
+        Get
+            If IsSubReseller() Then Return Convert.ToString(HttpContext.Current.Session("EmployeeId"))
+            Return "0"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The role of the signed-in member of staff (HB_tblEmployees.RoleId), 0 for customers.
+    ''' </summary>
+    Public Shared ReadOnly Property StaffRoleId As Integer
+        Get
+            If Not IsLoggedInAsEmployee() Then Return 0
+            Using employee As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(HttpContext.Current.Session("EmployeeId"))
+                If employee.Read() Then Return CInt(employee("RoleId"))
+            End Using
+            Return 0
+        End Get
+    End Property
+
 #End Region
 
 End Class

@@ -572,10 +572,50 @@ CREATE TABLE HB_tblO365PackageOffers (
 )
 GO
 
+-- A domain-name extension a company sells (TLD without its dot) and the registrar it is registered through
+-- (RegistrarId: HB_tblDomainRegistrars, 0 none).
 CREATE TABLE HB_tblDomainTLDs (
     TLDID INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL DEFAULT 1,
     TLD NVARCHAR(50) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1,
+    RegistrarId INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A domain registrar of a company (1: the provider's, usable by every company) and the address of its API, which
+-- answers {"command": "check", "domain": name} with {"available": true|false}
+-- (BusinessObjects.DomainRegistrars.General).
+CREATE TABLE HB_tblDomainRegistrars (
+    RegistrarId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL DEFAULT 1,
+    RegistrarName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ApiURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- What registries ask about a domain: the categories of TLDs, the purpose of a registration (.us nexus) and the
+-- registrant's legal type (.ca).
+CREATE TABLE HB_tblTLDCategories (
+    Id INT NOT NULL PRIMARY KEY,
+    Name NVARCHAR(100) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblTLDPurposes (
+    Id INT NOT NULL PRIMARY KEY,
+    PurposeCode NVARCHAR(10) NOT NULL,
+    Name NVARCHAR(200) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+CREATE TABLE HB_tblTLDLegalTypes (
+    Id INT NOT NULL PRIMARY KEY,
+    LegalTypeCode NVARCHAR(10) NOT NULL,
+    Name NVARCHAR(200) NOT NULL,
     IsActive BIT NOT NULL DEFAULT 1
 )
 GO
@@ -648,6 +688,27 @@ CREATE TABLE HB_tblSubscriptions (
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
     UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- What a subscription uses of a kind of resource it is limited in (ResourceKind: Mailbox, SkypeUser, CRMUser,
+-- SharePointUser, Database, DatabaseUser, PleskDomain...), as last counted on its server; the dashboard sums them.
+CREATE TABLE HB_tblSubscriptionResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ResourceKind NVARCHAR(50) NOT NULL,
+    Used INT NOT NULL DEFAULT 0,
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- What a package allows of a kind of resource (the same ResourceKind names); a subscription using more is over
+-- its quota.
+CREATE TABLE HB_tblPackageResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ResourceKind NVARCHAR(50) NOT NULL,
+    Quota INT NOT NULL DEFAULT 0
 )
 GO
 
@@ -993,7 +1054,8 @@ CREATE TABLE HB_tblResellerCommissionDetails (
 )
 GO
 
--- A reseller company's commission ledger. TransTypeId: 0 commission earned, 1 credit issued.
+-- A reseller company's commission ledger. TransTypeId: 0 commission earned, 1 credit issued (taken back), 2 bonus
+-- granted, 3 paid out to the reseller (DBCore.ResellerHosting.GetResellerComissionSummary sums them).
 CREATE TABLE HB_tblResellerCommissionTrans (
     TransId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -1180,6 +1242,61 @@ CREATE TABLE HB_tblVPSAccounts (
     VPSState INT NOT NULL DEFAULT 1,
     VPSStateDescription NVARCHAR(MAX) NOT NULL DEFAULT N'',
     UpdatedDate DATETIME NULL
+)
+GO
+
+-- ============================================================================================
+-- Skype for Business
+-- ============================================================================================
+
+-- A Skype for Business server and the agent it is commanded through (AgentURL).
+CREATE TABLE HB_tblLyncServers (
+    ServerId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerName NVARCHAR(200) NOT NULL,
+    AgentURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A Skype for Business subscription (SubscriptionId) and the server it is hosted on.
+CREATE TABLE HB_tblLyncHosting (
+    LyncHostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ServerId INT NOT NULL,
+    SIPDomain NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- A company's group of telephone numbers, and the provider's pool of numbers (PhoneGroupId 0: available).
+CREATE TABLE HB_tblLyncPhoneGroups (
+    PhoneGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    GroupName NVARCHAR(200) NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+CREATE TABLE HB_tblLyncPhoneNumbers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PhoneNumber NVARCHAR(20) NOT NULL,
+    PhoneGroupId INT NOT NULL DEFAULT 0
+)
+GO
+
+-- ============================================================================================
+-- Help desk
+-- ============================================================================================
+
+-- A help-desk ticket of a company's customer, handled by AssignedEmployeeId (0: nobody yet).
+CREATE TABLE HB_tblTickets (
+    TicketId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AssignedEmployeeId INT NOT NULL DEFAULT 0,
+    Subject NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsClosed BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ClosedDate DATETIME NULL
 )
 GO
 
@@ -1397,6 +1514,30 @@ INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLe
 GO
 
 INSERT INTO HB_tblResellerSignupSettings (LanguageId, SubscriptionResellerLabel, CommissionResellerLabel) VALUES (1, N'Subscription Reseller', N'Commission Reseller')
+GO
+
+INSERT INTO HB_tblTLDCategories (Id, Name) VALUES (1, N'Generic')
+INSERT INTO HB_tblTLDCategories (Id, Name) VALUES (2, N'Country code')
+INSERT INTO HB_tblTLDCategories (Id, Name) VALUES (3, N'Sponsored')
+INSERT INTO HB_tblTLDCategories (Id, Name) VALUES (4, N'New generic')
+GO
+
+INSERT INTO HB_tblTLDPurposes (Id, PurposeCode, Name) VALUES (1, N'P1', N'Business use for profit')
+INSERT INTO HB_tblTLDPurposes (Id, PurposeCode, Name) VALUES (2, N'P2', N'Non-profit business, club, association or religious organisation')
+INSERT INTO HB_tblTLDPurposes (Id, PurposeCode, Name) VALUES (3, N'P3', N'Personal use')
+INSERT INTO HB_tblTLDPurposes (Id, PurposeCode, Name) VALUES (4, N'P4', N'Educational purposes')
+INSERT INTO HB_tblTLDPurposes (Id, PurposeCode, Name) VALUES (5, N'P5', N'Government purposes')
+GO
+
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (1, N'CCO', N'Corporation')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (2, N'CCT', N'Citizen')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (3, N'RES', N'Permanent resident')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (4, N'GOV', N'Government or government entity')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (5, N'EDU', N'Educational institution')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (6, N'ASS', N'Unincorporated association')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (7, N'PRT', N'Partnership')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (8, N'TRS', N'Trust')
+INSERT INTO HB_tblTLDLegalTypes (Id, LegalTypeCode, Name) VALUES (9, N'TDM', N'Trademark owner')
 GO
 
 INSERT INTO HB_tblLeadTypes (LeadTypeId, LeadTypeName, IsActive) VALUES (1, N'Contact Us', 1)

@@ -506,7 +506,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' <summary>
         ''' Runs the work on one connection in one transaction: all of it is written or none.
         ''' </summary>
-        Protected Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
+        Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
             Dim connection As SqlConnection = General.GetConnection()
             Dim transaction As SqlTransaction = Nothing
             Try

@@ -375,6 +375,14 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+
+        ''' <summary>
+        ''' True when every module of the installation (HB_tblModules) is switched off.
+        ''' </summary>
+        Public Shared Function AreAllModulesDisabled() As Boolean
+            Return General.ToInt(General.ExecuteScalar(Nothing, "SELECT COUNT(*) FROM HB_tblModules WHERE IsEnable = 1")) = 0
+        End Function
+
     End Class
 
 End Namespace

@@ -85,6 +85,36 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@TransTypeId", TransTypeId))
         End Sub
 
+
+        ''' <summary>
+        ''' A reseller company's commission account per payment group, from its ledger
+        ''' (HB_tblResellerCommissionTrans): PGName, CurrencySymbol, TotalIncome (commission earned),
+        ''' Bonuses, Deductions (credits taken back), NetIncome, AmountPaid (paid out to the reseller)
+        ''' and BalanceAmount (still owed). The ledger is CompanyId's, or with ResellerId that of one of
+        ''' its resellers; PGId narrows it to one payment group (empty: all). For a sub-reseller's staff
+        ''' member (SubResellerId, the employee) the ledger must be the staff member's company's, and a
+        ''' StaffRoleId must be a role of CompanyId; otherwise there are no rows.
+        ''' </summary>
+        Public Shared Function GetResellerComissionSummary(ByVal CompanyId As Object, ByVal ResellerId As Object, ByVal PGId As String,
+                                                           ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As DataTable
+            Dim company As Integer = General.ToInt(CompanyId)
+            Dim reseller As Integer = General.ToInt(ResellerId)
+            Dim ledger As Integer = If(reseller > 0, reseller, company)
+            Return General.FillTable(Nothing, "CommissionSummary",
+                "SELECT g.PGName, g.CurrencySymbol, t.TotalIncome, t.Bonuses, t.Deductions, t.TotalIncome + t.Bonuses - t.Deductions AS NetIncome, " &
+                "t.AmountPaid, t.TotalIncome + t.Bonuses - t.Deductions - t.AmountPaid AS BalanceAmount FROM (" &
+                "SELECT PGID, SUM(CASE WHEN TransTypeId = 0 THEN Amount ELSE 0 END) AS TotalIncome, SUM(CASE WHEN TransTypeId = 2 THEN Amount ELSE 0 END) AS Bonuses, " &
+                "SUM(CASE WHEN TransTypeId = 1 THEN Amount ELSE 0 END) AS Deductions, SUM(CASE WHEN TransTypeId = 3 THEN Amount ELSE 0 END) AS AmountPaid " &
+                "FROM HB_tblResellerCommissionTrans WHERE CompanyId = @Ledger AND (@PGId <= 0 OR PGID = @PGId) GROUP BY PGID) t " &
+                "INNER JOIN HB_tblPaymentGroups g ON g.PGID = t.PGID " &
+                "WHERE (@Ledger = @CompanyId OR EXISTS (SELECT 1 FROM HB_tblCompanies c WHERE c.CompanyId = @Ledger AND c.ParentCompanyId = @CompanyId)) " &
+                "AND (@SubResellerId <= 0 OR @Ledger = (SELECT e.CompanyId FROM HB_tblEmployees e WHERE e.EmployeeId = @SubResellerId)) " &
+                "AND (@StaffRoleId <= 0 OR EXISTS (SELECT 1 FROM HB_tblRoles r WHERE r.RoleId = @StaffRoleId AND r.CompanyId = @CompanyId)) " &
+                "ORDER BY g.PGName",
+                General.Param("@Ledger", ledger), General.Param("@CompanyId", company), General.Param("@PGId", General.ToInt(PGId)),
+                General.Param("@SubResellerId", General.ToInt(SubResellerId)), General.Param("@StaffRoleId", General.ToInt(StaffRoleId)))
+        End Function
+
     End Class
 
 End Namespace

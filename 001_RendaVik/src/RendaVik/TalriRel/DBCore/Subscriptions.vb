@@ -286,6 +286,28 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+
+        ''' <summary>
+        ''' How many reseller accounts (ResellerCount) and end customers (CustomerCount) of the company
+        ''' ("-1": the provider) have an active subscription that uses more of a resource than its package
+        ''' allows (HB_tblSubscriptionResources against HB_tblPackageResources); one customer only when
+        ''' CustomerId is above 0. With Cmd it is read on the caller's command.
+        ''' </summary>
+        Public Shared Function SubscriptionResourcesOverUsedClientCount(ByVal Cmd As SqlCommand, ByVal CompanyId As Object, ByVal CustomerId As Object) As SqlDataReader
+            Dim company As Integer = General.ToInt(CompanyId)
+            Const overUsed As String =
+                "EXISTS (SELECT 1 FROM HB_tblSubscriptions s INNER JOIN HB_tblSoldPackages sp ON sp.SoldPackageId = s.SoldPackageId " &
+                "INNER JOIN HB_tblSubscriptionResources r ON r.SubscriptionId = s.Id " &
+                "INNER JOIN HB_tblPackageResources q ON q.PackageId = sp.PackageId AND q.ResourceKind = r.ResourceKind " &
+                "WHERE s.CustomerId = cu.CustomerId AND s.IsCancelled = 0 AND r.Used > q.Quota)"
+            Return General.ExecuteReader(Cmd,
+                "SELECT (SELECT COUNT(*) FROM HB_tblCustomers cu WHERE cu.CompanyId = @CompanyId AND cu.StillCustomer = 1 AND cu.OwnerId <> 0 AND cu.OwnerId <> cu.CompanyId " &
+                "AND (@CustomerId <= 0 OR cu.CustomerId = @CustomerId) AND " & overUsed & ") AS ResellerCount, " &
+                "(SELECT COUNT(*) FROM HB_tblCustomers cu WHERE cu.CompanyId = @CompanyId AND cu.StillCustomer = 1 AND cu.OwnerId = 0 " &
+                "AND (@CustomerId <= 0 OR cu.CustomerId = @CustomerId) AND " & overUsed & ") AS CustomerCount",
+                General.Param("@CompanyId", If(company <= 0, 1, company)), General.Param("@CustomerId", General.ToInt(CustomerId)))
+        End Function
+
     End Class
 
 End Namespace

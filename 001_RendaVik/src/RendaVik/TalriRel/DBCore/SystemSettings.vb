@@ -570,6 +570,181 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Dashboard"
+
+        ''' <summary>
+        ''' True when the employee's role grants the permission (one of the ids AccessAllowedList
+        ''' lists). Customers and unknown accounts have no permissions.
+        ''' </summary>
+        Public Shared Function AccessAllowed(ByVal EmployeeId As Object, ByVal PermissionId As String) As Boolean
+            Return AccessAllowedList(EmployeeId).Contains("," & If(PermissionId, String.Empty).Trim() & ",")
+        End Function
+
+        ''' <summary>
+        ''' The number of active reseller accounts the company sells to ("-1" and "0" mean the
+        ''' provider), within the dashboard's scope (see <see cref="DashboardScope"/>).
+        ''' </summary>
+        Public Shared Function GetTotalResellerCustomers(ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
+            Return CountInScope("SELECT COUNT(*) FROM HB_tblCustomers cu WHERE cu.StillCustomer = 1 AND cu.OwnerId <> 0 AND cu.OwnerId <> cu.CompanyId",
+                                CompanyId, SubResellerId, StaffRoleId)
+        End Function
+
+        ''' <summary>
+        ''' The number of the company's active end customers, within the dashboard's scope.
+        ''' </summary>
+        Public Shared Function GetTotalEndCustomers(ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
+            Return CountInScope("SELECT COUNT(*) FROM HB_tblCustomers cu WHERE cu.StillCustomer = 1 AND cu.OwnerId = 0",
+                                CompanyId, SubResellerId, StaffRoleId)
+        End Function
+
+        ''' <summary>
+        ''' The number of the company's active subscriptions (neither pending, suspended nor
+        ''' cancelled) of the services the caller may see: each flag lets in its service's package
+        ''' types (SIP hosting counts when either SIP flag is set).
+        ''' </summary>
+        Public Shared Function GetTotalSubscriptions(ByVal CompanyId As Object, ByVal Exchange As Boolean, ByVal Lync As Boolean, ByVal SubResellerId As Object,
+                                                     ByVal CRM As Boolean, ByVal SharePoint As Boolean, ByVal StaffRoleId As Object, ByVal WebHosting As Boolean,
+                                                     ByVal MiscHosting As Boolean, ByVal ActiveDirectory As Boolean, ByVal DedicatedHosting As Boolean,
+                                                     ByVal SSL As Boolean, ByVal DomainNames As Boolean, ByVal VPS As Boolean, ByVal Office365 As Boolean,
+                                                     ByVal RDS As Boolean, ByVal WorkFolders As Boolean, ByVal SIPHosting As Boolean, ByVal SIPManaged As Boolean) As Integer
+            Dim types As New List(Of Integer)
+            Dim add = Sub(allowed As Boolean, type As Utility.Constants.PackageTypes)
+                          If allowed Then types.Add(CInt(type))
+                      End Sub
+            add(Exchange, Utility.Constants.PackageTypes.Exchange) : add(Lync, Utility.Constants.PackageTypes.Lync)
+            add(CRM, Utility.Constants.PackageTypes.CRM) : add(SharePoint, Utility.Constants.PackageTypes.SharePoint)
+            add(WebHosting, Utility.Constants.PackageTypes.WebHosting) : add(MiscHosting, Utility.Constants.PackageTypes.MiscHosting)
+            add(ActiveDirectory, Utility.Constants.PackageTypes.ActiveDirectory) : add(DedicatedHosting, Utility.Constants.PackageTypes.DedicatedHosting)
+            add(SSL, Utility.Constants.PackageTypes.SSLCertificate) : add(DomainNames, Utility.Constants.PackageTypes.DomainNames)
+            add(VPS, Utility.Constants.PackageTypes.VPS) : add(Office365, Utility.Constants.PackageTypes.Office365)
+            add(RDS, Utility.Constants.PackageTypes.RDS) : add(WorkFolders, Utility.Constants.PackageTypes.Workfolders)
+            add(SIPHosting OrElse SIPManaged, Utility.Constants.PackageTypes.SIPHosting)
+            If types.Count = 0 Then Return 0
+            Return CountInScope("SELECT COUNT(*) FROM HB_tblSubscriptions s INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
+                                "WHERE s.IsCancelled = 0 AND s.IsPending = 0 AND s.IsSuspended = 0 AND s.PackageTypeId IN (" & String.Join(", ", types) & ")",
+                                CompanyId, SubResellerId, StaffRoleId)
+        End Function
+
+        ''' <summary>
+        ''' The number of the company's invoices that are not cancelled, within the dashboard's scope.
+        ''' </summary>
+        Public Shared Function GetTotalInvoices(ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
+            Return CountInScope("SELECT COUNT(*) FROM HB_tblInvoices i INNER JOIN HB_tblCustomers cu ON cu.CustomerId = i.CustomerId WHERE i.Status <> 3",
+                                CompanyId, SubResellerId, StaffRoleId)
+        End Function
+
+        ''' <summary>
+        ''' The number of payments received on the company's invoices, within the dashboard's scope.
+        ''' </summary>
+        Public Shared Function GetTotalPayments(ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
+            Return CountInScope("SELECT COUNT(*) FROM HB_tblInvoicePayments p INNER JOIN HB_tblCustomers cu ON cu.CustomerId = p.CustomerId WHERE 1 = 1",
+                                CompanyId, SubResellerId, StaffRoleId)
+        End Function
+
+        ''' <summary>
+        ''' The company's open help-desk tickets the employee handles: all of them for a super-admin,
+        ''' otherwise those assigned to the employee or to nobody.
+        ''' </summary>
+        Public Shared Function GetTotalOpenTickets(ByVal CompanyId As Object, ByVal EmployeeId As Object) As Integer
+            Return CountTickets(CompanyId, EmployeeId, False)
+        End Function
+
+        ''' <summary>
+        ''' The company's closed help-desk tickets the employee handles (as GetTotalOpenTickets).
+        ''' </summary>
+        Public Shared Function GetTotalClosedTickets(ByVal CompanyId As Object, ByVal EmployeeId As Object) As Integer
+            Return CountTickets(CompanyId, EmployeeId, True)
+        End Function
+
+        Private Shared Function CountTickets(ByVal CompanyId As Object, ByVal EmployeeId As Object, ByVal Closed As Boolean) As Integer
+            Return General.ToInt(General.ExecuteScalar(Nothing,
+                "SELECT COUNT(*) FROM HB_tblTickets t WHERE t.CompanyId = @CompanyId AND t.IsClosed = @Closed " &
+                "AND (t.AssignedEmployeeId IN (0, @EmployeeId) OR EXISTS (SELECT 1 FROM HB_tblEmployees e INNER JOIN HB_tblRoles r ON r.RoleId = e.RoleId " &
+                "WHERE e.EmployeeId = @EmployeeId AND r.IsSuperAdmin = 1))",
+                General.Param("@CompanyId", DashboardCompany(CompanyId)), General.Param("@Closed", Closed), General.Param("@EmployeeId", General.ToInt(EmployeeId))))
+        End Function
+
+        ''' <summary>
+        ''' The usage figures of the dashboard in one row of the named table of the DataSet: the
+        ''' active subscriptions of each service (WebCount, DomainNameCount, CRMOrgCount, ExchOrgCount,
+        ''' SPOrgCount, OCSOrgCount, VPSCount, O365Count, WFHOrgCount, WorkFoldersCount, RDSOrgCount,
+        ''' SIPAccountsCount, HVoiceAccountsCount), the hosted organisations and directory users
+        ''' (ADOrgCount, ADUserCount) and the resources the subscriptions use (HB_tblSubscriptionResources:
+        ''' DBCount, DBUserCount, PleskDomainsCount, CRMUserCount, ExchMBCount, SPUserCount,
+        ''' OCSUserCount). Of the company ("-1": the provider) and, when CustomerId is above 0, of that
+        ''' customer, within the dashboard's scope.
+        ''' </summary>
+        Public Shared Sub GetUsageCountForReports(ByVal CompanyId As Object, ByVal CustomerId As Object, ByVal SubResellerID As Object,
+                                                  ByVal Ds As DataSet, ByVal TableName As String, ByVal StaffRoleId As Object)
+            Dim parameters As New List(Of SqlParameter)
+            Dim scope As String = DashboardScope(CompanyId, SubResellerID, StaffRoleId, parameters)
+            Dim customer As Integer = General.ToInt(CustomerId)
+            If customer > 0 Then scope &= " AND cu.CustomerId = @CustomerId"
+            parameters.Add(General.Param("@CustomerId", customer))
+            Dim active As String = "FROM HB_tblSubscriptions s INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND " & scope
+            Dim columns As New List(Of String)
+            For Each figure In {New With {.Name = "WebCount", .Type = Utility.Constants.PackageTypes.WebHosting},
+                                New With {.Name = "DomainNameCount", .Type = Utility.Constants.PackageTypes.DomainNames},
+                                New With {.Name = "CRMOrgCount", .Type = Utility.Constants.PackageTypes.CRM},
+                                New With {.Name = "ExchOrgCount", .Type = Utility.Constants.PackageTypes.Exchange},
+                                New With {.Name = "SPOrgCount", .Type = Utility.Constants.PackageTypes.SharePoint},
+                                New With {.Name = "OCSOrgCount", .Type = Utility.Constants.PackageTypes.Lync},
+                                New With {.Name = "VPSCount", .Type = Utility.Constants.PackageTypes.VPS},
+                                New With {.Name = "O365Count", .Type = Utility.Constants.PackageTypes.Office365},
+                                New With {.Name = "WFHOrgCount", .Type = Utility.Constants.PackageTypes.WorkFromHome},
+                                New With {.Name = "WorkFoldersCount", .Type = Utility.Constants.PackageTypes.Workfolders},
+                                New With {.Name = "RDSOrgCount", .Type = Utility.Constants.PackageTypes.RDS},
+                                New With {.Name = "SIPAccountsCount", .Type = Utility.Constants.PackageTypes.SIPHosting},
+                                New With {.Name = "HVoiceAccountsCount", .Type = Utility.Constants.PackageTypes.HostedVoice}}
+                columns.Add("(SELECT COUNT(*) " & active & " AND s.PackageTypeId = " & CInt(figure.Type) & ") AS " & figure.Name)
+            Next
+            For Each figure In {New With {.Name = "DBCount", .Kind = "Database"}, New With {.Name = "DBUserCount", .Kind = "DatabaseUser"},
+                                New With {.Name = "PleskDomainsCount", .Kind = "PleskDomain"}, New With {.Name = "CRMUserCount", .Kind = "CRMUser"},
+                                New With {.Name = "ExchMBCount", .Kind = "Mailbox"}, New With {.Name = "SPUserCount", .Kind = "SharePointUser"},
+                                New With {.Name = "OCSUserCount", .Kind = "SkypeUser"}}
+                columns.Add("(SELECT ISNULL(SUM(r.Used), 0) FROM HB_tblSubscriptionResources r INNER JOIN HB_tblSubscriptions s ON s.Id = r.SubscriptionId " &
+                            "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND r.ResourceKind = N'" & figure.Kind & "' AND " & scope & ") AS " & figure.Name)
+            Next
+            columns.Add("(SELECT COUNT(*) FROM HB_tblHostedOrgs o INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId WHERE cu.StillCustomer = 1 AND " & scope & ") AS ADOrgCount")
+            columns.Add("(SELECT COUNT(*) FROM HB_tblADUsers u INNER JOIN HB_tblHostedOrgs o ON o.HostedOrgId = u.HostedOrgId " &
+                        "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId WHERE cu.StillCustomer = 1 AND " & scope & ") AS ADUserCount")
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, TableName, Nothing, "SELECT " & String.Join(", ", columns), parameters.ToArray())
+        End Sub
+
+        ''' <summary>
+        ''' Counts the rows of a query on customers (alias cu) within the dashboard's scope; the query
+        ''' ends with its WHERE conditions, to which the scope is added.
+        ''' </summary>
+        Private Shared Function CountInScope(ByVal Sql As String, ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
+            Dim parameters As New List(Of SqlParameter)
+            Dim scope As String = DashboardScope(CompanyId, SubResellerId, StaffRoleId, parameters)
+            Return General.ToInt(General.ExecuteScalar(Nothing, Sql & " AND " & scope, parameters.ToArray()))
+        End Function
+
+        ''' <summary>
+        ''' The customers (alias cu) a dashboard of the company shows: the company's own ("-1" and "0":
+        ''' the provider's); for a sub-reseller's staff member (SubResellerId, the employee) only the
+        ''' customers of the staff member's company; nothing for a StaffRoleId that is not a role of the
+        ''' company.
+        ''' </summary>
+        Friend Shared Function DashboardScope(ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object,
+                                              ByVal Parameters As List(Of SqlParameter)) As String
+            Parameters.Add(General.Param("@ScopeCompanyId", DashboardCompany(CompanyId)))
+            Parameters.Add(General.Param("@SubResellerId", General.ToInt(SubResellerId)))
+            Parameters.Add(General.Param("@StaffRoleId", General.ToInt(StaffRoleId)))
+            Return "cu.CompanyId = @ScopeCompanyId " &
+                   "AND (@SubResellerId <= 0 OR cu.CompanyId = (SELECT e.CompanyId FROM HB_tblEmployees e WHERE e.EmployeeId = @SubResellerId)) " &
+                   "AND (@StaffRoleId <= 0 OR EXISTS (SELECT 1 FROM HB_tblRoles sr WHERE sr.RoleId = @StaffRoleId AND sr.CompanyId = @ScopeCompanyId))"
+        End Function
+
+        Private Shared Function DashboardCompany(ByVal CompanyId As Object) As Integer
+            Dim id As Integer = General.ToInt(CompanyId)
+            Return If(id <= 0, 1, id)
+        End Function
+
+#End Region
+
 #Region "API users and sign-in"
 
         ''' <summary>
