@@ -161,7 +161,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                 If current.IsSuspend = Suspend Then
                     Return New ResponseArguments(title, ResponseCodes.NoChangesToApply, If(Suspend, "Customer is already suspended.", "Customer is not suspended."), False)
                 End If
-                InTransaction(
+                General.InTransaction(
                     Sub(cmd)
                         General.ExecuteNonQuery(cmd,
                             "UPDATE HB_tblCustomers SET IsSuspend = @Suspend, SuspendReason = @Reason, StatusChangedByEmployeeId = @EmployeeId, StatusChangedDate = GETDATE() " &
@@ -203,7 +203,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                     Return New ResponseArguments(Title, ResponseCodes.Record_Not_Found, "No " & If(IsReseller, "reseller", "customer") & " signs in as '" & LoginName & "'.", False)
                 End If
                 Dim password As String = Utility.Utility.Encrypt(NewPassword)
-                InTransaction(
+                General.InTransaction(
                     Sub(cmd)
                         General.ExecuteNonQuery(cmd, "UPDATE HB_tblCustomers SET PassportPassword = @Password WHERE CustomerId = @CustomerId",
                             General.Param("@Password", password), General.Param("@CustomerId", CInt(account.Rows(0)("CustomerId"))))
@@ -413,7 +413,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                 If Not current.IsStillCustomer Then
                     Return New ResponseArguments(Title, ResponseCodes.NoChangesToApply, "The account is already cancelled.", False)
                 End If
-                InTransaction(
+                General.InTransaction(
                     Sub(cmd)
                         General.ExecuteNonQuery(cmd,
                             "UPDATE HB_tblCustomers SET StillCustomer = 0, StatusChangedByEmployeeId = @EmployeeId, StatusChangedDate = GETDATE() WHERE CustomerId = @CustomerId",
@@ -501,32 +501,6 @@ Namespace RendaVik.TalriRel.BusinessObjects
             IsTaxable = Not CBool(Row("IsTaxExempt"))
             VATNumber = Row("VATNumber").ToString()
             WHMCS_UserId = CInt(Row("WHMCS_UserId"))
-        End Sub
-
-        ''' <summary>
-        ''' Runs the work on one connection in one transaction: all of it is written or none.
-        ''' </summary>
-        Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
-            Dim connection As SqlConnection = General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
-            Try
-                connection.Open()
-                transaction = connection.BeginTransaction()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                Work(cmd)
-                transaction.Commit()
-            Catch
-                If transaction IsNot Nothing Then
-                    Try
-                        transaction.Rollback()
-                    Catch
-                    End Try
-                End If
-                Throw
-            Finally
-                General.CloseConnection(connection)
-            End Try
         End Sub
 #End Region
 

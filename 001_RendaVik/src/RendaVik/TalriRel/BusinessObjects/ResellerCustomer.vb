@@ -56,7 +56,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                 End If
                 Dim resellerCountry As CountryInfo = If(CountryInfo.Find(CompanyCountry), Country)
                 Dim accountId As Integer
-                InTransaction(
+                General.InTransaction(
                     Sub(cmd)
                         Dim newCompanyId As Integer = General.ExecuteInsert(cmd,
                             "INSERT INTO HB_tblCompanies (ParentCompanyId, CName, " & CompanyColumns & ", IsActive, ResellerType, TimeZone, LocaleId, LanguageId, CreatedDate) " &
@@ -110,7 +110,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                 If refused IsNot Nothing Then Return refused
                 Dim resellerCountry As CountryInfo = If(CountryInfo.Find(CompanyCountry), Country)
                 Dim adminLogin As String = SystemSettings.EncryptLogin(PassportLogin)
-                InTransaction(
+                General.InTransaction(
                     Sub(cmd)
                         Dim previousLogin As Object = General.ExecuteScalar(cmd, "SELECT PassportLogin FROM HB_tblCustomers WHERE CustomerId = @CustomerId",
                                                                            General.Param("@CustomerId", id))

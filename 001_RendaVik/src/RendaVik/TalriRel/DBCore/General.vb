@@ -220,6 +220,32 @@ Namespace RendaVik.TalriRel.DBCore
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Runs the work on one connection in one transaction: all of it is written or none.
+        ''' </summary>
+        Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
+            Dim connection As SqlConnection = GetConnection()
+            Dim transaction As SqlTransaction = Nothing
+            Try
+                connection.Open()
+                transaction = connection.BeginTransaction()
+                Dim cmd As SqlCommand = connection.CreateCommand()
+                cmd.Transaction = transaction
+                Work(cmd)
+                transaction.Commit()
+            Catch
+                If transaction IsNot Nothing Then
+                    Try
+                        transaction.Rollback()
+                    Catch
+                    End Try
+                End If
+                Throw
+            Finally
+                CloseConnection(connection)
+            End Try
+        End Sub
+
 #End Region
 
     End Class

@@ -34,7 +34,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         Public Sub AddPhoneGroup(ByVal Group As PhoneGroup, ByVal CompanyId As Integer)
             If Group Is Nothing OrElse String.IsNullOrWhiteSpace(Group.GroupName) Then Throw New ArgumentNullException(NameOf(GroupName), "The phone group needs a name.")
             Dim numbers As List(Of String) = Normalized(Group.PhoneNumbers)
-            Customer.InTransaction(
+            General.InTransaction(
                 Sub(cmd)
                     Dim groupId As Integer = General.ExecuteInsert(cmd, "INSERT INTO HB_tblLyncPhoneGroups (CompanyId, GroupName) VALUES (@CompanyId, @GroupName)",
                                                                General.Param("@CompanyId", CompanyId), General.Param("@GroupName", Group.GroupName.Trim()))
@@ -55,7 +55,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Sub AddPhoneNumbersToAvailablePool(ByVal Numbers As List(Of OCSPhoneNumber))
             Dim list As List(Of String) = Normalized(Numbers)
-            Customer.InTransaction(
+            General.InTransaction(
                 Sub(cmd)
                     For Each number As String In list
                         If General.ExecuteScalar(cmd, "SELECT Id FROM HB_tblLyncPhoneNumbers WHERE PhoneNumber = @Number", General.Param("@Number", number)) IsNot Nothing Then
@@ -72,7 +72,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Sub DeletePhoneNumbersFromAvailablePool(ByVal Numbers As List(Of OCSPhoneNumber))
             Dim list As List(Of String) = Normalized(Numbers)
-            Customer.InTransaction(
+            General.InTransaction(
                 Sub(cmd)
                     For Each number As String In list
                         Dim group As Object = General.ExecuteScalar(cmd, "SELECT PhoneGroupId FROM HB_tblLyncPhoneNumbers WHERE PhoneNumber = @Number", General.Param("@Number", number))
