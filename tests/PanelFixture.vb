@@ -11,8 +11,7 @@ Public Class PanelFixture
     Public Sub New()
         MyBase.New(RepoPath("001_RendaVik/src/App_Data/TalriRel.sql"))
         Dim settings As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("TalriRel")
-        Dim readOnlyField As FieldInfo = GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance)
-        readOnlyField.SetValue(settings, False)
+        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(settings, False)
         settings.ConnectionString = ConnectionString
     End Sub
 
