@@ -18,8 +18,16 @@
 // and the connection stays open for the next bundle. Transactions are kept in memory for the life
 // of the process.
 //
-// Usage: WebpayGateway <port> [--ca <file>]
-//   --ca writes the CA certificate (PEM) to <file>, for a client that has to trust the server.
+// Usage: WebpayGateway --port N [--ca FILE] [--drop-results N] [--parent-pid N]
+//   --port           the port on 127.0.0.1 (0: any free port). The first line on standard output
+//                    is "Webpay gateway stand-in listening on 127.0.0.1:PORT".
+//   --ca             writes the CA certificate (PEM) to FILE, for a client that has to trust the
+//                    server; the file is there when the first line is.
+//   --drop-results   to try a client's recovery from a dropped connection: the next N requests
+//                    that ask for a transaction's result (a completion or a STATUS request) get no
+//                    answer; the stand-in closes the connection instead, and logs
+//                    "<reference> completion dropped" or "<reference> STATUS dropped".
+//   --parent-pid     exits when that process has ended.
 
 using System;
 using System.Collections.Concurrent;
@@ -38,18 +46,33 @@ static class WebpayGateway
 {
     private static readonly ConcurrentDictionary<string, Transaction> Transactions = new ConcurrentDictionary<string, Transaction>();
     private static long lastReference;
+    private static int dropsLeft;
 
     public static int Main(string[] args)
     {
-        if (args.Length < 1 || !int.TryParse(args[0], out int port))
-        {
-            Console.Error.WriteLine("Usage: WebpayGateway <port> [--ca <file>]");
-            return 2;
-        }
+        int? port = null;
         string caFile = null;
-        for (int i = 1; i < args.Length - 1; i++)
+        int? parentPid = null;
+        try
         {
-            if (args[i] == "--ca") caFile = args[i + 1];
+            for (int i = 0; i < args.Length; i++)
+            {
+                switch (args[i])
+                {
+                    case "--port": port = int.Parse(args[++i]); break;
+                    case "--ca": caFile = args[++i]; break;
+                    case "--drop-results": dropsLeft = int.Parse(args[++i]); break;
+                    case "--parent-pid": parentPid = int.Parse(args[++i]); break;
+                    default: throw new ArgumentException("unknown argument " + args[i]);
+                }
+            }
+            if (port == null) throw new ArgumentException("--port is needed");
+        }
+        catch (Exception e) when (e is ArgumentException || e is FormatException || e is IndexOutOfRangeException)
+        {
+            Console.Error.WriteLine("WebpayGateway: " + e.Message);
+            Console.Error.WriteLine("Usage: WebpayGateway --port N [--ca FILE] [--drop-results N] [--parent-pid N]");
+            return 2;
         }
 
         X509Certificate2 ca;
@@ -70,9 +93,13 @@ static class WebpayGateway
             CertificateRevocationCheckMode = X509RevocationMode.NoCheck,
         };
 
-        TcpListener listener = new TcpListener(IPAddress.Loopback, port);
+        TcpListener listener = new TcpListener(IPAddress.Loopback, port.Value);
         listener.Start();
-        Console.WriteLine("Webpay gateway stand-in listening on 127.0.0.1:" + port);
+        Console.WriteLine("Webpay gateway stand-in listening on 127.0.0.1:" + ((IPEndPoint)listener.LocalEndpoint).Port);
+        if (parentPid != null)
+        {
+            WatchParent(parentPid.Value);
+        }
         while (true)
         {
             TcpClient client = listener.AcceptTcpClient();
@@ -94,6 +121,10 @@ static class WebpayGateway
                     // Ends with an IOException when the client closes the connection.
                     TransactionBundle request = TransactionBundle.getTransactionBundle(ssl);
                     TransactionBundle reply = Answer(request);
+                    if (reply == null)
+                    {
+                        return;
+                    }
                     // Once a request on this connection asked for KEEPALIVE, the connection stays
                     // open (the completion that follows carries only the answer's fields).
                     keepAlive |= "TRUE".Equals(request.getValue("KEEPALIVE"), StringComparison.OrdinalIgnoreCase);
@@ -151,11 +182,44 @@ static class WebpayGateway
                 ? "TRANSACTIONTYPE is missing"
                 : "Unknown transaction reference " + reference);
         }
+        // --drop-results: no answer, the connection is closed (Serve returns).
+        if (Interlocked.Decrement(ref dropsLeft) >= 0)
+        {
+            Console.WriteLine(transaction.Reference + " " + (type ?? "completion") + " dropped");
+            return null;
+        }
         if (transaction.Decline())
         {
             Console.WriteLine(transaction.Reference + " " + transaction.Type + " declined");
         }
         return transaction.Result();
+    }
+
+    /// <summary>Ends the program when the process that started it has ended.</summary>
+    private static void WatchParent(int pid)
+    {
+        Thread watcher = new Thread(() =>
+        {
+            while (true)
+            {
+                Thread.Sleep(1000);
+                try
+                {
+                    using (System.Diagnostics.Process parent = System.Diagnostics.Process.GetProcessById(pid))
+                    {
+                        if (parent.HasExited) break;
+                    }
+                }
+                catch (ArgumentException)
+                {
+                    break;
+                }
+            }
+            Console.WriteLine("Parent process " + pid + " has ended; stopping");
+            Environment.Exit(0);
+        });
+        watcher.IsBackground = true;
+        watcher.Start();
     }
 
     private static TransactionBundle Error(string text)
@@ -167,7 +231,8 @@ static class WebpayGateway
 
     /// <summary>
     /// A CA and a server certificate for localhost and 127.0.0.1 signed by it, both made anew at
-    /// each start.
+    /// each start. Each CA has a name of its own: Mono's trust store keeps a CA in a file named by
+    /// a hash of its name, so a second CA with the same name would not be trusted beside the first.
     /// </summary>
     private static void MakeCertificates(out X509Certificate2 ca, out X509Certificate2 server)
     {
@@ -177,7 +242,7 @@ static class WebpayGateway
         using (RSA caKey = RSA.Create(2048))
         using (RSA serverKey = RSA.Create(2048))
         {
-            CertificateRequest caRequest = new CertificateRequest("CN=Webpay gateway stand-in CA", caKey, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1);
+            CertificateRequest caRequest = new CertificateRequest("CN=Webpay gateway stand-in CA " + Guid.NewGuid().ToString("N"), caKey, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1);
             caRequest.CertificateExtensions.Add(new X509BasicConstraintsExtension(true, false, 0, true));
             caRequest.CertificateExtensions.Add(new X509KeyUsageExtension(X509KeyUsageFlags.KeyCertSign | X509KeyUsageFlags.CrlSign, true));
             caRequest.CertificateExtensions.Add(new X509SubjectKeyIdentifierExtension(caRequest.PublicKey, false));

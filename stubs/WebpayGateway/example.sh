@@ -19,7 +19,7 @@ for project in WebpayGateway.csproj example/WebpayExample.csproj; do
   dotnet build "$project" -nologo -v q > "$WORK/build.log" 2>&1 || { cat "$WORK/build.log"; exit 1; }
 done
 
-dotnet bin/Debug/net10.0/WebpayGateway.dll "$PORT" --ca "$WORK/ca.pem" > "$WORK/gateway.log" 2>&1 &
+dotnet bin/Debug/net10.0/WebpayGateway.dll --port "$PORT" --ca "$WORK/ca.pem" > "$WORK/gateway.log" 2>&1 &
 GATEWAY_PID=$!
 for i in $(seq 1 100); do
   grep -q "listening" "$WORK/gateway.log" 2>/dev/null && break
