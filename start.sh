@@ -12,9 +12,8 @@ SQL_PORT=${SQL_PORT:-14330}
 LICENSE_PORT=${LICENSE_PORT:-14331}
 AGENT_PORT=${AGENT_PORT:-14332}
 
-if [ ! -f "$RUN/site/bin/App_global.asax.dll" ] || [ -n "$(find 001_RendaVik 002_ASP 003_Resources stubs -newer "$RUN/site/bin/App_global.asax.dll" -type f \( -name '*.vb' -o -name '*.cs' -o -name '*.*proj' -o -name '*.as?x' -o -name 'Web.config' -o -name '*.sql' \) -not -path '*/obj/*' -not -path '*/bin/*' | head -1)" ]; then
-  dotnet build TalriRel.sln -c Release -nologo -v q
-fi
+# An incremental build: it compiles only what changed.
+dotnet build TalriRel.sln -c Release -nologo -v q
 mkdir -p "$RUN/nginx/logs" "$RUN/nginx/tmp" "$RUN/logs" "$RUN/mail"
 
 # The site's settings point at this run's ports and folders.
