@@ -329,6 +329,15 @@ CREATE TABLE HB_tblTempData (
 )
 GO
 
+-- Page view state kept in the database instead of a hidden field (DBCore.ViewStateDB).
+CREATE TABLE HB_tblViewState (
+    ViewStateId INT IDENTITY(1,1) PRIMARY KEY,
+    ViewStateKey NVARCHAR(200) NOT NULL,
+    ViewStateData NVARCHAR(MAX) NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- Registry values one node set, for the other nodes to apply.
 CREATE TABLE HB_tblRegistryUpdates (
     Id INT IDENTITY(1,1) PRIMARY KEY,
