@@ -7,8 +7,8 @@ Imports RendaVik.TalriRel
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports Utility = RendaVik.TalriRel.Utility.Utility
-Imports BusinessObjects.ADSyncService
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects.ADSyncService
+Imports RendaVik.TalriRel.BusinessObjects, RendaVik.TalriRel.Utility.Extensions
 
 Namespace ADSync
 <ScriptService()> _

@@ -153,6 +153,7 @@ CREATE TABLE HB_tblEmployees (
     IsProviderAdminEmployee BIT NOT NULL DEFAULT 0,
     IsAPIUser BIT NOT NULL DEFAULT 0,
     APIAllowedIPs NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IsSuspend BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -979,12 +980,55 @@ GO
 -- ============================================================================================
 
 -- The groups of Exchange servers new Exchange organisations are placed on. ProviderId: the kind of Exchange
--- deployment the group runs.
+-- deployment the group runs. ADDomainId: the hosted Active Directory domain (HB_tblADDomains) the group's servers
+-- are members of (0: none recorded).
 CREATE TABLE HB_tblExchangeServerGroups (
     ServerGroupId INT IDENTITY(1,1) PRIMARY KEY,
     ServerGroupName NVARCHAR(200) NOT NULL DEFAULT N'',
     ProviderId INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1,
+    ADDomainId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- An Exchange server of a server group that runs the mailbox-signature transport agent (ExTAgent.asmx). The agent
+-- is known by the address its calls come from (ServerIP) and encrypts what it sends with SecureKey (DBCore.Crypto);
+-- SecureKey, ServiceLogin and ServicePassword are stored encrypted (Utility.Encrypt). ServiceLogin/ServicePassword:
+-- the account the agent updates Sent Items as; empty: the service account of the group's AD domain.
+CREATE TABLE HB_tblExchangeSignatureServers (
+    SignatureServerId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupId INT NOT NULL,
+    ServerName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ServerIP NVARCHAR(64) NOT NULL,
+    SecureKey NVARCHAR(400) NOT NULL,
+    ServiceLogin NVARCHAR(400) NOT NULL DEFAULT N'',
+    ServicePassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- An e-mail signature of a server group (DBCore.Exchange2007.Standalone.GetSignatureForSender): HTMLSignature for
+-- HTML mail, TextSignature for plain-text and RTF mail, with the placeholders %%DisplayName%%, %%Email%% and
+-- %%ServerIP%%. ExternalOnly: added only to mail with a recipient outside the sender's domain.
+CREATE TABLE HB_tblMailboxSignatures (
+    SignatureId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupId INT NOT NULL,
+    SignatureName NVARCHAR(200) NOT NULL DEFAULT N'',
+    HTMLSignature NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    TextSignature NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    ExternalOnly BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The mailboxes (by address) a signature is given to; each distinct address with an active signature uses one
+-- Mailbox Signature Licence (DBCore.LicenseV2.GetSignatureUseCount).
+CREATE TABLE HB_tblMailboxSignatureUsers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SignatureId INT NOT NULL,
+    Email NVARCHAR(400) NOT NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1017,6 +1061,37 @@ GO
 -- Hosted Active Directory (as the panel records it)
 -- ============================================================================================
 
+-- A hosted Active Directory domain: its DNS name and NetBIOS name, the service account the panel and the Exchange
+-- transport agents act as (ADLogin, ADPassword: stored encrypted, Utility.Encrypt), and the address of the agent of
+-- its directory (AgentURL, http://host:port/; empty: the installation's agent, appSetting RemoteAgentURL).
+CREATE TABLE HB_tblADDomains (
+    ADDomainId INT IDENTITY(1,1) PRIMARY KEY,
+    DomainName NVARCHAR(200) NOT NULL,
+    DomainNETBIOS NVARCHAR(50) NOT NULL DEFAULT N'',
+    ADLogin NVARCHAR(400) NOT NULL DEFAULT N'',
+    ADPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    AgentURL NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A customer's hosted organisation: an organisational unit of a hosted domain. OUInternalName is the unit's unique
+-- name (its OU= part), OULDAPURL its path (LDAP://domain/OU=…,DC=…), UPNSuffix the domain of its users' logon
+-- names. OnPremisesOUName: the customer's own (on-premises) unit the AD Sync agent uploads into this one.
+CREATE TABLE HB_tblHostedOrganizations (
+    HostedOrgId INT IDENTITY(1,1) PRIMARY KEY,
+    ADDomainId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL DEFAULT N'',
+    OUInternalName NVARCHAR(200) NOT NULL,
+    OULDAPURL NVARCHAR(1000) NOT NULL DEFAULT N'',
+    UPNSuffix NVARCHAR(200) NOT NULL DEFAULT N'',
+    OnPremisesOUName NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 CREATE TABLE HB_tblADUserAccountTypes (
     AccountTypeId INT NOT NULL PRIMARY KEY,
     AccountTypeName NVARCHAR(100) NOT NULL DEFAULT N'',
@@ -1025,6 +1100,9 @@ CREATE TABLE HB_tblADUserAccountTypes (
 )
 GO
 
+-- A user of a hosted organisation. UserLDAPURL is its path (LDAP://domain/CN=…,OU=…), UPName its logon name;
+-- Password is stored encrypted (Utility.Encrypt); MustChangePassword: the password must be changed at next logon;
+-- OnPremisesUserSID: the on-premises user the AD Sync agent uploaded it from (empty: made in the panel).
 CREATE TABLE HB_tblADUsers (
     ADUserId INT IDENTITY(1,1) PRIMARY KEY,
     ADDomainId INT NOT NULL DEFAULT 0,
@@ -1035,6 +1113,23 @@ CREATE TABLE HB_tblADUsers (
     DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
     AccountTypeId INT NOT NULL DEFAULT 1,
     Enabled BIT NOT NULL DEFAULT 1,
+    Password NVARCHAR(400) NOT NULL DEFAULT N'',
+    MustChangePassword BIT NOT NULL DEFAULT 0,
+    OnPremisesUserSID NVARCHAR(200) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A group of a hosted organisation. OnPremisesGroupSID: the on-premises group the AD Sync agent uploaded it from.
+-- Its members are kept by the directory.
+CREATE TABLE HB_tblADGroups (
+    ADGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    ADDomainId INT NOT NULL,
+    HostedOrgId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    GroupName NVARCHAR(200) NOT NULL,
+    GroupLDAPURL NVARCHAR(1000) NOT NULL,
+    OnPremisesGroupSID NVARCHAR(200) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO

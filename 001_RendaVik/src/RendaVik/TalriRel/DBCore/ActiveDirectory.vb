@@ -8,7 +8,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' (HB_tblADPasswordPolicies). The directory servers themselves are reached through RemoteServer;
     ''' these tables keep what the panel created and read there.
     ''' </summary>
-    Public Class ActiveDirectory
+    Partial Public Class ActiveDirectory
 
         ''' <summary>
         ''' The directory user row: ADUserId, ADDomainId, HostedOrgId, CustomerId, UserLDAPURL, UPName,
@@ -46,8 +46,8 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' The properties of a directory user found by domain and LDAP path, keyed by lower-case name
-        ''' ("enabled", "upname", "displayname", "accounttypeid"…). Nothing when the domain holds no such user.
+        ''' The properties of a directory user found by domain and LDAP path, keyed by column name in any
+        ''' case ("enabled", "UPName", "MustChangePassword"…). Nothing when the domain holds no such user.
         ''' </summary>
         Public Shared Function GetADUserProperties(ByVal ADDomainId As Object, ByVal UserLDAPURL As String) As Hashtable
             Dim table As DataTable = General.FillTable(Nothing, "ADUser",
@@ -55,7 +55,7 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@ADDomainId", General.ToInt(ADDomainId)),
                 General.Param("@UserLDAPURL", If(UserLDAPURL, String.Empty)))
             If table.Rows.Count = 0 Then Return Nothing
-            Dim properties As New Hashtable()
+            Dim properties As New Hashtable(StringComparer.OrdinalIgnoreCase)
             Dim row As DataRow = table.Rows(0)
             For Each column As DataColumn In table.Columns
                 Dim value As Object = row(column)

@@ -92,6 +92,20 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Licence use"
+
+        ''' <summary>
+        ''' The Mailbox Signature Licences in use: the distinct mailbox addresses given an active e-mail
+        ''' signature (HB_tblMailboxSignatureUsers of active HB_tblMailboxSignatures).
+        ''' </summary>
+        Public Shared Function GetSignatureUseCount() As Integer
+            Return General.ToInt(General.ExecuteScalar(Nothing,
+                "SELECT COUNT(DISTINCT LOWER(u.Email)) FROM HB_tblMailboxSignatureUsers u " &
+                "INNER JOIN HB_tblMailboxSignatures s ON s.SignatureId = u.SignatureId WHERE s.IsActive = 1"))
+        End Function
+
+#End Region
+
 #Region "Activation"
 
         ''' <summary>

@@ -278,6 +278,53 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+#Region "Panel accounts by login"
+
+        ''' <summary>
+        ''' The panel account (staff or customer) that signs in with this login and password. A staff
+        ''' account gives EmployeeID, CompanyId, FirstName, LastName, IsDefault, IsStillEmployee, IsSuspend
+        ''' and AuthAsADAccount (the linked hosted AD user, 0: none); otherwise a customer account still a
+        ''' customer gives CustomerID, CompanyId, FirstName, LastName, IsSuspend and AuthAsADAccount. No row
+        ''' when neither matches. Staff logins are looked up first.
+        ''' </summary>
+        Public Shared Function Authenticate(ByVal Login As String, ByVal Password As String) As SqlDataReader
+            Return ReadAccountByLogin(Login, If(Password, String.Empty), False)
+        End Function
+
+        ''' <summary>
+        ''' The panel account that signs in with this login, whatever its password (for accounts whose
+        ''' password is checked elsewhere, e.g. by their linked AD account), with the columns of
+        ''' <see cref="Authenticate"/>. CustomersOnly: look up customer accounts only.
+        ''' </summary>
+        Public Shared Function ValidateLoginAccount(ByVal Login As String, ByVal CustomersOnly As Boolean) As SqlDataReader
+            Return ReadAccountByLogin(Login, Nothing, CustomersOnly)
+        End Function
+
+        ''' <summary>
+        ''' The staff account, else the customer account, with the login (stored as Utility.Encrypt of
+        ''' the trimmed, lower-case login) and, unless Password is Nothing, the password.
+        ''' </summary>
+        Private Shared Function ReadAccountByLogin(ByVal Login As String, ByVal Password As String, ByVal CustomersOnly As Boolean) As SqlDataReader
+            Dim storedLogin As String = Utility.Utility.Encrypt(If(Login, String.Empty).Trim().ToLowerInvariant())
+            If storedLogin.Length = 0 Then Return General.ExecuteReader(Nothing, "SELECT 0 AS CustomerID WHERE 1 = 0")
+            Dim passwordCheck As String = If(Password Is Nothing, String.Empty, " AND PassportPassword = @Password")
+            Dim storedPassword As String = If(Password Is Nothing, String.Empty, Utility.Utility.Encrypt(Password))
+            If Not CustomersOnly Then
+                Dim staff As SqlDataReader = General.ExecuteReader(Nothing,
+                    "SELECT TOP 1 EmployeeId AS EmployeeID, CompanyId, FirstName, LastName, IsDefault, IsStillEmployee, IsSuspend, " &
+                    "LinkedADUserId AS AuthAsADAccount FROM HB_tblEmployees WHERE PassportLogin = @Login" & passwordCheck & " ORDER BY EmployeeId",
+                    General.Param("@Login", storedLogin), General.Param("@Password", storedPassword))
+                If staff.HasRows Then Return staff
+                staff.Close()
+            End If
+            Return General.ExecuteReader(Nothing,
+                "SELECT TOP 1 CustomerId AS CustomerID, CompanyId, FirstName, LastName, IsSuspend, LinkedADUserId AS AuthAsADAccount " &
+                "FROM HB_tblCustomers WHERE PassportLogin = @Login" & passwordCheck & " AND StillCustomer = 1 ORDER BY CustomerId",
+                General.Param("@Login", storedLogin), General.Param("@Password", storedPassword))
+        End Function
+
+#End Region
+
 #Region "Payment groups"
 
         ''' <summary>
