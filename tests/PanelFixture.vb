@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.Reflection
+Imports Xunit
 
 ''' <summary>
 ''' The SQL Server stand-in with a fresh database made from the panel's shipped schema and seed, and the
@@ -7,6 +8,9 @@ Imports System.Reflection
 ''' </summary>
 Public Class PanelFixture
     Inherits SqlServerFixture
+
+    ''' <summary>The collection of the test classes with a panel fixture (see PanelCollection).</summary>
+    Public Const Collection = "Panel database"
 
     Public Sub New()
         MyBase.New(RepoPath("001_RendaVik/src/App_Data/TalriRel.sql"))
@@ -25,4 +29,12 @@ Public Class PanelFixture
             command.ExecuteNonQuery()
         End Using
     End Sub
+End Class
+
+''' <summary>
+''' The test classes whose fixture is a PanelFixture: the connection string the fixture points at its stand-in is
+''' the one of the whole process, so these classes run one after another, each with its own fixture.
+''' </summary>
+<CollectionDefinition(PanelFixture.Collection)>
+Public Class PanelCollection
 End Class

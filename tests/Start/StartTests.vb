@@ -5,6 +5,7 @@ Imports Xunit
 ''' Jobs C1, C2, C3 and C14: application start and the request guard, session start, the licence
 ''' gate and module flags, the password policy and the company's locale.
 ''' </summary>
+<Collection(PanelFixture.Collection)>
 Public Class StartTests
     Implements IClassFixture(Of PanelFixture)
 
