@@ -65,30 +65,21 @@ Public Class ExTAgentTests
     End Sub
 
     <Theory>
-    <InlineData(False, "0", SecureKey, "is not active")>
-    <InlineData(True, "0", "another key", "No record found against IP: 127.0.0.1")>
-    Public Sub RefusedWithoutLicenceOrWithAnotherKey(licensed As Boolean, licences As String, key As String, reason As String)
-        Dim log As String = Nothing
-        Assert.Equal("", Ask(licensed, licences, key, log))
-        Assert.Contains(reason, log)
-    End Sub
-
-    <Fact>
-    Public Sub RefusedOverTheLicenceMarginAndFromAnUnknownServer()
-        Dim log As String = Nothing
-        _panel.Execute("INSERT INTO HB_tblMailboxSignatureUsers (SignatureId, Email) VALUES (9, N'bo@acme.example')")
+    <InlineData(False, "0", SecureKey, "", "", "is not active")>
+    <InlineData(True, "1", SecureKey, "INSERT INTO HB_tblMailboxSignatureUsers (SignatureId, Email) VALUES (9, N'bo@acme.example')",
+                "DELETE FROM HB_tblMailboxSignatureUsers WHERE Email = N'bo@acme.example'", "limit over used")>
+    <InlineData(True, "0", "another key", "", "", "No record found against IP: 127.0.0.1")>
+    <InlineData(True, "0", SecureKey, "UPDATE HB_tblExchangeSignatureServers SET ServerIP = N'::1'",
+                "UPDATE HB_tblExchangeSignatureServers SET ServerIP = N'127.0.0.1'", "No record found against IP: 127.0.0.1")>
+    Public Sub RefusedWithoutLicenceOverItsMarginWithAnotherKeyOrFromAnUnknownServer(licensed As Boolean, licences As String, key As String,
+                                                                                 change As String, undo As String, reason As String)
+        If change <> "" Then _panel.Execute(change)
         Try
-            Assert.Equal("", Ask(True, "1", SecureKey, log))
-            Assert.Contains("limit over used", log)
+            Dim log As String = Nothing
+            Assert.Equal("", Ask(licensed, licences, key, log))
+            Assert.Contains(reason, log)
         Finally
-            _panel.Execute("DELETE FROM HB_tblMailboxSignatureUsers WHERE Email = N'bo@acme.example'")
-        End Try
-        _panel.Execute("UPDATE HB_tblExchangeSignatureServers SET ServerIP = N'::1'")
-        Try
-            Assert.Equal("", Ask(True, "0", SecureKey, log))
-            Assert.Contains("No record found against IP: 127.0.0.1", log)
-        Finally
-            _panel.Execute("UPDATE HB_tblExchangeSignatureServers SET ServerIP = N'127.0.0.1'")
+            If undo <> "" Then _panel.Execute(undo)
         End Try
     End Sub
 End Class
