@@ -10,7 +10,7 @@ Imports System.Text.Json.Nodes
 ''' <remarks>
 ''' Three things are behaviour rather than storage, each kept small and general:
 ''' a new "nic" without a "mac" gets a MAC address from the Hyper-V range 00-15-5D-xx-xx-xx;
-''' an object of kind "file" is also a real file: its "content" is written under the files folder at the path
+''' an object of kind "file" is also a real file: its "content" (or the bytes of "contentBase64") is written under the files folder at the path
 ''' that is its id (a path of the server, e.g. D:\VMs\web1\Floppy.vfd → FILES/D/VMs/web1/Floppy.vfd), and
 ''' removing it deletes the file;
 ''' a request with "job": true also makes a "job" object that reports the operation as completed (the servers
@@ -217,13 +217,32 @@ Public Class Agent
     End Function
 
     ''' <summary>
-    ''' Writes a file object's "content" to its place under the files folder and records where it is.
+    ''' Writes a file object's "content" (text) or "contentBase64" (bytes, e.g. a disk image) to its place under
+    ''' the files folder and records where it is and its size. Bytes are kept in the file only, so a later change
+    ''' that gives neither leaves the file as it is.
     ''' </summary>
     Private Sub WriteFile(id As String, obj As JsonObject)
         Dim local = LocalPath(id)
+        Dim encodedName = obj.Select(Function(f) f.Key).FirstOrDefault(Function(k) String.Equals(k, "contentBase64", StringComparison.OrdinalIgnoreCase))
+        Dim bytes As Byte()
+        If encodedName IsNot Nothing Then
+            Try
+                bytes = Convert.FromBase64String(ObjectStore.Text(obj(encodedName)))
+            Catch ex As FormatException
+                Throw New AgentException(400, $"The contentBase64 of the file {id} is not Base64.")
+            End Try
+            obj.Remove(encodedName)
+            Dim textName = obj.Select(Function(f) f.Key).FirstOrDefault(Function(k) String.Equals(k, "content", StringComparison.OrdinalIgnoreCase))
+            If textName IsNot Nothing Then obj.Remove(textName)
+        ElseIf ObjectStore.FieldOf(obj, "content") IsNot Nothing OrElse Not File.Exists(local) Then
+            bytes = System.Text.Encoding.UTF8.GetBytes(ObjectStore.Text(ObjectStore.FieldOf(obj, "content")))
+        Else
+            Return
+        End If
         Directory.CreateDirectory(Path.GetDirectoryName(local))
-        File.WriteAllText(local, ObjectStore.Text(ObjectStore.FieldOf(obj, "content")))
+        File.WriteAllBytes(local, bytes)
         obj("localPath") = local
+        obj("size") = bytes.Length
     End Sub
 
     ''' <summary>

@@ -13,7 +13,8 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
     ''' On the agent a machine is a "vm" object (id = VMID; "name", "state": Running, Off, Paused or Saved;
     ''' "floppyDisk": the attached image), an adapter a "nic" (id = Microsoft:VMID\GUID; "vmId", "vmName",
     ''' "name", "switchName", "mac", "vlanId", bandwidth and guest IP settings), a file on the server a "file"
-    ''' (id = its path; "content"), a file copied into a guest a "guestfile", a state change's job a "job".
+    ''' (id = its path; "content", or "contentBase64" for the bytes of a floppy image), a file copied into a
+    ''' guest a "guestfile", a state change's job a "job".
     ''' The CreateVFD… family and the other guest-settings members answer "True|path" or "False|reason"
     ''' instead of throwing; the other members throw.
     ''' </remarks>
@@ -213,10 +214,11 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' </summary>
         Public Sub AttachVFDToVM(ByVal VMId As String, ByVal VFDPath As String, ByVal VMName As String, ByVal Provider As VPSProvider)
             Dim vm As JObject = FindVM(VMId, VMName)
-            If _Agent.FindObject("file", VFDPath) Is Nothing Then
-                Throw New InvalidOperationException("The floppy image " & VFDPath & " does not exist on VPS server " & _ServerName & ".")
+            Dim image As String = ServerPath(VFDPath)
+            If _Agent.FindObject("file", image) Is Nothing Then
+                Throw New InvalidOperationException("The floppy image " & image & " does not exist on VPS server " & _ServerName & ".")
             End If
-            _Agent.ChangeObject("vm", RemoteServerClient.TextOf(vm, "id"), New JObject(New JProperty("floppyDisk", VFDPath)))
+            _Agent.ChangeObject("vm", RemoteServerClient.TextOf(vm, "id"), New JObject(New JProperty("floppyDisk", image)))
         End Sub
 
         ''' <summary>
@@ -231,7 +233,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         ''' Deletes a file on the server; a missing file throws (RemoteServerException, status 404).
         ''' </summary>
         Public Sub DeleteFile(ByVal FilePath As String)
-            _Agent.RemoveObject("file", FilePath)
+            _Agent.RemoveObject("file", ServerPath(FilePath))
         End Sub
 
         ''' <summary>
@@ -297,7 +299,7 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         Public Function AddUpdateNICToUbuntuVM(ByVal VMFolder As String, ByVal IPData As List(Of NetshIPData), ByVal DNSData As List(Of NetshDNSData)) As String
             Try
                 If String.IsNullOrWhiteSpace(VMFolder) Then Return "False|The virtual machine has no folder on the server."
-                Dim filePath As String = VMFolder.TrimEnd("\"c, "/"c) & "\01-NetworkSettings.yaml"
+                Dim filePath As String = ServerPath(VMFolder.TrimEnd("\"c, "/"c) & "\01-NetworkSettings.yaml")
                 _Agent.PutObject("file", filePath, New JObject(New JProperty("content", New GuestConfiguration(IPData, DNSData).Netplan())))
                 Return "True|" & filePath
             Catch ex As Exception
@@ -323,7 +325,8 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
                 Dim vm As JObject = FindVM("", VMName)
                 Dim linux As Boolean = If(SealedImageTypeId, String.Empty).Trim() = GuestConfiguration.LinuxImageType
                 Dim guestFolder As String = If(linux, "/root/talrirel/", "C:\TalriRel\")
-                Dim networkFile As String = If(NetworkFilePath, String.Empty).Trim()
+                Dim networkFile As String = ServerPath(NetworkFilePath)
+                Dim batchFile As String = ServerPath(BatchFilePath)
 
                 If WriteNetworkFile Then
                     If networkFile.Length = 0 Then Return "False|No path was given for the network settings."
@@ -339,11 +342,11 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
                     .RemotePort = If(RDPPort, String.Empty),
                     .LogFile = If(LogFilePath, String.Empty)}
                 If networkFile.Length > 0 Then config.NetworkFileInGuest = guestFolder & FileName(networkFile)
-                _Agent.PutObject("file", BatchFilePath, New JObject(New JProperty("content", config.Script(SealedImageTypeId))))
+                _Agent.PutObject("file", batchFile, New JObject(New JProperty("content", config.Script(SealedImageTypeId))))
 
                 If networkFile.Length > 0 Then CopyIntoGuest(vm, networkFile, config.NetworkFileInGuest, False, CopyFileType, OperatingSystem)
-                CopyIntoGuest(vm, BatchFilePath, guestFolder & FileName(BatchFilePath), True, CopyFileType, OperatingSystem)
-                Return "True|" & BatchFilePath
+                CopyIntoGuest(vm, batchFile, guestFolder & FileName(batchFile), True, CopyFileType, OperatingSystem)
+                Return "True|" & batchFile
             Catch ex As Exception
                 Return Failed(ex)
             End Try
@@ -381,13 +384,17 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
         End Function
 
         ''' <summary>
-        ''' Writes a guest-settings script as the floppy image at VFDPath on the server.
+        ''' Writes the floppy image at VFDPath on the server: a 1.44 MB disk holding the guest-settings script,
+        ''' CONFIG.BAT for a Windows guest, CONFIG.SH for a Linux guest.
         ''' </summary>
         Private Function WriteVFD(ByVal Config As GuestConfiguration, ByVal VFDPath As String, ByVal SealedImageTypeId As String) As String
             Try
                 If String.IsNullOrWhiteSpace(VFDPath) Then Return "False|No path was given for the floppy image."
-                _Agent.PutObject("file", VFDPath, New JObject(New JProperty("content", Config.Script(SealedImageTypeId))))
-                Return "True|" & VFDPath
+                Dim scriptName As String = If(If(SealedImageTypeId, String.Empty).Trim() = GuestConfiguration.LinuxImageType, "CONFIG.SH", "CONFIG.BAT")
+                Dim image As Byte() = FloppyImage.Build("CONFIG", {New KeyValuePair(Of String, Byte())(scriptName, Encoding.UTF8.GetBytes(Config.Script(SealedImageTypeId)))})
+                Dim path As String = ServerPath(VFDPath)
+                _Agent.PutObject("file", path, New JObject(New JProperty("contentBase64", Convert.ToBase64String(image))))
+                Return "True|" & path
             Catch ex As Exception
                 Return Failed(ex)
             End Try
@@ -410,6 +417,17 @@ Namespace RendaVik.TalriRel.RemoteServer.VPS.HyperV
                 New JProperty("copyFileType", If(CopyFileType, String.Empty)),
                 New JProperty("operatingSystem", If(OperatingSystem, String.Empty))))
         End Sub
+
+        ''' <summary>
+        ''' A path of the server as its file system reads it: trimmed, each run of separators one "\" (as
+        ''' "D:\VMs\web1\\Config.bat" is "D:\VMs\web1\Config.bat"), a leading "\\" of a share kept.
+        ''' </summary>
+        Private Shared Function ServerPath(ByVal Path As String) As String
+            Dim text As String = If(Path, String.Empty).Trim()
+            Dim share As Boolean = text.StartsWith("\\")
+            text = System.Text.RegularExpressions.Regex.Replace(text, "[\\/]{2,}", "\")
+            Return If(share, "\", String.Empty) & text
+        End Function
 
         ''' <summary>
         ''' The last part of a server path ("\" or "/" separated).
