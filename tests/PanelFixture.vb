@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.Reflection
+Imports Xunit
 
 ''' <summary>
 ''' The SQL Server stand-in with a fresh database made from the panel's shipped schema and seed, and the
@@ -8,11 +9,13 @@ Imports System.Reflection
 Public Class PanelFixture
     Inherits SqlServerFixture
 
+    ''' <summary>The collection of the test classes with a panel fixture (see PanelCollection).</summary>
+    Public Const Collection = "Panel database"
+
     Public Sub New()
         MyBase.New(RepoPath("001_RendaVik/src/App_Data/TalriRel.sql"))
         Dim settings As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("TalriRel")
-        Dim readOnlyField As FieldInfo = GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance)
-        readOnlyField.SetValue(settings, False)
+        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(settings, False)
         settings.ConnectionString = ConnectionString
     End Sub
 
@@ -26,4 +29,12 @@ Public Class PanelFixture
             command.ExecuteNonQuery()
         End Using
     End Sub
+End Class
+
+''' <summary>
+''' The test classes whose fixture is a PanelFixture: the connection string the fixture points at its stand-in is
+''' the one of the whole process, so these classes run one after another, each with its own fixture.
+''' </summary>
+<CollectionDefinition(PanelFixture.Collection)>
+Public Class PanelCollection
 End Class

@@ -7,6 +7,7 @@ Imports Xunit
 ''' The API's sign-in and account jobs through TalriRelService as the program joins it: a request with a
 ''' session and the caller's MPHeader, behind the licence gate.
 ''' </summary>
+<Collection(PanelFixture.Collection)>
 Public Class ApiAccountsTests
     Implements IClassFixture(Of ApiFixture)
 
@@ -77,7 +78,7 @@ Public Class ApiAccountsTests
     <Fact>
     Public Sub WithoutALicenceASessionOfTheServiceNeverStarts()
         ' A session method reaches the service only through the session start, which the gate stops.
-        Dim request As New WebRequest("http://127.0.0.1/TalriRelService.asmx/CreateCustomer", clientIP:="127.0.0.1")
+        Dim request As New WebRequest("TalriRelService.asmx/CreateCustomer")
         Dim application = request.Bind(New ASP.global_asax())
         Try
             application.Application_Start(Nothing, EventArgs.Empty)

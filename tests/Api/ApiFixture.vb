@@ -24,7 +24,7 @@ Public Class ApiFixture
 
     Public Function Service(Optional user As String = Login, Optional password As String = ApiFixture.Password,
                             Optional clientIP As String = "127.0.0.1", Optional impersonate As Integer = 0, Optional clientLimit As Integer = 0) As TalriRelService
-        Request = New WebRequest("http://127.0.0.1/TalriRelService.asmx", clientIP:=clientIP)
+        Request = New WebRequest("TalriRelService.asmx", clientIP:=clientIP)
         Request.Session("BCL") = clientLimit
         Return New TalriRelService() With {.MPHeader = New MPAuthenticationHeader With {.UserName = user, .UserPassword = password, .ImpersonateAsResellerId = impersonate}}
     End Function

@@ -56,9 +56,10 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' The hosted organisations synchronised by AD Sync (all with IncludeSyncDisabled), one row each
-        ''' by name: OrganizationName, CustomerId, CustomerName, CompanyName (the customer's company),
-        ''' SyncedUsers (directory users that came from the customer's directory) and LastADSyncDate.
+        ''' The hosted organisations the AD Sync agent uploads a customer's own unit into (all with
+        ''' IncludeSyncDisabled), one row each by name: OrganizationName, CustomerId, CustomerName,
+        ''' CompanyName (the customer's company), SyncedUsers (directory users uploaded from the customer's
+        ''' directory) and OnPremisesOUName (the customer's own unit).
         ''' Those of CompanyId (1: every company) and, unless OwnCustomersOnly, of its resellers and their
         ''' resellers; narrowed to one customer (CustomerId &gt; 0), a sub-reseller's customers
         ''' (SubResellerID &gt; 0) and parts of the organisation, customer and company names. A
@@ -74,10 +75,10 @@ Namespace RendaVik.TalriRel.DBCore
                 "1 = 1")
             Return General.FillTable(Nothing, "ADSyncOrganizations",
                 "SELECT o.OrganizationName, cu.CustomerId, cu.FirstName + N' ' + cu.LastName AS CustomerName, co.CName AS CompanyName, " &
-                "(SELECT COUNT(*) FROM HB_tblADUsers u WHERE u.HostedOrgId = o.HostedOrgId AND u.OnPremisesSID <> N'') AS SyncedUsers, o.LastADSyncDate " &
-                "FROM HB_tblHostedOrgs o INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId " &
+                "(SELECT COUNT(*) FROM HB_tblADUsers u WHERE u.HostedOrgId = o.HostedOrgId AND u.OnPremisesUserSID <> N'') AS SyncedUsers, o.OnPremisesOUName " &
+                "FROM HB_tblHostedOrganizations o INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId " &
                 "INNER JOIN HB_tblCompanies co ON co.CompanyId = cu.CompanyId LEFT JOIN HB_tblCompanies pc ON pc.CompanyId = co.ParentCompanyId " &
-                "WHERE " & scope & " AND (@IncludeSyncDisabled = 1 OR o.ADSyncEnabled = 1) AND (@IncludeCancelled = 1 OR cu.StillCustomer = 1) " &
+                "WHERE " & scope & " AND (@IncludeSyncDisabled = 1 OR o.OnPremisesOUName <> N'') AND (@IncludeCancelled = 1 OR cu.StillCustomer = 1) " &
                 "AND (@CustomerId <= 0 OR cu.CustomerId = @CustomerId) AND (@SubResellerId <= 0 OR cu.CompanyId = @SubResellerId) " &
                 "AND (@StaffRoleId <= 0 OR EXISTS (SELECT 1 FROM HB_tblRoles r WHERE r.RoleId = @StaffRoleId AND r.CompanyId = @CompanyId)) " &
                 "AND o.OrganizationName LIKE @OrganizationName AND (cu.FirstName + N' ' + cu.LastName) LIKE @CustomerName AND co.CName LIKE @CompanyName " &

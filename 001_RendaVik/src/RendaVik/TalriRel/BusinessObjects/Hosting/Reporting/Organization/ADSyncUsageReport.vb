@@ -4,7 +4,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.Reporting.Organization
 
     ''' <summary>
     ''' One hosted organisation whose directory is synchronised from the customer's own Active
-    ''' Directory (AD Sync), with how many of its users came from there and when it last synchronised.
+    ''' Directory (AD Sync): the customer's unit it is uploaded from and how many of its users came from
+    ''' there.
     ''' </summary>
     <Serializable()>
     Public Class ADSyncUsageReport
@@ -18,7 +19,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.Reporting.Organization
         ''' </summary>
         Public Property CompanyName As String = String.Empty
         Public Property SyncedUsers As Integer
-        Public Property LastSyncDate As Date?
+        Public Property OnPremisesOUName As String = String.Empty
 
         ''' <summary>
         ''' The organisations the criteria select, of active customers.
@@ -31,7 +32,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.Reporting.Organization
                     .OrganizationName = row("OrganizationName").ToString(), .CustomerId = CInt(row("CustomerId")),
                     .CustomerName = row("CustomerName").ToString(), .CompanyName = row("CompanyName").ToString(),
                     .SyncedUsers = CInt(row("SyncedUsers")),
-                    .LastSyncDate = If(IsDBNull(row("LastADSyncDate")), CType(Nothing, Date?), CDate(row("LastADSyncDate")))}).ToList()
+                    .OnPremisesOUName = row("OnPremisesOUName").ToString()}).ToList()
         End Function
 
     End Class
