@@ -64,6 +64,35 @@ Partial Public Class Helper
         Return HttpContext.Current.Session("IsSubReseller")
     End Function
 
+    ''' <summary>
+    ''' The signed-in sub-reseller's employee id ("0" when a sub-reseller is not signed in): the lists of
+    ''' resellers, customers and totals are then those of the sub-reseller's company.
+    ''' </summary>
+    Public Shared ReadOnly Property SubResellerId As String
+        Get
+            If IsSubReseller() Then Return Convert.ToString(HttpContext.Current.Session("EmployeeId"))
+            Return "0"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The role (HB_tblRoles.RoleId) of the signed-in member of staff, "0" for a customer. Looked up once
+    ''' per sign-in and kept in the session as StaffRoleId.
+    ''' </summary>
+    Public Shared ReadOnly Property StaffRoleId As String
+        Get
+            If Not IsLoggedInAsEmployee() Then Return "0"
+            If HttpContext.Current.Session("StaffRoleId") Is Nothing Then
+                Dim roleId As String = "0"
+                Using employee As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(HttpContext.Current.Session("EmployeeId"))
+                    If employee.Read() Then roleId = Convert.ToString(employee("RoleId"))
+                End Using
+                HttpContext.Current.Session("StaffRoleId") = roleId
+            End If
+            Return Convert.ToString(HttpContext.Current.Session("StaffRoleId"))
+        End Get
+    End Property
+
 #End Region
 
 End Class

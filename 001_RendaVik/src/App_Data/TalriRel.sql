@@ -237,6 +237,35 @@ CREATE TABLE HB_tblCountries (
 )
 GO
 
+-- The states and provinces of a country (BusinessObjects.StateInfo); StateCode is the postal abbreviation.
+CREATE TABLE HB_tblStates (
+    StateId INT NOT NULL PRIMARY KEY,
+    CountryId INT NOT NULL,
+    StateName NVARCHAR(100) NOT NULL,
+    StateCode NVARCHAR(10) NOT NULL DEFAULT N''
+)
+GO
+
+-- The ISO 4217 currencies a payment group may bill in (BusinessObjects.Hosting.SaaSHosting.CurrencyInfo):
+-- ISOSymbol is the three-letter code, CurrencySymbol the sign shown with amounts.
+CREATE TABLE HB_tblCurrencies (
+    CurrencyId INT NOT NULL PRIMARY KEY,
+    CurrencyName NVARCHAR(100) NOT NULL,
+    CurrencySymbol NVARCHAR(10) NOT NULL DEFAULT N'',
+    ISOSymbol NVARCHAR(3) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The languages a company offers its customers (BusinessObjects.TalriRelLanguage). A company without rows
+-- offers every active language.
+CREATE TABLE HB_tblCompanyLanguages (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    LanguageId INT NOT NULL
+)
+GO
+
 -- TimeZone holds the Windows time-zone id the code stores in a company's TimeZone.
 CREATE TABLE HB_tblTimeZones (
     TimeZoneId INT NOT NULL PRIMARY KEY,
@@ -463,14 +492,24 @@ CREATE TABLE HB_tblPackageTypes (
 )
 GO
 
--- Packages (plans). PackageTypeId holds Utility.Constants.PackageTypes.
+-- Packages (plans). PackageTypeId holds Utility.Constants.PackageTypes. IsResellerPackage: a plan sold to
+-- resellers (their own hosting), not to end customers. IsSingleVM: a VPS plan of one virtual machine. ADDomainId:
+-- the hosted Active Directory domain the plan's accounts live in (AD and SIP plans). CountryID, LocaleID,
+-- PartnerProfileID: the market, the culture of the offers and the CSP partner profile of a Microsoft 365 plan
+-- (CountryID is also the country of a SIP plan's numbers).
 CREATE TABLE HB_tblPackages (
     PackageId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
     PackageTypeId INT NOT NULL,
     PackageName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Description NVARCHAR(1000) NOT NULL DEFAULT N'',
     ProviderId INT NOT NULL DEFAULT 0,
     IsResellerPackage BIT NOT NULL DEFAULT 0,
+    IsSingleVM BIT NOT NULL DEFAULT 0,
+    ADDomainId INT NOT NULL DEFAULT 0,
+    CountryID INT NOT NULL DEFAULT 0,
+    LocaleID INT NOT NULL DEFAULT 0,
+    PartnerProfileID INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
@@ -490,12 +529,70 @@ CREATE TABLE HB_tblPackagePrices (
 )
 GO
 
+-- The billing cycles (Utility.ProratedBill): 1 daily, 2 weekly, 3 every two weeks, 4 monthly, 5 every two months,
+-- 6 quarterly, 7 half-yearly, 8 yearly, 9 every two years, 10 every three years, 18 one-time. Trans_Id is the
+-- resource key of the cycle's name; Months is its length (0: shorter than a month, or one-time). IsDomainCycle:
+-- a registration period a domain name can be bought for (whole years).
+CREATE TABLE HB_tblBillingCycles (
+    CycleId INT NOT NULL PRIMARY KEY,
+    CycleName NVARCHAR(100) NOT NULL,
+    Trans_Id NVARCHAR(100) NOT NULL DEFAULT N'',
+    Months INT NOT NULL DEFAULT 0,
+    IsDomainCycle BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The plans a customer may switch a package to (the product editors' upgrade and downgrade lists), as the
+-- company that set them (CompanyId) sees them. IsUpgrade 0: a downgrade.
+CREATE TABLE HB_tblPackageSwitches (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PackageId INT NOT NULL,
+    PackageIdToSwitch INT NOT NULL,
+    IsUpgrade BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The add-on types offered with a package, as the company that set them (CompanyId) sells them.
+CREATE TABLE HB_tblPackageAddOns (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PackageId INT NOT NULL,
+    AddOnTypeId INT NOT NULL
+)
+GO
+
+-- The per-resource prices of a package billed by use (mailboxes, users, storage…), per payment group.
+CREATE TABLE HB_tblPackageResourcePrices (
+    ResourcePriceId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ResourceName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PGID INT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+-- The web stores (order forms) a plan is listed on.
+CREATE TABLE HB_tblOrderFormPackages (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    OrderFormId INT NOT NULL,
+    PackageId INT NOT NULL
+)
+GO
+
+-- An add-on type. PackageTypeId: the kind of plan it is sold with. ProductAdvancedOptions: the web-hosting
+-- options the add-on changes (such an add-on is not offered as a plain add-on of a web-hosting plan).
+-- ServerGroupId: the server group a Skype for Business add-on is provisioned on (0: any).
 CREATE TABLE HB_tblAddOnTypes (
     AddOnTypeId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
     AddOnTypeName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Description NVARCHAR(1000) NOT NULL DEFAULT N'',
     PackageTypeId INT NOT NULL DEFAULT 0,
     PlanAddOn BIT NOT NULL DEFAULT 0,
+    ProductAdvancedOptions NVARCHAR(200) NOT NULL DEFAULT N'',
+    ServerGroupId INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1
 )
 GO
@@ -540,10 +637,97 @@ CREATE TABLE HB_tblO365PackageOffers (
 )
 GO
 
+-- The commercial SaaS products (third-party software sold through the CSP marketplace) of a Microsoft 365
+-- package, each priced per payment group and billing cycle. ProductId and SkuId are the marketplace's ids.
+CREATE TABLE HB_tblO365PackageSaaSProducts (
+    PackageSaaSProductId INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ProductId NVARCHAR(100) NOT NULL DEFAULT N'',
+    SkuId NVARCHAR(100) NOT NULL DEFAULT N'',
+    ProductName NVARCHAR(400) NOT NULL DEFAULT N'',
+    PublisherName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PGId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    SetupPrice FLOAT NOT NULL DEFAULT 0,
+    Price FLOAT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The SharePoint site templates (TemplateCode as SharePoint names them, e.g. STS#0) and those a SharePoint
+-- package offers.
+CREATE TABLE HB_tblSharePointTemplates (
+    TemplateId INT NOT NULL PRIMARY KEY,
+    TemplateName NVARCHAR(200) NOT NULL,
+    TemplateCode NVARCHAR(100) NOT NULL,
+    Description NVARCHAR(1000) NOT NULL DEFAULT N''
+)
+GO
+
+CREATE TABLE HB_tblPackageSharePointTemplates (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    TemplateId INT NOT NULL
+)
+GO
+
+-- A domain-name extension. CategoryId: its HB_tblTLDCategories row (0: none). MinimumTerm: the shortest
+-- registration in years. RegistrarId: the registrar (HB_tblDomainRegistrars) it is registered and checked at.
 CREATE TABLE HB_tblDomainTLDs (
     TLDID INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL DEFAULT 1,
     TLD NVARCHAR(50) NOT NULL,
+    CategoryId INT NOT NULL DEFAULT 0,
+    MinimumTerm INT NOT NULL DEFAULT 1,
+    RegistrarId INT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The groups TLDs are shown in (generic, country codes, new…).
+CREATE TABLE HB_tblTLDCategories (
+    CategoryId INT NOT NULL PRIMARY KEY,
+    CategoryName NVARCHAR(100) NOT NULL
+)
+GO
+
+-- The purposes a registrant states for a TLD that asks for one (e.g. the nexus purposes of .us: P1 business
+-- for profit … P5 government).
+CREATE TABLE HB_tblTLDPurposes (
+    PurposeId INT NOT NULL PRIMARY KEY,
+    PurposeCode NVARCHAR(20) NOT NULL,
+    PurposeName NVARCHAR(200) NOT NULL
+)
+GO
+
+-- The legal types of registrant a TLD asks for (e.g. .ca: CCO Canadian corporation, CCT citizen…).
+CREATE TABLE HB_tblTLDLegalTypes (
+    LegalTypeId INT NOT NULL PRIMARY KEY,
+    TLD NVARCHAR(50) NOT NULL,
+    LegalTypeCode NVARCHAR(20) NOT NULL,
+    LegalTypeName NVARCHAR(200) NOT NULL
+)
+GO
+
+-- The add-on types offered with a TLD (e.g. privacy protection).
+CREATE TABLE HB_tblDomainTLDAddOns (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    TLDID INT NOT NULL,
+    AddOnTypeId INT NOT NULL
+)
+GO
+
+-- A company's account at a domain registrar (DomainRegistrars.General): the registrar's API is at the
+-- appSetting DomainRegistrarURL. RegistrarType 1: a registrar whose API checks availability; 0: one the panel
+-- only records orders for (no check). APIPassword is stored encrypted (Utility.Encrypt).
+CREATE TABLE HB_tblDomainRegistrars (
+    RegistrarId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    RegistrarName NVARCHAR(100) NOT NULL DEFAULT N'',
+    RegistrarType INT NOT NULL DEFAULT 1,
+    APIUserName NVARCHAR(200) NOT NULL DEFAULT N'',
+    APIPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1
 )
 GO
@@ -697,13 +881,14 @@ GO
 -- Billing
 -- ============================================================================================
 
--- A payment group: a company's currency.
+-- A payment group: a company's currency. CurrencyID: its HB_tblCurrencies row.
 CREATE TABLE HB_tblPaymentGroups (
     PGID INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
     PGName NVARCHAR(100) NOT NULL DEFAULT N'',
     CurrencySymbol NVARCHAR(10) NOT NULL DEFAULT N'',
     CurrencyCode NVARCHAR(3) NOT NULL DEFAULT N'',
+    CurrencyID INT NOT NULL DEFAULT 0,
     IsDefault BIT NOT NULL DEFAULT 0
 )
 GO
@@ -1174,6 +1359,25 @@ INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_
 INSERT INTO HB_tblCountries (CountryId, CountryName, Country_ISO_2, Country_ISO_3) VALUES (50, N'Russia', N'RU', N'RUS')
 GO
 
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (1, 1, N'California', N'CA')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (2, 1, N'Florida', N'FL')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (3, 1, N'New York', N'NY')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (4, 1, N'Texas', N'TX')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (5, 1, N'Washington', N'WA')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (6, 2, N'British Columbia', N'BC')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (7, 2, N'Ontario', N'ON')
+INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (8, 2, N'Quebec', N'QC')
+GO
+
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (1, N'US Dollar', N'$', N'USD')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (2, N'Euro', N'€', N'EUR')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (3, N'Pound Sterling', N'£', N'GBP')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (4, N'Canadian Dollar', N'$', N'CAD')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (5, N'Australian Dollar', N'$', N'AUD')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (6, N'Indian Rupee', N'₹', N'INR')
+INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (7, N'Yen', N'¥', N'JPY')
+GO
+
 INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (1, N'Dateline Standard Time', N'(UTC-12:00) International Date Line West', -720)
 INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (2, N'Hawaiian Standard Time', N'(UTC-10:00) Hawaii', -600)
 INSERT INTO HB_tblTimeZones (TimeZoneId, TimeZone, DisplayName, UTCOffsetMinutes) VALUES (3, N'Alaskan Standard Time', N'(UTC-09:00) Alaska', -540)
@@ -1245,6 +1449,19 @@ INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActi
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (24, N'SIP Hosting', N'strSIPHostingTitle', 1)
 GO
 
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (1, N'Daily', N'strDaily', 0, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (2, N'Weekly', N'strWeekly', 0, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (3, N'Every two weeks', N'strBiWeekly', 0, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (4, N'Monthly', N'strMonthly', 1, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (5, N'Every two months', N'strBiMonthly', 2, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (6, N'Quarterly', N'strQuarterly', 3, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (7, N'Half-yearly', N'strSemiAnnually', 6, 0)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (8, N'Yearly', N'strAnnually', 12, 1)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (9, N'Every two years', N'strBiennially', 24, 1)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (10, N'Every three years', N'strTriennially', 36, 1)
+INSERT INTO HB_tblBillingCycles (CycleId, CycleName, Trans_Id, Months, IsDomainCycle) VALUES (18, N'One time', N'strOneTime', 0, 0)
+GO
+
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (2, N'Privileged user', 14, 1)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (3, N'Service account', 26, 1)
@@ -1279,7 +1496,8 @@ VALUES (1, 1, 1, 0, 0, 0,
 GO
 
 SET IDENTITY_INSERT HB_tblPaymentGroups ON
-INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, IsDefault) VALUES (1, 1, N'US Dollar', N'$', N'USD', 1)
+INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (1, 1, N'US Dollar', N'$', N'USD', 1, 1)
+INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (2, 1, N'Euro', N'€', N'EUR', 2, 0)
 SET IDENTITY_INSERT HB_tblPaymentGroups OFF
 GO
 
@@ -1330,6 +1548,112 @@ INSERT INTO HB_tblSkins (SkinId, CompanyId, SkinName, SkinTheme, SkinColor, Font
 VALUES (3, 1, N'Ocean', N'theme-ocean', N'#006d77', N'#ffffff', N'#edf6f9', N'#006d77', N'#83c5be', N'#006d77', N'#006d77', N'#006d77',
     N'#006d77', N'#006d77', N'#e0f0f1', N'#c5dfe1', N'#e29578', 1)
 SET IDENTITY_INSERT HB_tblSkins OFF
+GO
+
+-- The catalogue of company 1: plans with their prices, add-ons, TLDs and their prices, the domain registrars.
+SET IDENTITY_INSERT HB_tblPackages ON
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description) VALUES (1, 1, 1, N'Web Basic', N'One web site, 5 GB')
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description) VALUES (2, 1, 1, N'Web Pro', N'Ten web sites, 50 GB')
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description) VALUES (3, 1, 16, N'Exchange Standard', N'50 GB mailboxes')
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description, IsResellerPackage) VALUES (4, 1, 16, N'Exchange for Resellers', N'Mailboxes resold by a reseller', 1)
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description, CountryID, LocaleID, PartnerProfileID) VALUES (5, 1, 21, N'Microsoft 365 Business', N'Microsoft 365 through CSP', 1, 1, 1)
+INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName, Description) VALUES (6, 1, 17, N'SharePoint Team', N'Team sites')
+SET IDENTITY_INSERT HB_tblPackages OFF
+GO
+
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (1, 1, 4, 0, 5)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (1, 1, 8, 0, 50)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (1, 2, 4, 0, 4.5)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (2, 1, 4, 10, 12)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price, PercentageDiscount) VALUES (2, 1, 8, 10, 120, 10)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (3, 1, 4, 0, 4)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (4, 1, 4, 0, 3)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (5, 1, 4, 0, 0)
+INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, SetupPrice, Price) VALUES (6, 1, 4, 0, 8)
+GO
+
+INSERT INTO HB_tblPackageSwitches (CompanyId, PackageId, PackageIdToSwitch, IsUpgrade) VALUES (1, 1, 2, 1)
+INSERT INTO HB_tblPackageSwitches (CompanyId, PackageId, PackageIdToSwitch, IsUpgrade) VALUES (1, 2, 1, 0)
+INSERT INTO HB_tblPackageResourcePrices (PackageId, ResourceName, PGID, Price) VALUES (3, N'Mailbox', 1, 2)
+GO
+
+SET IDENTITY_INSERT HB_tblAddOnTypes ON
+INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (1, 1, N'Extra storage 10 GB', 1)
+INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId, ProductAdvancedOptions) VALUES (2, 1, N'PHP version choice', 1, N'PHPVersion')
+INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (3, 1, N'Archive mailbox', 16)
+INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (4, 1, N'Privacy protection', 10)
+INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId, ServerGroupId) VALUES (5, 1, N'Dial-in conferencing', 18, 1)
+SET IDENTITY_INSERT HB_tblAddOnTypes OFF
+GO
+
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (1, 1, 4, 0, 2)
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (1, 1, 8, 0, 20)
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (2, 1, 4, 0, 1)
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (3, 1, 4, 0, 1.5)
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (4, 1, 8, 0, 5)
+INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, SetupPrice, Price) VALUES (5, 1, 4, 0, 3)
+INSERT INTO HB_tblPackageAddOns (CompanyId, PackageId, AddOnTypeId) VALUES (1, 1, 1)
+INSERT INTO HB_tblPackageAddOns (CompanyId, PackageId, AddOnTypeId) VALUES (1, 1, 2)
+INSERT INTO HB_tblPackageAddOns (CompanyId, PackageId, AddOnTypeId) VALUES (1, 3, 3)
+GO
+
+INSERT INTO HB_tblO365PackageOffers (PackageId, OfferId, OfferName, PGId, CycleId, Price) VALUES (5, N'6D1F6C4B-7D8E-4B6A-9E0A-1A2B3C4D5E01', N'Business Basic', 1, 4, 6)
+INSERT INTO HB_tblO365PackageOffers (PackageId, OfferId, OfferName, PGId, CycleId, Price) VALUES (5, N'6D1F6C4B-7D8E-4B6A-9E0A-1A2B3C4D5E02', N'Business Standard', 1, 4, 12.5)
+INSERT INTO HB_tblO365PackageSaaSProducts (PackageId, ProductId, SkuId, ProductName, PublisherName, PGId, CycleId, Price) VALUES (5, N'SAAS-0001', N'0001', N'Backup for Microsoft 365', N'Example Software', 1, 4, 3)
+INSERT INTO HB_tblOrderForms (CompanyId, FormName) VALUES (1, N'Web store')
+INSERT INTO HB_tblOrderFormPackages (OrderFormId, PackageId) VALUES (1, 5)
+GO
+
+INSERT INTO HB_tblSharePointTemplates (TemplateId, TemplateName, TemplateCode, Description) VALUES (1, N'Team Site', N'STS#0', N'A site for a team to share documents and lists')
+INSERT INTO HB_tblSharePointTemplates (TemplateId, TemplateName, TemplateCode, Description) VALUES (2, N'Blank Site', N'STS#1', N'A site with no lists or libraries')
+INSERT INTO HB_tblSharePointTemplates (TemplateId, TemplateName, TemplateCode, Description) VALUES (3, N'Document Center', N'BDR#0', N'A site to manage documents')
+INSERT INTO HB_tblSharePointTemplates (TemplateId, TemplateName, TemplateCode, Description) VALUES (4, N'Community Site', N'COMMUNITY#0', N'A discussion site')
+INSERT INTO HB_tblPackageSharePointTemplates (PackageId, TemplateId) VALUES (6, 1)
+INSERT INTO HB_tblPackageSharePointTemplates (PackageId, TemplateId) VALUES (6, 3)
+GO
+
+INSERT INTO HB_tblTLDCategories (CategoryId, CategoryName) VALUES (1, N'Generic')
+INSERT INTO HB_tblTLDCategories (CategoryId, CategoryName) VALUES (2, N'Country code')
+INSERT INTO HB_tblTLDPurposes (PurposeId, PurposeCode, PurposeName) VALUES (1, N'P1', N'Business use for profit')
+INSERT INTO HB_tblTLDPurposes (PurposeId, PurposeCode, PurposeName) VALUES (2, N'P2', N'Non-profit business, club, association, religious organisation')
+INSERT INTO HB_tblTLDPurposes (PurposeId, PurposeCode, PurposeName) VALUES (3, N'P3', N'Personal use')
+INSERT INTO HB_tblTLDPurposes (PurposeId, PurposeCode, PurposeName) VALUES (4, N'P4', N'Educational purposes')
+INSERT INTO HB_tblTLDPurposes (PurposeId, PurposeCode, PurposeName) VALUES (5, N'P5', N'Government purposes')
+INSERT INTO HB_tblTLDLegalTypes (LegalTypeId, TLD, LegalTypeCode, LegalTypeName) VALUES (1, N'ca', N'CCO', N'Corporation (Canada or Canadian province or territory)')
+INSERT INTO HB_tblTLDLegalTypes (LegalTypeId, TLD, LegalTypeCode, LegalTypeName) VALUES (2, N'ca', N'CCT', N'Canadian citizen')
+INSERT INTO HB_tblTLDLegalTypes (LegalTypeId, TLD, LegalTypeCode, LegalTypeName) VALUES (3, N'ca', N'RES', N'Permanent resident of Canada')
+INSERT INTO HB_tblTLDLegalTypes (LegalTypeId, TLD, LegalTypeCode, LegalTypeName) VALUES (4, N'ca', N'ABO', N'Aboriginal peoples (individuals or groups) indigenous to Canada')
+GO
+
+-- Registrar 1 checks availability through its API (its API login and password are set when installing);
+-- registrar 2 is one the panel only records orders for.
+SET IDENTITY_INSERT HB_tblDomainRegistrars ON
+INSERT INTO HB_tblDomainRegistrars (RegistrarId, CompanyId, RegistrarName, RegistrarType, APIUserName, IsDefault) VALUES (1, 1, N'Registrar API', 1, N'', 1)
+INSERT INTO HB_tblDomainRegistrars (RegistrarId, CompanyId, RegistrarName, RegistrarType, APIUserName, IsDefault) VALUES (2, 1, N'Manual registrations', 0, N'', 0)
+SET IDENTITY_INSERT HB_tblDomainRegistrars OFF
+GO
+
+SET IDENTITY_INSERT HB_tblDomainTLDs ON
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (1, 1, N'com', 1, 1, 1)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (2, 1, N'net', 1, 1, 1)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (3, 1, N'org', 1, 1, 1)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (4, 1, N'us', 2, 1, 1)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (5, 1, N'ca', 2, 1, 1)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (6, 1, N'de', 2, 1, 2)
+INSERT INTO HB_tblDomainTLDs (TLDID, CompanyId, TLD, CategoryId, MinimumTerm, RegistrarId) VALUES (7, 1, N'io', 1, 2, 1)
+SET IDENTITY_INSERT HB_tblDomainTLDs OFF
+GO
+
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (1, 1, 1, 12, 0, 10, 13)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (1, 1, 2, 24, 5, 10, 26)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (1, 2, 1, 11, 0, 9, 12)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (2, 1, 1, 14, 0, 12, 15)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (3, 1, 1, 13, 0, 11, 14)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (4, 1, 1, 9, 0, 9, 10)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (5, 1, 1, 15, 0, 15, 16)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (6, 2, 1, 8, 0, 0, 9)
+INSERT INTO HB_tblDomainTLDPrices (TLDID, PGID, Years, Price, Discount, TransferPrice, RenewalPrice) VALUES (7, 1, 2, 90, 0, 45, 46)
+INSERT INTO HB_tblDomainTLDAddOns (TLDID, AddOnTypeId) VALUES (1, 4)
 GO
 
 -- ============================================================================================

@@ -45,6 +45,39 @@ Namespace RendaVik.TalriRel.DBCore
             Return Billing.GetPricedPaymentGroups("HB_tblAddOnPrices", "AddOnTypeId", AddOnTypeId)
         End Function
 
+#Region "Product editors"
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the company's active add-on types sold with plans of
+        ''' the package type and returns the DataSet: AddOnTypeId, AddOnGroupName (the name the editors
+        ''' list it by), ProductAdvancedOptions and ServerGroupId, by name.
+        ''' </summary>
+        Public Shared Function GetAddonTypes(ByVal CompanyId As Object, ByVal PackageTypeId As Object, ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            Return FillAddonTypes(CompanyId, PackageTypeId, Nothing, Ds, TableName)
+        End Function
+
+        ''' <summary>
+        ''' As GetAddonTypes, for Skype for Business plans on a server group: the add-on types of that group
+        ''' and those of any group (ServerGroupId 0).
+        ''' </summary>
+        Public Shared Function GetAddonTypes_Lync(ByVal CompanyId As Object, ByVal PackageTypeId As Object, ByVal ServerGroupId As Object, ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            Return FillAddonTypes(CompanyId, PackageTypeId, General.ToInt(ServerGroupId), Ds, TableName)
+        End Function
+
+        Private Shared Function FillAddonTypes(ByVal CompanyId As Object, ByVal PackageTypeId As Object, ByVal ServerGroupId As Integer?, ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT AddOnTypeId, AddOnTypeName AS AddOnGroupName, ProductAdvancedOptions, ServerGroupId FROM HB_tblAddOnTypes " &
+                "WHERE CompanyId = @CompanyId AND PackageTypeId = @PackageTypeId AND IsActive = 1 " &
+                "AND (@ServerGroupId = -1 OR ServerGroupId = 0 OR ServerGroupId = @ServerGroupId) ORDER BY AddOnTypeName, AddOnTypeId",
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@PackageTypeId", General.ToInt(PackageTypeId)),
+                General.Param("@ServerGroupId", If(ServerGroupId, -1)))
+            Return Ds
+        End Function
+
+#End Region
+
     End Class
 
 End Namespace

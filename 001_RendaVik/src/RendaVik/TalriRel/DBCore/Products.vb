@@ -86,6 +86,95 @@ Namespace RendaVik.TalriRel.DBCore
             End If
         End Sub
 
+#Region "Product editors"
+
+        ''' <summary>
+        ''' Fills the named table of the DataSet with the company's packages of a package type and returns
+        ''' the DataSet: PackageId, PackageName, ResellerPackage (a plan sold to resellers), IsSingleVM,
+        ''' ADDomainId, CountryID, PartnerProfileID, ProviderId and IsActive, by name. ProviderId and
+        ''' IsActive narrow the list; "-1" (or blank) takes every provider, every state.
+        ''' </summary>
+        Public Shared Function GetPackagesByPackageTypeId(ByVal PackageTypeId As Object, ByVal CompanyId As Object, ByVal ProviderId As Object, ByVal IsActive As Object,
+                                                          ByVal Ds As DataSet, ByVal TableName As String) As DataSet
+            If Ds Is Nothing Then Ds = New DataSet()
+            General.FillDataSet(Ds, TableName, Nothing,
+                "SELECT PackageId, PackageName, IsResellerPackage AS ResellerPackage, IsSingleVM, ADDomainId, CountryID, PartnerProfileID, ProviderId, IsActive " &
+                "FROM HB_tblPackages WHERE PackageTypeId = @PackageTypeId AND CompanyId = @CompanyId " &
+                "AND (@ProviderId = -1 OR ProviderId = @ProviderId) AND (@IsActive = -1 OR IsActive = @IsActive) ORDER BY PackageName, PackageId",
+                General.Param("@PackageTypeId", General.ToInt(PackageTypeId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@ProviderId", General.ToInt(ProviderId, -1)),
+                General.Param("@IsActive", General.ToInt(IsActive, -1)))
+            Return Ds
+        End Function
+
+        ''' <summary>
+        ''' Checks that the package is priced in the payment group (has an HB_tblPackagePrices row in it);
+        ''' throws "No record found" when it is not.
+        ''' </summary>
+        Public Shared Sub CheckPackagePGID(ByVal PGID As Object, ByVal PackageId As Object)
+            Dim value As Object = General.ExecuteScalar(Nothing,
+                "SELECT COUNT(*) FROM HB_tblPackagePrices WHERE PackageId = @PackageId AND PGID = @PGID",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@PGID", General.ToInt(PGID)))
+            If General.ToInt(value) = 0 Then
+                Throw New DataException("No record found: package " & CStr(PackageId) & " has no price in payment group " & CStr(PGID) & ".")
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The billing cycles the package is priced for (CycleId of its HB_tblPackagePrices rows), each once.
+        ''' </summary>
+        Public Shared Function GetPackageCycles(ByVal PackageId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT DISTINCT CycleId FROM HB_tblPackagePrices WHERE PackageId = @PackageId ORDER BY CycleId",
+                General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
+        ''' <summary>
+        ''' The payment groups the package's per-resource prices are in (PGID of its
+        ''' HB_tblPackageResourcePrices rows), each once.
+        ''' </summary>
+        Public Shared Function GetPackagePaymentGroupsFromResourcePrices(ByVal PackageId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT DISTINCT PGID FROM HB_tblPackageResourcePrices WHERE PackageId = @PackageId ORDER BY PGID",
+                General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
+        ''' <summary>
+        ''' The packages the company lets a customer upgrade the package to (PackageIdToSwitch).
+        ''' </summary>
+        Public Shared Function GetPackageUpGrades(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return GetPackageSwitches(PackageId, CompanyId, True)
+        End Function
+
+        ''' <summary>
+        ''' The packages the company lets a customer downgrade the package to (PackageIdToSwitch).
+        ''' </summary>
+        Public Shared Function GetPackageDownGrades(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return GetPackageSwitches(PackageId, CompanyId, False)
+        End Function
+
+        Private Shared Function GetPackageSwitches(ByVal PackageId As Object, ByVal CompanyId As Object, ByVal Upgrades As Boolean) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT PackageIdToSwitch FROM HB_tblPackageSwitches WHERE PackageId = @PackageId AND CompanyId = @CompanyId AND IsUpgrade = @IsUpgrade ORDER BY Id",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)),
+                General.Param("@IsUpgrade", Upgrades))
+        End Function
+
+        ''' <summary>
+        ''' The add-on types (AddOnTypeId) the company offers with the package.
+        ''' </summary>
+        Public Shared Function GetPackagesAddOn(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT AddOnTypeId FROM HB_tblPackageAddOns WHERE PackageId = @PackageId AND CompanyId = @CompanyId ORDER BY Id",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+#End Region
+
     End Class
 
 End Namespace
