@@ -15,6 +15,12 @@ Namespace RendaVik.TalriRel.DBCore
         Friend Const MarkupItemPackage As Integer = 1
 
         ''' <summary>
+        ''' The condition on a package row "p" that the company @CompanyId sells it: its own packages and its
+        ''' parent company's (a reseller sells its provider's plans).
+        ''' </summary>
+        Friend Const SoldByCompany As String = "(p.CompanyId = @CompanyId OR p.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))"
+
+        ''' <summary>
         ''' The package, with the company's Markup and ComissioninPercentage on it (0 when the company
         ''' has none).
         ''' </summary>

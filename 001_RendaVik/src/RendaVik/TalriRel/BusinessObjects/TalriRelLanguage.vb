@@ -1,0 +1,42 @@
+Imports System.Data.SqlClient
+
+Namespace RendaVik.TalriRel.BusinessObjects
+
+    ''' <summary>
+    ''' A language of the panel a company offers its customers (HB_tblLanguages, HB_tblCompanyLanguages).
+    ''' </summary>
+    <Serializable()>
+    Public Class TalriRelLanguage
+
+#Region "Properties"
+        Public Property LanguageId As Integer
+
+        ''' <summary>
+        ''' The language's culture, e.g. "en-us".
+        ''' </summary>
+        Public Property LanguageCode As String = String.Empty
+
+        Public Property LanguageName As String = String.Empty
+#End Region
+
+#Region "Shared functions"
+        ''' <summary>
+        ''' The languages the company offers (every active language when it has chosen none), by name.
+        ''' </summary>
+        Public Shared Function GetCompanyLanguages(ByVal CompanyId As Integer) As List(Of TalriRelLanguage)
+            Dim languages As New List(Of TalriRelLanguage)
+            Using reader As SqlDataReader = DBCore.SystemSettings.GetCompanyLanguages(CompanyId)
+                While reader.Read()
+                    languages.Add(New TalriRelLanguage With {
+                        .LanguageId = CInt(reader("LanguageId")),
+                        .LanguageCode = DBCore.General.ToText(reader("Code")),
+                        .LanguageName = DBCore.General.ToText(reader("Name"))})
+                End While
+            End Using
+            Return languages
+        End Function
+#End Region
+
+    End Class
+
+End Namespace
