@@ -11,6 +11,9 @@ FCGI_PORT=${FCGI_PORT:-9000}
 SQL_PORT=${SQL_PORT:-14330}
 LICENSE_PORT=${LICENSE_PORT:-14331}
 AGENT_PORT=${AGENT_PORT:-14332}
+REGISTRAR_PORT=${REGISTRAR_PORT:-14334}
+IP2COUNTRY_PORT=${IP2COUNTRY_PORT:-14335}
+CSP_PORT=${CSP_PORT:-14336}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -21,6 +24,9 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" \
        -e "s|http://127.0.0.1:[0-9]*/activate|http://127.0.0.1:$LICENSE_PORT/activate|" \
        -e "s|\"RemoteAgentURL\" value=\"[^\"]*\"|\"RemoteAgentURL\" value=\"http://127.0.0.1:$AGENT_PORT/\"|" \
+       -e "s|\"DomainRegistrarURL\" value=\"[^\"]*\"|\"DomainRegistrarURL\" value=\"http://127.0.0.1:$REGISTRAR_PORT/\"|" \
+       -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
+       -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -39,6 +45,17 @@ echo $! > "$RUN/licenseserver.pid"
 nohup dotnet stubs/RemoteAgent/bin/Release/net10.0/RemoteAgent.dll --port "$AGENT_PORT" --store "$RUN/remoteagent.json" \
   --files "$RUN/remoteagent-files" > "$RUN/logs/remoteagent.log" 2>&1 &
 echo $! > "$RUN/remoteagent.pid"
+
+# The domain registrar's API (its registry is kept in run/registrar.json), the IP-to-country look-up and
+# Microsoft's CSP offer catalogue.
+[ -f "$RUN/registrar.json" ] || cp stubs/DomainRegistrar/registry.json "$RUN/registrar.json"
+nohup dotnet stubs/DomainRegistrar/bin/Release/net10.0/DomainRegistrar.dll --port "$REGISTRAR_PORT" --data "$RUN/registrar.json" \
+  > "$RUN/logs/registrar.log" 2>&1 &
+echo $! > "$RUN/registrar.pid"
+nohup dotnet stubs/IPToCountry/bin/Release/net10.0/IPToCountry.dll --port "$IP2COUNTRY_PORT" > "$RUN/logs/iptocountry.log" 2>&1 &
+echo $! > "$RUN/iptocountry.pid"
+nohup dotnet stubs/CSPCatalogue/bin/Release/net10.0/CSPCatalogue.dll --port "$CSP_PORT" > "$RUN/logs/cspcatalogue.log" 2>&1 &
+echo $! > "$RUN/cspcatalogue.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &
