@@ -6,6 +6,7 @@ Imports System.Web.Script.Services
 Imports RendaVik.TalriRel
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
+Imports Utility = RendaVik.TalriRel.Utility
 Imports System.Data.SqlClient
 Imports RendaVik.TalriRel.BusinessObjects
 Imports System.Linq
@@ -58,7 +59,7 @@ Partial Public Class TalriRelService
                             End Try
                             ' Thrown from a web method, this reaches the client as a SOAP fault
                             ' carrying the message text, and no plans are returned.
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "CRM Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "CRM Extension is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.DomainHosting
                         If Not _CS.IsDomainHostingEnabled Then
@@ -72,7 +73,7 @@ Partial Public Class TalriRelService
                                                       Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Domain Registration/Transfer is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Domain Registration/Transfer is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.Exchange
                         If Not _CS.IsExchangeExtensionEnabled Then
@@ -86,7 +87,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Exchange Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Exchange Extension is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.Skype4B
                         ' Skype4B is gated by the Lync extension flag in the company settings.
@@ -101,7 +102,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Skype4B Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Skype4B Extension is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.MiscProducts
                         ' MiscProducts is gated by IsMiscProductEnabled, and the messages call it
@@ -117,7 +118,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Non-Hosting service is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Non-Hosting service is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.SharedHosting
                         ' SharedHosting is gated by the web hosting flag.
@@ -132,7 +133,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Shared/Web Hosting service is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "Shared/Web Hosting service is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.Sharepoint
                         If Not _CS.IsSharepointExtensionEnabled Then
@@ -146,7 +147,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "SharePoint Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "SharePoint Extension is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.SSL
                         If Not _CS.IsSSLEnabled Then
@@ -160,7 +161,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "SSL service is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "SSL service is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.VPS
                         If Not _CS.IsVpsExtensionEnabled Then
@@ -174,7 +175,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "VPS/Hyper-V Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "VPS/Hyper-V Extension is not enabled")
                         End If
                     Case BusinessObjects.Hosting.Constants.ServiceTypes.O365CSP
                         ' O365CSP is gated by the O365 hosting flag.
@@ -189,7 +190,7 @@ Partial Public Class TalriRelService
                                                Utility.Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                             Catch ex As Exception
                             End Try
-                            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "O365 CSP Extension is not enabled")
+                            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & "O365 CSP Extension is not enabled")
                         End If
                 End Select
             End If
@@ -222,7 +223,7 @@ Partial Public Class TalriRelService
             End Try
             ' A missing header and rejected credentials both end in this same exception, so the
             ' client cannot tell which check failed.
-            Throw New System.Web.Security.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & ", Invalid API credentials or client IP or API status is disabled.")
+            Throw New Hosting.AuthenticationException(BusinessObjects.Constants.ResponseCodes.DefaultError.ToString & ", Invalid API credentials or client IP or API status is disabled.")
         End If
     End Function
 

@@ -17,14 +17,15 @@ Imports RendaVik.TalriRel.Utility.Constants
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DataModels
-Imports BusinessObjects.Constants
+Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports System.Net.Mail
 Imports System.Data.SqlClient
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Web.Compilation
 Imports RendaVik.O365.DataModels
-Imports BusinessObjects.O365.CSP
+Imports RendaVik.TalriRel.BusinessObjects.O365.CSP
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports System.Transactions
 Imports BusinessObjects.O365.DNS
 Imports RendaVik.O365.DataModels.Entities.DNS
