@@ -512,6 +512,33 @@ CREATE TABLE HB_tblAddOnPrices (
 )
 GO
 
+-- The resources (quotas) a service is measured by, numbered per service (PackageTypeId). Skype for Business
+-- (18): 800 users, 801 users per unit of an add-on, 802 Enterprise Voice users, 803 SIP domains.
+CREATE TABLE HB_tblResources (
+    ResourceId INT NOT NULL PRIMARY KEY,
+    PackageTypeId INT NOT NULL,
+    ResourceName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- What a package gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblPackageResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- What one unit of an add-on type gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblAddOnTypeResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    AddOnTypeId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
 -- The components of a Remote Desktop Services package (applications, desktops, user licences), each priced per
 -- payment group and billing cycle.
 CREATE TABLE HB_tblRDSPackagePrices (
@@ -643,6 +670,24 @@ CREATE TABLE HB_tblSoldAddOns (
     Status INT NOT NULL DEFAULT 1,
     IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A subscription's own quantity of a resource, in place of its package's (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblSubscriptionResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A sold add-on's own quantity of a resource per unit, in place of its add-on type's.
+CREATE TABLE HB_tblSoldAddOnResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
 )
 GO
 
@@ -989,6 +1034,222 @@ CREATE TABLE HB_tblExchangeServerGroups (
 )
 GO
 
+-- A server of an Exchange server group: ServerAlias (its short name), ServerFQDN, the external name clients
+-- reach its Client Access role by (CASExternalFQDN) and the RPC-over-HTTP proxy name Outlook profiles use
+-- (RPCVirtualDirectoryFQDN). The panel commands the server through the remote agent (web.config RemoteAgentURL).
+CREATE TABLE HB_tblExchangeServerGroupMembers (
+    SGMemberId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupId INT NOT NULL,
+    ServerAlias NVARCHAR(100) NOT NULL DEFAULT N'',
+    ServerFQDN NVARCHAR(250) NOT NULL DEFAULT N'',
+    CASExternalFQDN NVARCHAR(250) NOT NULL DEFAULT N'',
+    RPCVirtualDirectoryFQDN NVARCHAR(250) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A Client Access array of a server group in a hosting Active Directory domain (its FQDN replaces the
+-- server's name in Outlook profiles of that domain's users).
+CREATE TABLE HB_tblExchangeCASArrays (
+    CASArrayId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupId INT NOT NULL,
+    ADDomainId INT NOT NULL,
+    CASArrayFQDN NVARCHAR(250) NOT NULL DEFAULT N''
+)
+GO
+
+-- The mailbox databases of a server group's servers that new mailboxes may be placed in.
+CREATE TABLE HB_tblExchangeMailboxDatabases (
+    DatabaseId INT IDENTITY(1,1) PRIMARY KEY,
+    SGMemberId INT NOT NULL,
+    DatabaseName NVARCHAR(200) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- An Exchange organisation: the tenant an Exchange subscription (ExchHostingId: the subscription, package type
+-- 16) has on the servers of server group ServerGroupId (mailbox server SGMemberId), in the hosted Active
+-- Directory organisation HostedOrgId. OrganizationName is the name the Exchange servers know it by.
+CREATE TABLE HB_tblExchangeOrganizations (
+    OrganizationId INT IDENTITY(1,1) PRIMARY KEY,
+    ExchHostingId INT NOT NULL,
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    ServerGroupId INT NOT NULL DEFAULT 0,
+    SGMemberId INT NOT NULL DEFAULT 0,
+    OrganizationName NVARCHAR(200) NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The accepted domains of an Exchange organisation. DomainType: Authoritative, InternalRelay or ExternalRelay;
+-- the default domain gives new addresses their domain; RequireTLS: mail relayed for the domain needs TLS.
+CREATE TABLE HB_tblExchangeDomains (
+    DomainId INT IDENTITY(1,1) PRIMARY KEY,
+    OrganizationId INT NOT NULL,
+    DomainName NVARCHAR(250) NOT NULL,
+    DomainType NVARCHAR(30) NOT NULL DEFAULT N'Authoritative',
+    IsDefault BIT NOT NULL DEFAULT 0,
+    RequireTLS BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The mailboxes of an Exchange organisation, as the panel created them: the directory user (ADUserId), the
+-- display name, UPN, alias and primary address, the mailbox type (User Mailbox, Shared Mailbox, Room Mailbox,
+-- Equipment Mailbox, Linked Mailbox), the database, whether it is disabled, and the forwarding last set (for
+-- the exports). The mailbox's settings themselves live on the Exchange server.
+CREATE TABLE HB_tblExchangeMailboxes (
+    MailboxId INT IDENTITY(1,1) PRIMARY KEY,
+    OrganizationId INT NOT NULL,
+    ADUserId INT NOT NULL DEFAULT 0,
+    MailboxDisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    UPN NVARCHAR(400) NOT NULL,
+    Alias NVARCHAR(100) NOT NULL DEFAULT N'',
+    EmailAddress NVARCHAR(400) NOT NULL DEFAULT N'',
+    MailboxType NVARCHAR(50) NOT NULL DEFAULT N'User Mailbox',
+    DatabaseName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Disabled BIT NOT NULL DEFAULT 0,
+    ForwardingEnabled BIT NOT NULL DEFAULT 0,
+    ForwardTo NVARCHAR(400) NOT NULL DEFAULT N'',
+    DeliverAndForward BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The permissions granted on a mailbox, as last set through the panel: Permission SendAs, SendOnBehalf,
+-- FullAccess or Calendar; Member the UPN of a mailbox or the address of a group (MemberType 1 user, 2 group,
+-- DBCore.Constants.ExchangeGroupActionsAccountType); AccessRights: AutoMapping for full access, the calendar role.
+CREATE TABLE HB_tblExchangeMailboxPermissions (
+    PermissionId INT IDENTITY(1,1) PRIMARY KEY,
+    MailboxId INT NOT NULL,
+    Permission NVARCHAR(30) NOT NULL,
+    Member NVARCHAR(400) NOT NULL,
+    MemberType INT NOT NULL DEFAULT 1,
+    AccessRights NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+-- The distribution groups of an Exchange organisation. DistributionListType is Utility.Constants.DistributionListType
+-- (1 distribution group, 2 mail-enabled security group, 3 room list); LDAPGroup the group's directory path.
+CREATE TABLE HB_tblExchangeDistributionLists (
+    DistListId INT IDENTITY(1,1) PRIMARY KEY,
+    OrganizationId INT NOT NULL,
+    DistListName NVARCHAR(200) NOT NULL DEFAULT N'',
+    EmailAddress NVARCHAR(400) NOT NULL,
+    DistributionListType INT NOT NULL DEFAULT 1,
+    LDAPGroup NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ManagerUPN NVARCHAR(400) NOT NULL DEFAULT N'',
+    RequireSenderAuthentication BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The mail contacts of an Exchange organisation (in hosted organisation HostedOrgId): the external address mail
+-- goes to, the address inside the organisation (PrimarySMTPEmail), the directory path, phone and country, and
+-- whether the contact is disabled or hidden from the address lists; IsMailContact 0 marks a mail user.
+CREATE TABLE HB_tblExchangeMailContacts (
+    MailContactID INT IDENTITY(1,1) PRIMARY KEY,
+    OrganizationId INT NOT NULL,
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    ADUserId INT NOT NULL DEFAULT 0,
+    MailContactDisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ExternalEmailAddress NVARCHAR(400) NOT NULL,
+    PrimarySMTPEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    ContactLDAPUrl NVARCHAR(1000) NOT NULL DEFAULT N'',
+    CountryId INT NOT NULL DEFAULT 0,
+    PhoneNumber NVARCHAR(50) NOT NULL DEFAULT N'',
+    SIPAddress NVARCHAR(400) NOT NULL DEFAULT N'',
+    Disabled BIT NOT NULL DEFAULT 0,
+    HideFromOtherALs BIT NOT NULL DEFAULT 0,
+    PendingAction NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsMailContact BIT NOT NULL DEFAULT 1,
+    IsSyncWithBackend BIT NOT NULL DEFAULT 1,
+    SetExternalAsPrimary BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The e-mail addresses of an organisation's recipients (RecipientType mailbox, group or contact; RecipientId the
+-- row of HB_tblExchangeMailboxes, HB_tblExchangeDistributionLists or HB_tblExchangeMailContacts), one of each
+-- recipient's the primary one. An address belongs to one recipient in the whole installation.
+CREATE TABLE HB_tblExchangeEmailAddresses (
+    AddressId INT IDENTITY(1,1) PRIMARY KEY,
+    OrganizationId INT NOT NULL,
+    RecipientType NVARCHAR(20) NOT NULL,
+    RecipientId INT NOT NULL,
+    EmailAddress NVARCHAR(400) NOT NULL,
+    IsPrimary BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- The members of a distribution group: MemberType mailbox, contact, mailuser or distlist and the member's row
+-- (MemberId) in its table, with the member's address.
+CREATE TABLE HB_tblExchangeDistributionListMembers (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    DistListId INT NOT NULL,
+    MemberType NVARCHAR(20) NOT NULL,
+    MemberId INT NOT NULL,
+    MemberEmail NVARCHAR(400) NOT NULL DEFAULT N''
+)
+GO
+
+-- Exchange group jobs: work queued on a mailbox, contact or group (AccountId, of AccountType
+-- DBCore.Constants.ExchangeGroupActionsAccountType) of an organisation, carried out by
+-- BusinessObjects.ExchangeJobHandler. ActionType is the job's action (7/21 add/remove a mailbox to/from the group
+-- in Comments, 14/58 a contact, 80/81 a mail user, 15/59 a group, 53 export a PST, 63 import one...); Comments the
+-- job's argument; StatusId DBCore.Constants.GroupOperationStatus; LastLogEntry what the last run said.
+CREATE TABLE HB_tblExchangeGroupJobs (
+    JobId NVARCHAR(40) NOT NULL PRIMARY KEY,
+    JobText NVARCHAR(1000) NOT NULL DEFAULT N'',
+    CompanyId INT NOT NULL DEFAULT 0,
+    CustomerId INT NOT NULL DEFAULT 0,
+    ExchHostingId INT NOT NULL DEFAULT 0,
+    OrganizationId INT NOT NULL DEFAULT 0,
+    AccountId INT NOT NULL DEFAULT 0,
+    AccountType INT NOT NULL DEFAULT 1,
+    ActionType INT NOT NULL,
+    ScheduledDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ActionBy NVARCHAR(400) NOT NULL DEFAULT N'',
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    JobDescription NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ActionData NVARCHAR(400) NOT NULL DEFAULT N'',
+    StatusId INT NOT NULL DEFAULT 1,
+    LastLogEntry NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The PST export (JobType 53) and import (63) requests of the group jobs (JobId) on the mailbox server SGMemberId:
+-- the request's name on the server, its Status (DBCore.Constants.MailboxPSTJobStatus), what the server said and
+-- the audit account of whoever cancelled it.
+CREATE TABLE HB_tblExchangePSTFiles (
+    PSTFileId INT IDENTITY(1,1) PRIMARY KEY,
+    JobId NVARCHAR(40) NOT NULL,
+    MailboxId INT NOT NULL,
+    SGMemberId INT NOT NULL DEFAULT 0,
+    JobType INT NOT NULL,
+    RequestName NVARCHAR(200) NOT NULL DEFAULT N'',
+    FilePath NVARCHAR(1000) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 1,
+    StatusComments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CancelledBy NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The PST storage a mailbox's export (UsageType 1) or import (2) takes up, in MB.
+CREATE TABLE HB_tblExchangePSTQuotaUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    MailboxId INT NOT NULL,
+    UsageType INT NOT NULL,
+    SizeMB INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- The network adapters of a VPS's virtual machine (VPSId: the subscription). NICId is the adapter's name;
 -- DNSAddresses and IPAddresses are comma-separated lists; NICType is the adapter kind flag the VPS pages pass;
 -- BandwidthTierId 0 means no bandwidth limit; PortId is the host's id of the adapter and VMBackupId the id it was
@@ -1017,6 +1278,34 @@ GO
 -- Hosted Active Directory (as the panel records it)
 -- ============================================================================================
 
+-- A hosting Active Directory domain the panel makes its customers' organisational units in: DomainName (e.g.
+-- hosting.local) and its NetBIOS name.
+CREATE TABLE HB_tblADDomains (
+    ADDomainId INT IDENTITY(1,1) PRIMARY KEY,
+    DomainName NVARCHAR(250) NOT NULL,
+    DomainNETBIOS NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- A hosted organisation: a customer's organisational unit in hosting domain ADDomainId, made for a subscription
+-- (SubscriptionId, of package PlanId and package type ServiceTypeId; 0 when none). OUInternalName is the unit's
+-- name in the domain, OULDAPPath its distinguished name, DomainName the UPN suffix of its users.
+CREATE TABLE HB_tblHostedOrganizations (
+    HostedOrgId INT IDENTITY(1,1) PRIMARY KEY,
+    CustomerId INT NOT NULL,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    PlanId INT NOT NULL DEFAULT 0,
+    ServiceTypeId INT NOT NULL DEFAULT 3,
+    ADDomainId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL,
+    OUInternalName NVARCHAR(200) NOT NULL,
+    DomainName NVARCHAR(250) NOT NULL DEFAULT N'',
+    OULDAPPath NVARCHAR(1000) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 CREATE TABLE HB_tblADUserAccountTypes (
     AccountTypeId INT NOT NULL PRIMARY KEY,
     AccountTypeName NVARCHAR(100) NOT NULL DEFAULT N'',
@@ -1033,8 +1322,13 @@ CREATE TABLE HB_tblADUsers (
     UserLDAPURL NVARCHAR(1000) NOT NULL DEFAULT N'',
     UPName NVARCHAR(400) NOT NULL DEFAULT N'',
     DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    AlternateEmail NVARCHAR(400) NOT NULL DEFAULT N'',
     AccountTypeId INT NOT NULL DEFAULT 1,
     Enabled BIT NOT NULL DEFAULT 1,
+    Locked BIT NOT NULL DEFAULT 0,
+    PasswordLastSet DATETIME NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1243,6 +1537,11 @@ INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActi
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (22, N'Remote Desktop Services', N'strRDSHostingTitle', 1)
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (23, N'Work Folders', N'strWFHostingTitle', 1)
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (24, N'SIP Hosting', N'strSIPHostingTitle', 1)
+GO
+
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (282, 16, N'Resource mailboxes')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (285, 16, N'User mailboxes')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (326, 16, N'Shared mailboxes')
 GO
 
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)

@@ -13,6 +13,24 @@ Namespace RendaVik.TalriRel.DBCore
             Return New RemoteServer.Remoting(Url)
         End Function
 
+        ''' <summary>
+        ''' The web.config setting holding the address of the agent of the hosting Active Directory and
+        ''' Exchange servers.
+        ''' </summary>
+        Public Const RemoteAgentUrlSetting As String = "RemoteAgentURL"
+
+        ''' <summary>
+        ''' A client of the agent of the hosting Active Directory and Exchange servers, at the address of
+        ''' web.config RemoteAgentURL. A missing setting throws ConfigurationErrorsException.
+        ''' </summary>
+        Public Shared Function GetDirectoryServerAgent() As RemoteServer.RemoteServerClient
+            Dim url As String = ConfigurationManager.AppSettings(RemoteAgentUrlSetting)
+            If String.IsNullOrWhiteSpace(url) Then
+                Throw New ConfigurationErrorsException("The setting """ & RemoteAgentUrlSetting & """ (the address of the directory and mail servers' agent) is missing from web.config.")
+            End If
+            Return New RemoteServer.RemoteServerClient(url)
+        End Function
+
 #End Region
 
     End Class
