@@ -220,6 +220,34 @@ Namespace RendaVik.TalriRel.DBCore
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Reads every row of a reader into a list, one item made from each row, and closes the reader.
+        ''' </summary>
+        Friend Shared Function ReadList(Of T)(ByVal Reader As SqlDataReader, ByVal Make As Func(Of SqlDataReader, T)) As List(Of T)
+            Dim items As New List(Of T)
+            Using Reader
+                While Reader.Read()
+                    items.Add(Make(Reader))
+                End While
+            End Using
+            Return items
+        End Function
+
+        ''' <summary>
+        ''' Runs statements on one new connection in one transaction: committed when Work returns, rolled back
+        ''' when it throws. Work runs every statement on the command it is given.
+        ''' </summary>
+        Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
+            Using connection As SqlConnection = GetConnection()
+                connection.Open()
+                Using transaction As SqlTransaction = connection.BeginTransaction(), command As SqlCommand = connection.CreateCommand()
+                    command.Transaction = transaction
+                    Work(command)
+                    transaction.Commit()
+                End Using
+            End Using
+        End Sub
+
 #End Region
 
     End Class

@@ -118,6 +118,22 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
             End Using
         End Function
 
+        ''' <summary>
+        ''' The languages a mailbox may be set to: the culture codes (e.g. en-us) of the panel's active
+        ''' languages, by code.
+        ''' </summary>
+        Public Shared Function GetMailboxLanguages() As DataTable
+            Return General.FillTable(Nothing, "MailboxLanguages", "SELECT Code, Name FROM HB_tblLanguages WHERE IsActive = 1 ORDER BY Code")
+        End Function
+
+        ''' <summary>
+        ''' The time zones a mailbox may be set to: the Windows time-zone ids of the panel's time zones, by
+        ''' UTC offset.
+        ''' </summary>
+        Public Shared Function GetMailboxTimeZones() As DataTable
+            Return General.FillTable(Nothing, "MailboxTimeZones", "SELECT TimeZone, DisplayName FROM HB_tblTimeZones ORDER BY UTCOffsetMinutes, TimeZone")
+        End Function
+
 #End Region
 
 #Region "Outlook profile"
