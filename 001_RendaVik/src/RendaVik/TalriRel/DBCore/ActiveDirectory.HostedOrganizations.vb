@@ -4,31 +4,22 @@ Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
     ''' Hosted organisations: the organisational units (HB_tblHostedOrganizations) the panel makes for its
-    ''' customers in its hosting Active Directory domains (HB_tblADDomains).
+    ''' customers in its hosted Active Directory domains (HB_tblADDomains), as the hosted-OU pages and web
+    ''' methods list and change them.
     ''' </summary>
     Partial Public Class ActiveDirectory
-
-#Region "Hosting domains"
-
-        ''' <summary>
-        ''' A hosting domain: ADDomainId, DomainName, DomainNETBIOS, IsActive. No row for an unknown id.
-        ''' </summary>
-        Public Shared Function GetADDomain(ByVal ADDomainId As Object) As SqlDataReader
-            Return General.ReadRowById(Nothing, "HB_tblADDomains", "ADDomainId", ADDomainId)
-        End Function
-
-#End Region
 
 #Region "Hosted organisations"
 
         ''' <summary>
-        ''' The columns every hosted-organisation query returns: the unit, its domain (ADDomainName,
+        ''' The columns every hosted-organisation query returns: the unit (OULDAPURL its path, UPNSuffix its users'
+        ''' logon domain), its hosted domain (ADDomainName,
         ''' DomainNETBIOS), its customer (CustomerID, CompanyId, CustomerName, CustomerCompanyName) and the
         ''' number of its directory users (UserCount).
         ''' </summary>
         Private Const HostedOrgSelect As String =
             "SELECT o.HostedOrgId, o.CustomerId AS CustomerID, o.SubscriptionId, o.PlanId, o.ServiceTypeId, o.ADDomainId, " &
-            "o.OrganizationName, o.OUInternalName, o.DomainName, o.OULDAPPath, o.CreatedDate, " &
+            "o.OrganizationName, o.OUInternalName, o.UPNSuffix, o.OULDAPURL, o.OnPremisesOUName, o.CreatedDate, " &
             "d.DomainName AS ADDomainName, d.DomainNETBIOS, c.CompanyId, " &
             "c.FirstName + N' ' + c.LastName AS CustomerName, c.CompanyName AS CustomerCompanyName, " &
             "(SELECT COUNT(*) FROM HB_tblADUsers u WHERE u.HostedOrgId = o.HostedOrgId) AS UserCount " &
@@ -68,7 +59,7 @@ Namespace RendaVik.TalriRel.DBCore
                 "AND o.OrganizationName LIKE N'%' + @OrgName + N'%' " &
                 "AND (c.FirstName + N' ' + c.LastName) LIKE N'%' + @CustomerName + N'%' " &
                 "AND c.CompanyName LIKE N'%' + @CustomerCompanyName + N'%' " &
-                "AND o.DomainName LIKE N'%' + @DomainName + N'%' ORDER BY o.OrganizationName, o.HostedOrgId",
+                "AND o.UPNSuffix LIKE N'%' + @DomainName + N'%' ORDER BY o.OrganizationName, o.HostedOrgId",
                 General.Param("@CompanyId", CompanyId), General.Param("@CustomerId", CustomerId),
                 General.Param("@OrgName", If(OrgName, String.Empty).Trim()),
                 General.Param("@CustomerName", If(CustomerName, String.Empty).Trim()),
@@ -77,7 +68,7 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' True when a hosting domain already has an organisational unit of that internal name.
+        ''' True when a hosted domain already has an organisational unit of that internal name.
         ''' </summary>
         Public Shared Function HostedOrgNameExists(ByVal Cmd As SqlCommand, ByVal ADDomainId As Integer, ByVal OUInternalName As String) As Boolean
             Return CInt(General.ExecuteScalar(Cmd,
@@ -88,28 +79,28 @@ Namespace RendaVik.TalriRel.DBCore
         ''' <summary>
         ''' Records a new hosted organisation and returns its HostedOrgId.
         ''' </summary>
-        Public Shared Function InsertHostedOrg(ByVal Cmd As SqlCommand, ByVal CustomerId As Integer, ByVal SubscriptionId As Integer,
+        Public Shared Function InsertHostedOrg(ByVal Cmd As SqlCommand, ByVal CustomerId As Integer, ByVal CompanyId As Integer, ByVal SubscriptionId As Integer,
                                                ByVal PlanId As Integer, ByVal ServiceTypeId As Integer, ByVal ADDomainId As Integer,
                                                ByVal OrganizationName As String, ByVal OUInternalName As String,
-                                               ByVal DomainName As String, ByVal OULDAPPath As String) As Integer
+                                               ByVal UPNSuffix As String, ByVal OULDAPURL As String) As Integer
             Return General.ExecuteInsert(Cmd,
-                "INSERT INTO HB_tblHostedOrganizations (CustomerId, SubscriptionId, PlanId, ServiceTypeId, ADDomainId, OrganizationName, " &
-                "OUInternalName, DomainName, OULDAPPath) VALUES (@CustomerId, @SubscriptionId, @PlanId, @ServiceTypeId, @ADDomainId, " &
-                "@OrganizationName, @OUInternalName, @DomainName, @OULDAPPath)",
-                General.Param("@CustomerId", CustomerId), General.Param("@SubscriptionId", SubscriptionId),
+                "INSERT INTO HB_tblHostedOrganizations (CustomerId, CompanyId, SubscriptionId, PlanId, ServiceTypeId, ADDomainId, OrganizationName, " &
+                "OUInternalName, UPNSuffix, OULDAPURL) VALUES (@CustomerId, @CompanyId, @SubscriptionId, @PlanId, @ServiceTypeId, @ADDomainId, " &
+                "@OrganizationName, @OUInternalName, @UPNSuffix, @OULDAPURL)",
+                General.Param("@CustomerId", CustomerId), General.Param("@CompanyId", CompanyId), General.Param("@SubscriptionId", SubscriptionId),
                 General.Param("@PlanId", PlanId), General.Param("@ServiceTypeId", ServiceTypeId),
                 General.Param("@ADDomainId", ADDomainId), General.Param("@OrganizationName", OrganizationName),
-                General.Param("@OUInternalName", OUInternalName), General.Param("@DomainName", DomainName),
-                General.Param("@OULDAPPath", OULDAPPath))
+                General.Param("@OUInternalName", OUInternalName), General.Param("@UPNSuffix", UPNSuffix),
+                General.Param("@OULDAPURL", OULDAPURL))
         End Function
 
         ''' <summary>
-        ''' Changes a hosted organisation's display name and its users' UPN suffix. Returns the rows changed.
+        ''' Changes a hosted organisation's display name and its users' logon domain (UPN suffix). Returns the rows changed.
         ''' </summary>
-        Public Shared Function UpdateHostedOrg(ByVal Cmd As SqlCommand, ByVal HostedOrgId As Integer, ByVal OrganizationName As String, ByVal DomainName As String) As Integer
+        Public Shared Function UpdateHostedOrg(ByVal Cmd As SqlCommand, ByVal HostedOrgId As Integer, ByVal OrganizationName As String, ByVal UPNSuffix As String) As Integer
             Return General.ExecuteNonQuery(Cmd,
-                "UPDATE HB_tblHostedOrganizations SET OrganizationName = @OrganizationName, DomainName = @DomainName WHERE HostedOrgId = @HostedOrgId",
-                General.Param("@OrganizationName", OrganizationName), General.Param("@DomainName", DomainName),
+                "UPDATE HB_tblHostedOrganizations SET OrganizationName = @OrganizationName, UPNSuffix = @UPNSuffix WHERE HostedOrgId = @HostedOrgId",
+                General.Param("@OrganizationName", OrganizationName), General.Param("@UPNSuffix", UPNSuffix),
                 General.Param("@HostedOrgId", HostedOrgId))
         End Function
 

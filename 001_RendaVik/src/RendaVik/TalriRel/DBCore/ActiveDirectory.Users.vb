@@ -10,13 +10,13 @@ Namespace RendaVik.TalriRel.DBCore
 #Region "Directory users"
 
         ''' <summary>
-        ''' The columns every user list returns: the user, its organisation (OrganizationName, DomainName) and
+        ''' The columns every user list returns: the user, its organisation (OrganizationName, UPNSuffix) and
         ''' its customer (CompanyId, CustomerName, CustomerCompanyName).
         ''' </summary>
         Private Const ADUserSelect As String =
             "SELECT u.ADUserId, u.ADDomainId, u.HostedOrgId, u.CustomerId, u.UserLDAPURL, u.UPName, u.DisplayName, u.FirstName, " &
             "u.LastName, u.AlternateEmail, u.AccountTypeId, u.Enabled, u.Locked, u.PasswordLastSet, u.CreatedDate, " &
-            "o.OrganizationName, o.DomainName, o.ServiceTypeId, c.CompanyId, c.FirstName + N' ' + c.LastName AS CustomerName, " &
+            "o.OrganizationName, o.UPNSuffix, o.ServiceTypeId, c.CompanyId, c.FirstName + N' ' + c.LastName AS CustomerName, " &
             "c.CompanyName AS CustomerCompanyName " &
             "FROM HB_tblADUsers u " &
             "INNER JOIN HB_tblHostedOrganizations o ON o.HostedOrgId = u.HostedOrgId " &
@@ -35,7 +35,7 @@ Namespace RendaVik.TalriRel.DBCore
                 "AND o.OrganizationName LIKE N'%' + @OrgName + N'%' " &
                 "AND (c.FirstName + N' ' + c.LastName) LIKE N'%' + @CustomerName + N'%' " &
                 "AND c.CompanyName LIKE N'%' + @CustomerCompanyName + N'%' " &
-                "AND o.DomainName LIKE N'%' + @DomainName + N'%' " &
+                "AND o.UPNSuffix LIKE N'%' + @DomainName + N'%' " &
                 "AND u.DisplayName LIKE N'%' + @DisplayName + N'%' " &
                 "AND u.UPName LIKE N'%' + @UPName + N'%' ORDER BY u.DisplayName, u.ADUserId",
                 General.Param("@CompanyId", CompanyId), General.Param("@CustomerId", CustomerId),

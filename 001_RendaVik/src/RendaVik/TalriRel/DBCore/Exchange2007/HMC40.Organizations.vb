@@ -12,13 +12,13 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' The columns every organisation query returns: the organisation, its subscription's customer
-        ''' (CustomerId, CompanyId), its hosted organisation (OrganizationalUnit: the unit's name, OULDAPPath,
+        ''' (CustomerId, CompanyId), its hosted organisation (OrganizationalUnit: the unit's name, OULDAPURL,
         ''' ADDomainId, UPNSuffix) and its default accepted domain (DefaultDomain, empty when none).
         ''' </summary>
         Private Const OrganizationSelect As String =
             "SELECT o.OrganizationId, o.ExchHostingId, o.HostedOrgId AS HostedOrgID, o.ServerGroupId, o.SGMemberId, o.OrganizationName, " &
             "o.CreatedDate, s.CustomerId, c.CompanyId, ISNULL(h.OUInternalName, N'') AS OrganizationalUnit, " &
-            "ISNULL(h.OULDAPPath, N'') AS OULDAPPath, ISNULL(h.ADDomainId, 0) AS ADDomainId, ISNULL(h.DomainName, N'') AS UPNSuffix, " &
+            "ISNULL(h.OULDAPURL, N'') AS OULDAPURL, ISNULL(h.ADDomainId, 0) AS ADDomainId, ISNULL(h.UPNSuffix, N'') AS UPNSuffix, " &
             "ISNULL((SELECT TOP 1 d.DomainName FROM HB_tblExchangeDomains d WHERE d.OrganizationId = o.OrganizationId AND d.IsDefault = 1), N'') AS DefaultDomain " &
             "FROM HB_tblExchangeOrganizations o " &
             "INNER JOIN HB_tblSubscriptions s ON s.Id = o.ExchHostingId " &

@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
     ''' Exchange group jobs (HB_tblExchangeGroupJobs), and the PST export and import requests of the
     ''' mailbox servers (HB_tblExchangePSTFiles) with the storage they take up (HB_tblExchangePSTQuotaUsage).
     ''' The requests themselves are the servers': they are made, suspended, resumed and removed through the
-    ''' agent of the Exchange servers (Common.GetDirectoryServerAgent) as objects of kind
+    ''' agent of the job's organisation (GetOrganizationAgent) as objects of kind
     ''' "mailboxexportrequest" or "mailboximportrequest", named "UPN\J&lt;job id without dashes&gt;".
     ''' </summary>
     Partial Public Class Standalone
@@ -100,7 +100,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
                                                ByVal UPN As String, ByVal FilePath As String, ByVal BadItemLimit As Integer)
             Dim requestName As String = GetPSTRequestName(JobId)
             Dim server As New SGMember(CStr(SGMemberId), True)
-            DBCore.Common.GetDirectoryServerAgent().CreateObject(PSTRequestKind(JobType), UPN & "\" & requestName, New JObject(
+            JobAgent(JobId).CreateObject(PSTRequestKind(JobType), UPN & "\" & requestName, New JObject(
                 New JProperty("mailbox", UPN), New JProperty("name", requestName), New JProperty("filePath", FilePath),
                 New JProperty("server", server.ServerFQDN), New JProperty("badItemLimit", BadItemLimit), New JProperty("status", "Queued")))
             General.ExecuteNonQuery(Nothing,
@@ -117,7 +117,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' has no such request.
         ''' </summary>
         Public Shared Function GetMailboxPSTRequest(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String) As JObject
-            Return DBCore.Common.GetDirectoryServerAgent().FindObject(PSTRequestKind(JobType), UPN & "\" & GetPSTRequestName(JobId))
+            Return JobAgent(JobId).FindObject(PSTRequestKind(JobType), UPN & "\" & GetPSTRequestName(JobId))
         End Function
 
         ''' <summary>
@@ -162,7 +162,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         Private Shared Sub ChangePSTRequest(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String, ByVal NewStatus As String,
                                             ByVal FromStatuses As String(), ByVal Recorded As Constants.MailboxPSTJobStatus)
             Dim condition As New JObject(New JProperty("status", New JArray(FromStatuses)))
-            DBCore.Common.GetDirectoryServerAgent().ChangeObject(PSTRequestKind(JobType), UPN & "\" & GetPSTRequestName(JobId),
+            JobAgent(JobId).ChangeObject(PSTRequestKind(JobType), UPN & "\" & GetPSTRequestName(JobId),
                 New JObject(New JProperty("status", NewStatus)), condition)
             UpdatePSTJobStatus(JobId, Recorded, NewStatus)
         End Sub
@@ -187,7 +187,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         Private Shared Sub CancelPSTJob(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String, ByVal AuditAccount As String, ByVal Comment As String, ByVal RemoveRequest As Boolean)
             If String.IsNullOrEmpty(UPN) Then UPN = PSTRequestMailboxUPN(JobId)
             If RemoveRequest AndAlso Not String.IsNullOrEmpty(UPN) Then
-                Dim agent As RemoteServer.RemoteServerClient = DBCore.Common.GetDirectoryServerAgent()
+                Dim agent As RemoteServer.RemoteServerClient = JobAgent(JobId)
                 Dim kind As String = PSTRequestKind(JobType)
                 If agent.FindObject(kind, UPN & "\" & GetPSTRequestName(JobId)) IsNot Nothing Then agent.RemoveObject(kind, UPN & "\" & GetPSTRequestName(JobId))
             End If
@@ -204,7 +204,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' </summary>
         Public Shared Sub RemovePSTFile(ByVal JobId As String, ByVal AuditAccount As String, ByVal Comment As String, ByVal RemoveRequest As Boolean)
             Dim row As DataRow = GetPSTJobByJobId(JobId).Rows(0)
-            Dim agent As RemoteServer.RemoteServerClient = DBCore.Common.GetDirectoryServerAgent()
+            Dim agent As RemoteServer.RemoteServerClient = JobAgent(JobId)
             Dim filePath As String = row("FilePath").ToString()
             If filePath.Length > 0 AndAlso agent.FindObject("file", filePath) IsNot Nothing Then agent.RemoveObject("file", filePath)
             Dim upn As String = PSTRequestMailboxUPN(JobId)
@@ -241,6 +241,14 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
             General.ExecuteNonQuery(Nothing, "DELETE FROM HB_tblExchangePSTQuotaUsage WHERE MailboxId = @MailboxId AND UsageType = @UsageType",
                 General.Param("@MailboxId", General.ToInt(MailboxId)), General.Param("@UsageType", UsageType))
         End Sub
+
+        ''' <summary>
+        ''' The agent of the servers of a job's organisation.
+        ''' </summary>
+        Private Shared Function JobAgent(ByVal JobId As String) As RemoteServer.RemoteServerClient
+            Return GetOrganizationAgent(General.ToInt(General.ExecuteScalar(Nothing,
+                "SELECT OrganizationId FROM HB_tblExchangeGroupJobs WHERE JobId = @JobId", General.Param("@JobId", If(JobId, String.Empty)))))
+        End Function
 
         Private Shared Function PSTRequestKind(ByVal JobType As Integer) As String
             Return If(JobType = 63, "mailboximportrequest", "mailboxexportrequest")

@@ -55,6 +55,35 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
 #End Region
 
+#Region "Agents"
+
+        ''' <summary>
+        ''' The agent of a hosted Active Directory domain's directory and of the Exchange servers of its
+        ''' organisations (ADDomain.AgentURL: the domain's own, else web.config RemoteAgentURL); with ADDomainId
+        ''' 0 the installation's agent (RemoteAgentURL). No address at all throws ConfigurationErrorsException.
+        ''' </summary>
+        Public Shared Function GetDomainAgent(ByVal ADDomainId As Integer) As RemoteServer.RemoteServerClient
+            Dim url As String
+            If ADDomainId > 0 Then
+                url = New ADDomain(CStr(ADDomainId)).AgentURL
+            Else
+                url = If(ConfigurationManager.AppSettings(ADDomain.RemoteAgentUrlSetting), String.Empty).Trim()
+            End If
+            If url.Length = 0 Then Throw New ConfigurationErrorsException("No agent address for the directory and Exchange servers: set " & ADDomain.RemoteAgentUrlSetting & " in web.config.")
+            Return New RemoteServer.RemoteServerClient(url)
+        End Function
+
+        ''' <summary>
+        ''' The agent of an Exchange organisation's servers: that of its hosted organisation's domain.
+        ''' </summary>
+        Public Shared Function GetOrganizationAgent(ByVal OrganizationId As Integer) As RemoteServer.RemoteServerClient
+            Return GetDomainAgent(General.ToInt(General.ExecuteScalar(Nothing,
+                "SELECT h.ADDomainId FROM HB_tblExchangeOrganizations o INNER JOIN HB_tblHostedOrganizations h ON h.HostedOrgId = o.HostedOrgId WHERE o.OrganizationId = @OrganizationId",
+                General.Param("@OrganizationId", OrganizationId))))
+        End Function
+
+#End Region
+
         ''' <summary>
         ''' A server of an Exchange server group, read from HB_tblExchangeServerGroupMembers.
         ''' </summary>

@@ -70,18 +70,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Dim memberId As Integer = DBCore.Exchange2007.Standalone.GetFirstActiveServerGroupMember(Nothing, serverGroupId)
             If memberId = 0 Then Return Refused(Title, ResponseCodes.NoActiveServerFound, "The Exchange server group " & serverGroupId & " has no active server.")
 
-            Dim ouPath As String
+            Dim ouPath As String, adDomainId As Integer
             Using ou As SqlDataReader = DBCore.ActiveDirectory.GetHostedOrg(ExOrg.HostedOrgId)
                 If Not ou.Read() OrElse CInt(ou("CustomerID")) <> customerId Then
                     Return Refused(Title, ResponseCodes.InvalidInput, "The hosted organization " & ExOrg.HostedOrgId & " is not one of the subscription's customer.")
                 End If
-                ouPath = ou("OULDAPPath").ToString()
+                ouPath = ou("OULDAPURL").ToString()
+                adDomainId = CInt(ou("ADDomainId"))
             End Using
             If DBCore.Exchange2007.HMC40.OrganizationNameExists(Nothing, name) Then Return Refused(Title, ResponseCodes.ServerNameNotAvailable, "An Exchange organization named " & name & " exists already.")
             If DBCore.Exchange2007.HMC40.GetDomainOrganizationId(Nothing, domain) <> 0 Then Return Refused(Title, ResponseCodes.UserDomainNameNotAvailable, "The domain " & domain & " is an accepted domain of another organization.")
 
             Dim server As New DBCore.Exchange2007.Standalone.SGMember(CStr(memberId), True)
-            Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent()
+            Dim agent As RemoteServer.RemoteServerClient = DBCore.Exchange2007.Standalone.GetDomainAgent(adDomainId)
             agent.CreateObject("exchangeorganization", name, New JObject(
                 New JProperty("organizationalUnit", ouPath), New JProperty("server", server.ServerFQDN),
                 New JProperty("addressBookPolicy", name & " ABP"), New JProperty("customerId", customerId)))
@@ -106,7 +107,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                     If DBCore.Exchange2007.HMC40.CountOrganizationRecipients(Nothing, org.OrganizationId) > 0 Then
                         Return Refused("Remove Exchange organization", ResponseCodes.OperationNotAllowed, "The organization " & org.OrganizationName & " still has mailboxes, contacts or groups.")
                     End If
-                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent()
+                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(org)
                     For Each row As DataRow In DBCore.Exchange2007.HMC40.GetOrganizationDomains(Nothing, org.OrganizationId).Rows
                         If agent.FindObject("accepteddomain", row("DomainName").ToString()) IsNot Nothing Then agent.RemoveObject("accepteddomain", row("DomainName").ToString())
                     Next
@@ -152,7 +153,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                         Return Refused(Title, ResponseCodes.UserDomainNameNotAvailable, "The domain " & domain & " is an accepted domain already.")
                     End If
                     Dim isDefault As Boolean = MakeDefault OrElse ExDomain.IsDefault OrElse org.DefaultDomain.Length = 0
-                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent()
+                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(org)
                     agent.CreateObject("accepteddomain", domain, New JObject(
                         New JProperty("organization", org.OrganizationName), New JProperty("domainType", kind),
                         New JProperty("default", isDefault), New JProperty("requireTLS", ExDomain.RequireTLS)))
@@ -170,7 +171,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Return Run(Title, If(ExDomain Is Nothing, 0, ExDomain.OrganizationId), CompanyId, AuditAccount, EventItem.EditExchangeOrganization,
                 Function(org)
                     Dim domain As String = RequireOrganizationDomain(org, ExDomain.DomainName)
-                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent()
+                    Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(org)
                     If org.DefaultDomain.Length > 0 AndAlso Not String.Equals(org.DefaultDomain, domain, StringComparison.OrdinalIgnoreCase) Then
                         agent.ChangeObject("accepteddomain", org.DefaultDomain, New JObject(New JProperty("default", False)))
                     End If
@@ -190,7 +191,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                 Function(org)
                     Dim domain As String = RequireOrganizationDomain(org, ExDomain.DomainName)
                     Dim kind As String = RequireDomainType(ExDomain.DomainType)
-                    Agent().ChangeObject("accepteddomain", domain, New JObject(New JProperty("domainType", kind), New JProperty("requireTLS", RequireTLS)))
+                    Agent(org).ChangeObject("accepteddomain", domain, New JObject(New JProperty("domainType", kind), New JProperty("requireTLS", RequireTLS)))
                     DBCore.General.InTransaction(Sub(cmd) DBCore.Exchange2007.HMC40.UpdateDomainType(cmd, org.OrganizationId, domain, kind, RequireTLS))
                     Return Done(Title, "Domain " & domain & " is now " & kind & ".")
                 End Function)
@@ -213,7 +214,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                             Return Refused(Title, ResponseCodes.OperationNotAllowed, "The domain " & domain & " is still used by " & r.Name & ".")
                         End If
                     Next
-                    Agent().RemoveObject("accepteddomain", domain)
+                    Agent(org).RemoveObject("accepteddomain", domain)
                     DBCore.General.InTransaction(Sub(cmd) DBCore.Exchange2007.HMC40.DeleteDomain(cmd, org.OrganizationId, domain))
                     Return Done(Title, "Domain " & domain & " removed successfully.")
                 End Function)
@@ -290,7 +291,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Shared Function GetMailboxTemplates(ByVal OrganizationId As Integer, ByVal CompanyId As Object) As String()
             Dim org As OrganizationContext = OpenOrganization(OrganizationId, CompanyId)
-            Dim plans As List(Of JObject) = Agent().ListObjects("mailboxplan", New JObject(New JProperty("organization", org.OrganizationName)))
+            Dim plans As List(Of JObject) = Agent(org).ListObjects("mailboxplan", New JObject(New JProperty("organization", org.OrganizationName)))
             Return (From plan In plans Let name = RemoteServer.RemoteServerClient.TextOf(plan, "name") Order By name Select name).ToArray()
         End Function
 

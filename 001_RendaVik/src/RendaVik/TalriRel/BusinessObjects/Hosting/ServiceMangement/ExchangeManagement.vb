@@ -13,7 +13,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
     ''' Every member takes the organisation and the caller's company: an organisation of another company's
     ''' customer is refused (ResponseCodes.Authorization_Failure; thrown by the members that read, returned
     ''' by those that change). The Exchange and Active Directory servers are commanded through their agent
-    ''' (DBCore.Common.GetDirectoryServerAgent), which keeps the directory and mail objects; the panel's
+    ''' (of the organisation's hosted Active Directory domain: DBCore.Exchange2007.Standalone.GetDomainAgent),
+    ''' which keeps the directory and mail objects; the panel's
     ''' database records what was created there (DBCore.Exchange2007, DBCore.ActiveDirectory).
     ''' </summary>
     ''' <remarks>
@@ -39,7 +40,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Public CompanyId As Integer
             Public SGMemberId As Integer
             Public ServerGroupId As Integer
-            Public OULDAPPath As String
+            Public OULDAPURL As String
             Public ADDomainId As Integer
             Public UPNSuffix As String
             Public DefaultDomain As String
@@ -58,16 +59,16 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                     .OrganizationId = CInt(dr("OrganizationId")), .OrganizationName = dr("OrganizationName").ToString(),
                     .ExchHostingId = CInt(dr("ExchHostingId")), .HostedOrgId = CInt(dr("HostedOrgID")), .CustomerId = CInt(dr("CustomerId")),
                     .CompanyId = CInt(dr("CompanyId")), .SGMemberId = CInt(dr("SGMemberId")), .ServerGroupId = CInt(dr("ServerGroupId")),
-                    .OULDAPPath = dr("OULDAPPath").ToString(), .ADDomainId = CInt(dr("ADDomainId")), .UPNSuffix = dr("UPNSuffix").ToString(),
+                    .OULDAPURL = dr("OULDAPURL").ToString(), .ADDomainId = CInt(dr("ADDomainId")), .UPNSuffix = dr("UPNSuffix").ToString(),
                     .DefaultDomain = dr("DefaultDomain").ToString()}
             End Using
         End Function
 
         ''' <summary>
-        ''' The agent of the hosting Exchange and Active Directory servers.
+        ''' The agent of the Exchange and Active Directory servers of an organisation (of its hosted domain).
         ''' </summary>
-        Friend Shared Function Agent() As RemoteServer.RemoteServerClient
-            Return DBCore.Common.GetDirectoryServerAgent()
+        Friend Shared Function Agent(ByVal Org As OrganizationContext) As RemoteServer.RemoteServerClient
+            Return DBCore.Exchange2007.Standalone.GetDomainAgent(Org.ADDomainId)
         End Function
 
         ''' <summary>
