@@ -68,6 +68,26 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The first hosted domain (the one new units go in when none is named), or 0 when there is none.
+        ''' </summary>
+        Public Shared Function GetFirstADDomainId(ByVal Cmd As SqlCommand) As Integer
+            Return General.ToInt(General.ExecuteScalar(Cmd, "SELECT TOP 1 ADDomainId FROM HB_tblADDomains ORDER BY ADDomainId"))
+        End Function
+
+        ''' <summary>
+        ''' The accepted domains of the Exchange organisations of a hosted organisation, by name.
+        ''' </summary>
+        Public Shared Function GetHostedOrgAcceptedDomains(ByVal HostedOrgId As Integer) As List(Of String)
+            Dim result As New List(Of String)
+            For Each row As DataRow In General.FillTable(Nothing, "Domains",
+                    "SELECT d.DomainName FROM HB_tblExchangeDomains d INNER JOIN HB_tblExchangeOrganizations o ON o.OrganizationId = d.OrganizationId " &
+                    "WHERE o.HostedOrgId = @HostedOrgId ORDER BY d.DomainName", General.Param("@HostedOrgId", HostedOrgId)).Rows
+                result.Add(row("DomainName").ToString())
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
         ''' True when a hosted domain already has an organisational unit of that internal name.
         ''' </summary>
         Public Shared Function HostedOrgNameExists(ByVal Cmd As SqlCommand, ByVal ADDomainId As Integer, ByVal OUInternalName As String) As Boolean

@@ -99,6 +99,14 @@ Namespace RendaVik.TalriRel.DBCore
         End Sub
 
         ''' <summary>
+        ''' Changes a directory user's logon name (UPN).
+        ''' </summary>
+        Public Shared Sub UpdateADUserUPN(ByVal Cmd As SqlCommand, ByVal ADUserId As Integer, ByVal UPName As String)
+            General.ExecuteNonQuery(Cmd, "UPDATE HB_tblADUsers SET UPName = @UPName WHERE ADUserId = @ADUserId",
+                General.Param("@UPName", UPName), General.Param("@ADUserId", ADUserId))
+        End Sub
+
+        ''' <summary>
         ''' Records a directory user's state: enabled or disabled, locked out or not, and (when
         ''' PasswordChanged) that its password was set now. A Nothing flag leaves that state as it is.
         ''' </summary>

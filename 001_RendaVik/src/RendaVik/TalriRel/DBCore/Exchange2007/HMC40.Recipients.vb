@@ -73,6 +73,13 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         End Function
 
         ''' <summary>
+        ''' How many mailboxes a directory user has (0 or 1).
+        ''' </summary>
+        Public Shared Function CountMailboxesOfADUser(ByVal Cmd As SqlCommand, ByVal ADUserId As Integer) As Integer
+            Return CInt(General.ExecuteScalar(Cmd, "SELECT COUNT(*) FROM HB_tblExchangeMailboxes WHERE ADUserId = @ADUserId", General.Param("@ADUserId", ADUserId)))
+        End Function
+
+        ''' <summary>
         ''' Records a new mailbox and returns its MailboxId.
         ''' </summary>
         Public Shared Function InsertMailbox(ByVal Cmd As SqlCommand, ByVal OrganizationId As Integer, ByVal ADUserId As Integer, ByVal DisplayName As String,

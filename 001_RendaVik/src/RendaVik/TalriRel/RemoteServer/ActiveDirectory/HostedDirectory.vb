@@ -39,6 +39,36 @@ Namespace RendaVik.TalriRel.RemoteServer.ActiveDirectory
         End Sub
 
         ''' <summary>
+        ''' The user at the path with the fields the directory keeps, or Nothing when there is none.
+        ''' </summary>
+        Public Function FindUser(ByVal UserLDAPURL As String) As JObject
+            Return _Agent.FindObject("aduser", UserLDAPURL)
+        End Function
+
+        ''' <summary>
+        ''' Removes the user at the path; one the directory no longer has counts as removed.
+        ''' </summary>
+        Public Sub RemoveUser(ByVal UserLDAPURL As String)
+            If _Agent.FindObject("aduser", UserLDAPURL) IsNot Nothing Then _Agent.RemoveObject("aduser", UserLDAPURL)
+        End Sub
+
+        ''' <summary>
+        ''' Creates the organisational unit at the path, or changes the one there, with the given fields
+        ''' ("name", "displayName", "upnSuffix"…). On the agent a unit is an "organizationalunit" object whose id
+        ''' is its path.
+        ''' </summary>
+        Public Sub SaveOrganizationalUnit(ByVal OULDAPURL As String, ByVal Fields As JObject)
+            _Agent.PutObject("organizationalunit", OULDAPURL, Fields)
+        End Sub
+
+        ''' <summary>
+        ''' Removes the organisational unit at the path; one the directory no longer has counts as removed.
+        ''' </summary>
+        Public Sub RemoveOrganizationalUnit(ByVal OULDAPURL As String)
+            If _Agent.FindObject("organizationalunit", OULDAPURL) IsNot Nothing Then _Agent.RemoveObject("organizationalunit", OULDAPURL)
+        End Sub
+
+        ''' <summary>
         ''' Creates the group at the path, or changes the one there, with its name, on-premises SID and members
         ''' (their paths; the list replaces the group's members).
         ''' </summary>

@@ -19,10 +19,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
     ''' </summary>
     ''' <remarks>
     ''' The objects on the servers, by kind and id: "exchangeorganization" (the organisation's name),
-    ''' "accepteddomain" (the domain), "mailbox" (the distinguished name of its directory user), "mailcontact"
-    ''' and "distributiongroup" (their distinguished names). Addresses are kept Exchange-style in
-    ''' "emailAddresses" ("SMTP:" the primary one, "smtp:" the others); group members, permissions and
-    ''' delivery restrictions hold distinguished names.
+    ''' "accepteddomain" (the domain), "mailbox" (the LDAP path of its directory user, an "aduser" of
+    ''' RemoteServer.ActiveDirectory.HostedDirectory), "mailcontact" and "distributiongroup" (their LDAP paths).
+    ''' Addresses are kept Exchange-style in "emailAddresses" ("SMTP:" the primary one, "smtp:" the others);
+    ''' group members, permissions and delivery restrictions hold LDAP paths.
     ''' </remarks>
     Partial Public Class ExchangeManagement
 
@@ -126,7 +126,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
         ''' <summary>
         ''' A recipient of an organisation as the panel recorded it: kind (mailbox, group, contact), row id,
-        ''' directory name, primary address, UPN (mailboxes), display name and type detail.
+        ''' LDAP path (DN), primary address, UPN (mailboxes), display name and type detail.
         ''' </summary>
         Friend Class Recipient
             Public Kind As String
@@ -145,16 +145,16 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         Friend Shared Function LoadRecipients(ByVal Org As OrganizationContext) As List(Of Recipient)
             Dim result As New List(Of Recipient)
             For Each row As DataRow In DBCore.Exchange2007.HMC40.GetMailboxes(Org.OrganizationId, "", "").Rows
-                result.Add(New Recipient With {.Kind = "mailbox", .Id = CInt(row("MailboxID")), .DN = LdapToDN(row("UserLDAPUrl").ToString()),
+                result.Add(New Recipient With {.Kind = "mailbox", .Id = CInt(row("MailboxID")), .DN = row("UserLDAPUrl").ToString(),
                     .Address = row("EmailAddress").ToString(), .UPN = row("UPN").ToString(), .Name = row("MailboxDisplayName").ToString(),
                     .Detail = row("MailboxType").ToString()})
             Next
             For Each row As DataRow In DBCore.Exchange2007.HMC40.GetDistributionLists(Org.OrganizationId, "", "").Rows
-                result.Add(New Recipient With {.Kind = "group", .Id = CInt(row("DistListId")), .DN = LdapToDN(row("LDAPGroup").ToString()),
+                result.Add(New Recipient With {.Kind = "group", .Id = CInt(row("DistListId")), .DN = row("LDAPGroup").ToString(),
                     .Address = row("EmailAddress").ToString(), .Name = row("DistListName").ToString(), .Detail = row("DistributionListType").ToString()})
             Next
             For Each row As DataRow In DBCore.Exchange2007.HMC40.GetOrganizationMailContacts(Org.OrganizationId, "").Rows
-                result.Add(New Recipient With {.Kind = "contact", .Id = CInt(row("MailContactID")), .DN = LdapToDN(row("ContactLDAPUrl").ToString()),
+                result.Add(New Recipient With {.Kind = "contact", .Id = CInt(row("MailContactID")), .DN = row("ContactLDAPUrl").ToString(),
                     .Address = row("ExternalEmailAddress").ToString(), .Name = row("MailContactDisplayName").ToString(),
                     .Detail = If(CBool(row("IsMailContact")), "contact", "mailuser")})
             Next
@@ -186,7 +186,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
-        ''' The primary addresses of the recipients whose directory names are listed (names of no recipient
+        ''' The primary addresses of the recipients whose LDAP paths are listed (paths of no recipient
         ''' are left out).
         ''' </summary>
         Friend Shared Function AddressesOf(ByVal Recipients As List(Of Recipient), ByVal DNs As IEnumerable(Of String)) As List(Of String)
@@ -199,7 +199,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
-        ''' The directory names of the recipients of the addresses; an unknown address throws ArgumentException.
+        ''' The LDAP paths of the recipients of the addresses; an unknown address throws ArgumentException.
         ''' </summary>
         Friend Shared Function DNsOf(ByVal Recipients As List(Of Recipient), ByVal Addresses As IEnumerable(Of String)) As JArray
             Dim result As New JArray()
@@ -244,12 +244,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
-        ''' The distinguished name of an LDAP address ("LDAP://CN=…" → "CN=…").
+        ''' The LDAP path of an object in a container: "LDAP://domain/CN=Name,OU=…" for the relative name
+        ''' "CN=Name" in the container "LDAP://domain/OU=…".
         ''' </summary>
-        Friend Shared Function LdapToDN(ByVal LdapUrl As String) As String
-            Dim text As String = If(LdapUrl, String.Empty)
-            If text.StartsWith("LDAP://", StringComparison.OrdinalIgnoreCase) Then text = text.Substring(7)
-            Return text
+        Friend Shared Function ChildLDAPURL(ByVal ContainerLDAPURL As String, ByVal RelativeName As String) As String
+            Dim container As String = If(ContainerLDAPURL, String.Empty)
+            Dim prefix As String = "LDAP://"
+            If container.StartsWith(prefix, StringComparison.OrdinalIgnoreCase) Then
+                Dim slash As Integer = container.IndexOf("/"c, prefix.Length)
+                Dim equals As Integer = container.IndexOf("="c, prefix.Length)
+                If slash > 0 AndAlso (equals < 0 OrElse slash < equals) Then prefix = container.Substring(0, slash + 1)
+                container = container.Substring(prefix.Length)
+            End If
+            Return prefix & RelativeName & If(container.Length = 0, String.Empty, "," & container)
         End Function
 
         ''' <summary>
