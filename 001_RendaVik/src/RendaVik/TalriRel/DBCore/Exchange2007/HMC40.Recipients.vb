@@ -447,6 +447,14 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         End Sub
 
         ''' <summary>
+        ''' Records a group's new primary address.
+        ''' </summary>
+        Public Shared Sub UpdateDistributionListAddress(ByVal Cmd As SqlCommand, ByVal DistListId As Integer, ByVal EmailAddress As String)
+            General.ExecuteNonQuery(Cmd, "UPDATE HB_tblExchangeDistributionLists SET EmailAddress = @EmailAddress WHERE DistListId = @DistListId",
+                General.Param("@EmailAddress", EmailAddress), General.Param("@DistListId", DistListId))
+        End Sub
+
+        ''' <summary>
         ''' Deletes the record of a group with its members, its addresses and its own memberships.
         ''' </summary>
         Public Shared Sub DeleteDistributionList(ByVal Cmd As SqlCommand, ByVal DistListId As Integer)
