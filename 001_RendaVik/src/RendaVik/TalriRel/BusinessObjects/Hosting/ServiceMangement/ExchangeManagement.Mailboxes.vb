@@ -48,6 +48,18 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
+        ''' The organisation's mailbox of a MailboxId; throws ArgumentException when it has none.
+        ''' </summary>
+        Friend Shared Function OpenMailbox(ByVal Org As OrganizationContext, ByVal MailboxId As Integer) As MailboxRecord
+            Dim upn As String = String.Empty
+            Using dr As SqlDataReader = DBCore.Exchange2007.HMC40.GetMBDetail(MailboxId)
+                If dr.Read() AndAlso CInt(dr("OrganizationID")) = Org.OrganizationId Then upn = dr("UPN").ToString()
+            End Using
+            If upn.Length = 0 Then Throw New ArgumentException("The organization " & Org.OrganizationName & " has no mailbox " & MailboxId & ".")
+            Return OpenMailbox(Org, upn)
+        End Function
+
+        ''' <summary>
         ''' The mailbox as the Exchange server keeps it; throws RemoteServerException when the server has none.
         ''' </summary>
         Friend Shared Function ServerMailbox(ByVal Org As OrganizationContext, ByVal Mailbox As MailboxRecord) As JObject

@@ -55,13 +55,28 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                 If Not dr.Read() Then
                     Throw New AuthenticationException(ResponseCodes.Authorization_Failure.ToString() & ", the Exchange organization " & OrganizationId & " does not belong to the current company.")
                 End If
+                Return ReadOrganization(dr)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' An organisation of any company (for the work queued on it, whose company was checked when it was
+        ''' queued); throws ArgumentException for an unknown organisation.
+        ''' </summary>
+        Friend Shared Function OpenOrganization(ByVal OrganizationId As Integer) As OrganizationContext
+            Using dr As SqlDataReader = DBCore.Exchange2007.HMC40.GetOrganization(OrganizationId)
+                If Not dr.Read() Then Throw New ArgumentException("There is no Exchange organization " & OrganizationId & ".")
+                Return ReadOrganization(dr)
+            End Using
+        End Function
+
+        Private Shared Function ReadOrganization(ByVal dr As SqlDataReader) As OrganizationContext
                 Return New OrganizationContext With {
                     .OrganizationId = CInt(dr("OrganizationId")), .OrganizationName = dr("OrganizationName").ToString(),
                     .ExchHostingId = CInt(dr("ExchHostingId")), .HostedOrgId = CInt(dr("HostedOrgID")), .CustomerId = CInt(dr("CustomerId")),
                     .CompanyId = CInt(dr("CompanyId")), .SGMemberId = CInt(dr("SGMemberId")), .ServerGroupId = CInt(dr("ServerGroupId")),
                     .OULDAPURL = dr("OULDAPURL").ToString(), .ADDomainId = CInt(dr("ADDomainId")), .UPNSuffix = dr("UPNSuffix").ToString(),
                     .DefaultDomain = dr("DefaultDomain").ToString()}
-            End Using
         End Function
 
         ''' <summary>
