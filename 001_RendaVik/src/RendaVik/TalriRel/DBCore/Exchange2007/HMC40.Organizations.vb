@@ -54,15 +54,12 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' An Exchange subscription (package type 16) of a company's customer: Id, CustomerId, CompanyId,
-        ''' SubscriptionName, IsCancelled and ServerGroupId (the server group of its package's provider: the
-        ''' active group whose ProviderId is the package's, else the first active group; 0 when there is none).
+        ''' SubscriptionName, IsCancelled and ProviderId (its package's provider, 0 when none).
         ''' No row when it is not an Exchange subscription of that company.
         ''' </summary>
         Public Shared Function GetExchangeHostingOfCompany(ByVal Cmd As SqlCommand, ByVal ExchHostingId As Integer, ByVal CompanyId As Integer) As SqlDataReader
             Return General.ExecuteReader(Cmd,
-                "SELECT s.Id, s.CustomerId, c.CompanyId, s.SubscriptionName, s.IsCancelled, " &
-                "ISNULL((SELECT TOP 1 g.ServerGroupId FROM HB_tblExchangeServerGroups g WHERE g.IsActive = 1 " &
-                "ORDER BY CASE WHEN g.ProviderId = ISNULL(p.ProviderId, 0) THEN 0 ELSE 1 END, g.ServerGroupId), 0) AS ServerGroupId " &
+                "SELECT s.Id, s.CustomerId, c.CompanyId, s.SubscriptionName, s.IsCancelled, ISNULL(p.ProviderId, 0) AS ProviderId " &
                 "FROM HB_tblSubscriptions s INNER JOIN HB_tblCustomers c ON c.CustomerId = s.CustomerId " &
                 "LEFT JOIN HB_tblSoldPackages sp ON sp.SoldPackageId = s.SoldPackageId " &
                 "LEFT JOIN HB_tblPackages p ON p.PackageId = sp.PackageId " &

@@ -23,6 +23,16 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         End Function
 
         ''' <summary>
+        ''' The server group new organisations of a provider's packages are placed on: the active group of
+        ''' that ProviderId, else the first active group; 0 when there is none.
+        ''' </summary>
+        Public Shared Function GetServerGroupForProvider(ByVal Cmd As SqlCommand, ByVal ProviderId As Integer) As Integer
+            Return General.ToInt(General.ExecuteScalar(Cmd,
+                "SELECT TOP 1 ServerGroupId FROM HB_tblExchangeServerGroups WHERE IsActive = 1 " &
+                "ORDER BY CASE WHEN ProviderId = @ProviderId THEN 0 ELSE 1 END, ServerGroupId", General.Param("@ProviderId", ProviderId)))
+        End Function
+
+        ''' <summary>
         ''' The first active server of a server group (the one new organisations' mailboxes are placed on),
         ''' or 0 when the group has none.
         ''' </summary>

@@ -64,7 +64,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                 If Not hosting.Read() Then Return Refused(Title, ResponseCodes.Authorization_Failure, "The subscription " & HostingId & " is not an Exchange subscription of the current company.")
                 If CBool(hosting("IsCancelled")) Then Return Refused(Title, ResponseCodes.OperationNotAllowed, "The subscription " & HostingId & " is cancelled.")
                 customerId = CInt(hosting("CustomerId"))
-                serverGroupId = CInt(hosting("ServerGroupId"))
+                serverGroupId = DBCore.Exchange2007.Standalone.GetServerGroupForProvider(Nothing, CInt(hosting("ProviderId")))
             End Using
             If serverGroupId = 0 Then Return Refused(Title, ResponseCodes.NoActiveServerFound, "No active Exchange server group.")
             Dim memberId As Integer = DBCore.Exchange2007.Standalone.GetFirstActiveServerGroupMember(Nothing, serverGroupId)
