@@ -1,7 +1,8 @@
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -2,7 +2,7 @@ Imports System.Web
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.ComponentModel
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects
 Imports BusinessObjects.Resources
 Imports BusinessObjects.Admin
 Imports BusinessObjects.Authentication
@@ -15,8 +15,10 @@ Imports RendaVik.TalriRel.Utility
 Imports System.Web.Script.Services
 Imports System.Web.Services.WebServiceAttribute
 Imports System.Web.Services.WebServiceBindingAttribute
-Imports BusinessObjects.Hosting.ServiceMangement
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports BusinessObjects.Microsoft365.RootComponents
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
+Imports Utility = RendaVik.TalriRel.Utility
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -20,7 +20,8 @@ Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.WebHostingMan
 Imports System.Web.Configuration
 Imports RendaVik.TalriRel.Utility
 Imports BusinessObjects
-Imports BusinessObjects.Constants
+Imports RendaVik.TalriRel.BusinessObjects.Constants
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits WebService

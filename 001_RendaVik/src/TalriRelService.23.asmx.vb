@@ -1,9 +1,10 @@
 Imports System.Web
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
-Imports BusinessObjects.Hosting.ServiceMangement
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -600,6 +600,16 @@ CREATE TABLE HB_tblResellerMarkups (
 )
 GO
 
+-- Where a catalogue item is shown among its kind (DBCore.Products.UpdatePackageDisplayIndex): ItemType 1 a package,
+-- 2 an add-on type; the lower DisplayIndex first.
+CREATE TABLE HB_tblCatalogueDisplayIndexes (
+    ItemType INT NOT NULL,
+    ItemId INT NOT NULL,
+    DisplayIndex INT NOT NULL DEFAULT 0,
+    PRIMARY KEY (ItemType, ItemId)
+)
+GO
+
 CREATE TABLE HB_tblOrderForms (
     OrderFormId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,

@@ -29,32 +29,6 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         Private Shared ReadOnly CountedTypes As String() = {"User Mailbox", "Linked Mailbox", "Shared Mailbox", "Room Mailbox", "Equipment Mailbox"}
 
         ''' <summary>
-        ''' How much of a resource an Exchange subscription has: its own quantity, else its package's, plus
-        ''' each active sold add-on's quantity times what one unit gives. -1 when any part is unlimited.
-        ''' </summary>
-        Public Shared Function GetResourceQuota(ByVal Cmd As SqlCommand, ByVal ExchHostingId As Integer, ByVal ResourceId As Integer) As Integer
-            Dim total As Integer = General.ToInt(General.ExecuteScalar(Cmd,
-                "SELECT COALESCE(sr.Quantity, pr.Quantity, 0) FROM HB_tblSubscriptions s " &
-                "LEFT JOIN HB_tblSoldPackages sp ON sp.SoldPackageId = s.SoldPackageId " &
-                "LEFT JOIN HB_tblSubscriptionResources sr ON sr.SubscriptionId = s.Id AND sr.ResourceId = @ResourceId " &
-                "LEFT JOIN HB_tblPackageResources pr ON pr.PackageId = sp.PackageId AND pr.ResourceId = @ResourceId " &
-                "WHERE s.Id = @Id",
-                General.Param("@Id", ExchHostingId), General.Param("@ResourceId", ResourceId)))
-            If total = -1 Then Return -1
-            Dim addOns As DataTable = General.FillTable(Cmd, "AddOnResources",
-                "SELECT sa.Quantity, COALESCE(sr.Quantity, tr.Quantity, 0) AS PerUnit FROM HB_tblSoldAddOns sa " &
-                "LEFT JOIN HB_tblSoldAddOnResources sr ON sr.SoldAddOnId = sa.SoldAddOnId AND sr.ResourceId = @ResourceId " &
-                "LEFT JOIN HB_tblAddOnTypeResources tr ON tr.AddOnTypeId = sa.AddOnTypeId AND tr.ResourceId = @ResourceId " &
-                "WHERE sa.AccountId = @Id AND sa.IsCancelled = 0",
-                General.Param("@Id", ExchHostingId), General.Param("@ResourceId", ResourceId))
-            For Each row As DataRow In addOns.Rows
-                If CInt(row("PerUnit")) = -1 Then Return -1
-                total += CInt(row("Quantity")) * CInt(row("PerUnit"))
-            Next
-            Return total
-        End Function
-
-        ''' <summary>
         ''' How many mailboxes a mailbox resource (282, 285, 326) counts in the organisations of an Exchange
         ''' subscription.
         ''' </summary>
@@ -76,7 +50,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
             Using hosting As SqlDataReader = HMC40.GetExchangeHostingOfCompany(Cmd, hostingId, General.ToInt(CompanyId))
                 If Not hosting.Read() Then Return False
             End Using
-            Dim quota As Integer = GetResourceQuota(Cmd, hostingId, CInt(ResourceCode))
+            Dim quota As Integer = Subscriptions.GetResourceQuota(Cmd, hostingId, CInt(ResourceCode))
             If quota = -1 Then Return True
             Return GetMailboxResourceUsage(Cmd, hostingId, ResourceCode) < quota
         End Function
