@@ -66,6 +66,21 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub MailboxIsDisabledByAQueuedJobThenRemoved()
+        Dim upn = _panel.AddMailbox("nia")
+        Dim queued = EM.DisableMailbox(_panel.Contoso, 1, upn, True, "audit")
+        Ok(queued)
+        Assert.False(EM.GetMailboxListing(_panel.Contoso, 1, upn, "").Single().Disabled)
+        ExchangeJobHandler.ProcessJobs(queued.AssociatedKey, True)
+        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.GroupOperationStatus.Completed), CInt(RendaVik.TalriRel.DBCore.Exchange2007.Standalone.GetJob(queued.AssociatedKey).Rows(0)("StatusId")))
+        Assert.True(EM.GetMailboxListing(_panel.Contoso, 1, upn, "").Single().Disabled)
+
+        Ok(EM.RemoveMailbox(_panel.Contoso, 1, upn, False, "audit"))
+        Assert.Empty(EM.GetMailboxListing(_panel.Contoso, 1, upn, ""))
+        Assert.Empty(_panel.Servers().ListObjects("mailbox", New JObject(New JProperty("userPrincipalName", upn))))
+    End Sub
+
+    <Fact>
     Public Sub GeneralSettingsAreSetAndRead()
         Dim upn = _panel.AddMailbox("dora")
         Ok(EM.UpdateMailboxGeneralSettings(_panel.Contoso, 1, upn, New EM.MailboxGeneralSettings With {
