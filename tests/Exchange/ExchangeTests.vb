@@ -28,7 +28,7 @@ Public Class ExchangeTests
 
     <Fact>
     Public Sub OrganizationGetsDomainsChangesItsDefaultAndIsRemoved()
-        Dim added = EM.AddExchangeOrganization(New EM.ExchangeOrganization With {.OrganizationName = "northwind", .DefaultDomain = "northwind.example", .HostedOrgId = 1}, 1, 1, "audit")
+        Dim added = EM.AddExchangeOrganization(New EM.ExchangeOrganization With {.OrganizationName = "northwind", .DefaultDomain = "northwind.example"}, 1, 1, "audit")
         Ok(added)
         Dim org = CInt(added.AssociatedKey)
         Ok(EM.AddExchangeDomain(New EM.ExchangeDomain With {.OrganizationId = org, .DomainName = "nw.example"}, 1, "audit", False, "InternalRelay"))

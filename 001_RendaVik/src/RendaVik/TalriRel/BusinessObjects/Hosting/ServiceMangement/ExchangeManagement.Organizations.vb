@@ -31,7 +31,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' <summary>
         ''' Adds an Exchange organisation to an Exchange subscription of the company's customer: the
         ''' organisation (ExOrg.OrganizationName, unique) is made on the subscription's Exchange server group
-        ''' in the customer's hosted organisation ExOrg.HostedOrgId, with ExOrg.DefaultDomain as its first,
+        ''' in the customer's hosted organisation ExOrg.HostedOrgId (0: the customer's first), with ExOrg.DefaultDomain as its first,
         ''' default accepted domain. AssociatedKey is the new OrganizationId.
         ''' </summary>
         Public Shared Function AddExchangeOrganization(ByVal ExOrg As ExchangeOrganization, ByVal HostingId As Integer, ByVal CompanyId As Object, ByVal AuditAccount As Object) As ResponseArguments
@@ -71,9 +71,15 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             If memberId = 0 Then Return Refused(Title, ResponseCodes.NoActiveServerFound, "The Exchange server group " & serverGroupId & " has no active server.")
 
             Dim ouPath As String, adDomainId As Integer
-            Using ou As SqlDataReader = DBCore.ActiveDirectory.GetHostedOrg(ExOrg.HostedOrgId)
+            Dim hostedOrgId As Integer = ExOrg.HostedOrgId
+            If hostedOrgId = 0 Then
+                Dim units As DataTable = DBCore.ActiveDirectory.GetHostedOrgs(customerId, 0, 0)
+                If units.Rows.Count = 0 Then Return Refused(Title, ResponseCodes.InvalidInput, "The subscription's customer has no hosted organization.")
+                hostedOrgId = CInt(units.Rows(0)("HostedOrgId"))
+            End If
+            Using ou As SqlDataReader = DBCore.ActiveDirectory.GetHostedOrg(hostedOrgId)
                 If Not ou.Read() OrElse CInt(ou("CustomerID")) <> customerId Then
-                    Return Refused(Title, ResponseCodes.InvalidInput, "The hosted organization " & ExOrg.HostedOrgId & " is not one of the subscription's customer.")
+                    Return Refused(Title, ResponseCodes.InvalidInput, "The hosted organization " & hostedOrgId & " is not one of the subscription's customer.")
                 End If
                 ouPath = ou("OULDAPURL").ToString()
                 adDomainId = CInt(ou("ADDomainId"))
@@ -91,7 +97,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
             Dim organizationId As Integer
             DBCore.General.InTransaction(Sub(cmd)
-                                             organizationId = DBCore.Exchange2007.HMC40.InsertOrganization(cmd, HostingId, ExOrg.HostedOrgId, serverGroupId, memberId, name)
+                                             organizationId = DBCore.Exchange2007.HMC40.InsertOrganization(cmd, HostingId, hostedOrgId, serverGroupId, memberId, name)
                                              DBCore.Exchange2007.HMC40.InsertDomain(cmd, organizationId, domain, "Authoritative", True)
                                          End Sub)
             Return Done(Title, "Exchange organization " & name & " added successfully.", CStr(organizationId))
