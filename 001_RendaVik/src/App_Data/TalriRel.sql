@@ -204,6 +204,48 @@ CREATE TABLE HB_tblKeyCloakAuthUsers (
 )
 GO
 
+-- A company's login lock-down policy (BusinessObjects.AccessControlOperations, LoginLockdownPolicyHelper): an
+-- account that fails to sign in MaxAllowedAttempts times within WithinDuration minutes is locked; a lock is lifted
+-- UnblockAfter minutes after it was set (negative: only staff lift it). SkipLocalAddresses: sign-ins from this
+-- machine or a private network are not counted. A company without a row has the lock-down switched off.
+CREATE TABLE HB_tblLoginLockdownPolicies (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    IsEnabled BIT NOT NULL DEFAULT 0,
+    MaxAllowedAttempts INT NOT NULL DEFAULT 5,
+    WithinDuration INT NOT NULL DEFAULT 15,
+    UnblockAfter INT NOT NULL DEFAULT 30,
+    SkipLocalAddresses BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Failed sign-ins: the login tried, when (UTC) and why it failed.
+CREATE TABLE HB_tblFailedLoginAttempts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Account NVARCHAR(400) NOT NULL,
+    AttemptDateTimeUtc DATETIME NOT NULL,
+    FailureReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- Locked accounts. AccountType is the login type name, AccountId the employee, customer or contact id. LockedBy
+-- and UnlockedBy: the employee who set or lifted the lock, 0 for the policy.
+CREATE TABLE HB_tblLoginLockedoutAccounts (
+    LockId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    Account NVARCHAR(400) NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    AccountType NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsUnlocked BIT NOT NULL DEFAULT 0,
+    LockedAtDateTimeUtc DATETIME NOT NULL,
+    LockedBy INT NOT NULL DEFAULT 0,
+    ClientIP NVARCHAR(64) NOT NULL DEFAULT N'',
+    BrowserInfo NVARCHAR(512) NOT NULL DEFAULT N'',
+    UnlockedAtDateTimeUtc DATETIME NULL,
+    UnlockedBy INT NOT NULL DEFAULT 0,
+    UnlockReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- ============================================================================================
 -- Reference data
 -- ============================================================================================
