@@ -1332,11 +1332,14 @@ SET IDENTITY_INSERT HB_tblRoles OFF
 GO
 
 -- The administrator and the API user of company 1.
--- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The administrator signs in as "admin@talrirel.example" with the password "TalriRel-Admin1": login and password
+-- are stored encrypted with the EncryptionKey that Web.config ships (an installation that changes the key sets them
+-- again). Change the password after installing.
+-- The API user's PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
 SET IDENTITY_INSERT HB_tblEmployees ON
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
-VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
+VALUES (1, 1, 1, N'Panel', N'Administrator', N'admin@talrirel.example', N'dUrpwNgaLSeoVQrABgWxNNXYuwYotmquvObBDDU4qCg=', N'ZhPWD08Q++PeTNDKscQkog==', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
 VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
