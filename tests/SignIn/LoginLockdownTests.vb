@@ -5,6 +5,7 @@ Imports Xunit
 ''' Job C4, lock-out: LoginLockdownPolicyHelper as the login page drives it (check the account, then record a
 ''' failed sign-in) under company policies of the tests' own.
 ''' </summary>
+<Collection(PanelFixture.Collection)>
 Public Class LoginLockdownTests
     Implements IClassFixture(Of SignInFixture)
 
@@ -38,7 +39,7 @@ Public Class LoginLockdownTests
         Next
         Assert.Equal({LoginLockdownLevels.Warning, LoginLockdownLevels.Error}, events.Select(Function(e) e.LockdownLevel).ToArray())
         Assert.Equal(1, events(0).RemainingAttempts)
-        Assert.Equal(1, _panel.Scalar("SELECT COUNT(*) FROM HB_tblLoginLockedoutAccounts WHERE Account = N'lena@example.test' AND CompanyId = 1 AND ClientIP = N'127.0.0.1' AND BrowserInfo LIKE '%Windows 10%'"))
+        Assert.Equal(1, _panel.Scalar("SELECT COUNT(*) FROM HB_tblLoginLockedoutAccounts WHERE Account = N'lena@example.test' AND CompanyId = 1 AND ClientIP = N'127.0.0.1' AND BrowserInfo LIKE '%Windows NT 10.%'"))
 
         ' Locked: even the right password is refused, and the refusal itself is not counted.
         Dim result = lockdown.ValidateLoginLockdownPolicy("lena@example.test", "Admin", 71)

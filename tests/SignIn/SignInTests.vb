@@ -11,6 +11,7 @@ Imports Xunit
 ''' access template. The login page those hand over to (~/Auth/Login.aspx) is not part of the program, so a hand-over
 ''' by Server.Transfer ends in the runtime's HttpException; the tests read what was done before it.
 ''' </summary>
+<Collection(PanelFixture.Collection)>
 Public Class SignInTests
     Implements IClassFixture(Of SignInFixture)
 
