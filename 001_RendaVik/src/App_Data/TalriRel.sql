@@ -205,6 +205,48 @@ CREATE TABLE HB_tblKeyCloakAuthUsers (
 )
 GO
 
+-- A company's login lock-down policy (BusinessObjects.AccessControlOperations, LoginLockdownPolicyHelper): an
+-- account that fails to sign in MaxAllowedAttempts times within WithinDuration minutes is locked; a lock is lifted
+-- UnblockAfter minutes after it was set (negative: only staff lift it). SkipLocalAddresses: sign-ins from this
+-- machine or a private network are not counted. A company without a row has the lock-down switched off.
+CREATE TABLE HB_tblLoginLockdownPolicies (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    IsEnabled BIT NOT NULL DEFAULT 0,
+    MaxAllowedAttempts INT NOT NULL DEFAULT 5,
+    WithinDuration INT NOT NULL DEFAULT 15,
+    UnblockAfter INT NOT NULL DEFAULT 30,
+    SkipLocalAddresses BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Failed sign-ins: the login tried, when (UTC) and why it failed.
+CREATE TABLE HB_tblFailedLoginAttempts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Account NVARCHAR(400) NOT NULL,
+    AttemptDateTimeUtc DATETIME NOT NULL,
+    FailureReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- Locked accounts. AccountType is the login type name, AccountId the employee, customer or contact id. LockedBy
+-- and UnlockedBy: the employee who set or lifted the lock, 0 for the policy.
+CREATE TABLE HB_tblLoginLockedoutAccounts (
+    LockId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    Account NVARCHAR(400) NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    AccountType NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsUnlocked BIT NOT NULL DEFAULT 0,
+    LockedAtDateTimeUtc DATETIME NOT NULL,
+    LockedBy INT NOT NULL DEFAULT 0,
+    ClientIP NVARCHAR(64) NOT NULL DEFAULT N'',
+    BrowserInfo NVARCHAR(512) NOT NULL DEFAULT N'',
+    UnlockedAtDateTimeUtc DATETIME NULL,
+    UnlockedBy INT NOT NULL DEFAULT 0,
+    UnlockReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- ============================================================================================
 -- Reference data
 -- ============================================================================================
@@ -1891,11 +1933,14 @@ SET IDENTITY_INSERT HB_tblRoles OFF
 GO
 
 -- The administrator and the API user of company 1.
--- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The administrator signs in as "admin@talrirel.example" with the password "TalriRel-Admin1": login and password
+-- are stored encrypted with the EncryptionKey that Web.config ships (an installation that changes the key sets them
+-- again). Change the password after installing.
+-- The API user's PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
 SET IDENTITY_INSERT HB_tblEmployees ON
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
-VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
+VALUES (1, 1, 1, N'Panel', N'Administrator', N'admin@talrirel.example', N'dUrpwNgaLSeoVQrABgWxNNXYuwYotmquvObBDDU4qCg=', N'ZhPWD08Q++PeTNDKscQkog==', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
 VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
