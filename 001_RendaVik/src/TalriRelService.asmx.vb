@@ -19,6 +19,8 @@ Imports System.Security.Cryptography
 Imports System.Text.RegularExpressions
 
 Imports RendaVik.TalriRel.DataModels.OCS
+Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
+Imports Utility = RendaVik.TalriRel.Utility
 
 #End Region
 

@@ -3,8 +3,9 @@ Imports System.Web.Script.Services
 Imports System.Web.Services.Protocols
 Imports System.ComponentModel
 Imports RendaVik.TalriRel.DBCore
-Imports BusinessObjects.Hosting
-Imports BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects.Hosting
+Imports RendaVik.TalriRel.BusinessObjects
+Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
 Imports BusinessObjects.Admin
 Imports BusinessObjects.Enums
 Imports BusinessObjects.Helpers.PredefinedEntities
@@ -13,7 +14,7 @@ Imports RendaVik.TalriRel.DataModels.PredefinedEntities
 Imports RendaVik.TalriRel.Utility
 Imports System.Web
 Imports System.Web.UI
-Imports BusinessObjects.Hosting.ServiceMangement
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
 Imports Newtonsoft.Json

@@ -512,6 +512,33 @@ CREATE TABLE HB_tblAddOnPrices (
 )
 GO
 
+-- The resources (quotas) a service is measured by, numbered per service (PackageTypeId). Skype for Business
+-- (18): 800 users, 801 users per unit of an add-on, 802 Enterprise Voice users, 803 SIP domains.
+CREATE TABLE HB_tblResources (
+    ResourceId INT NOT NULL PRIMARY KEY,
+    PackageTypeId INT NOT NULL,
+    ResourceName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- What a package gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblPackageResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- What one unit of an add-on type gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblAddOnTypeResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    AddOnTypeId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
 -- The components of a Remote Desktop Services package (applications, desktops, user licences), each priced per
 -- payment group and billing cycle.
 CREATE TABLE HB_tblRDSPackagePrices (
@@ -643,6 +670,44 @@ CREATE TABLE HB_tblSoldAddOns (
     Status INT NOT NULL DEFAULT 1,
     IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A subscription's own quantity of a resource, in place of its package's (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblSubscriptionResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A sold add-on's own quantity of a resource per unit, in place of its add-on type's.
+CREATE TABLE HB_tblSoldAddOnResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- The service queue: changes of a subscription the provisioning service carries out in turn (DBCore.Queue).
+-- TaskType 'SwitchPackage': move the subscription to NewPackageId, billed by its price PackagePriceId (in billing
+-- cycle CycleId). Status: 1 queued, 2 running, 3 done, 4 failed (StatusText says why).
+CREATE TABLE HB_tblServiceQueue (
+    QueueId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    TaskType NVARCHAR(50) NOT NULL,
+    NewPackageId INT NOT NULL DEFAULT 0,
+    PackagePriceId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 1,
+    StatusText NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 
@@ -1050,6 +1115,122 @@ CREATE TABLE HB_tblADPasswordPolicies (
 GO
 
 -- ============================================================================================
+-- Skype for Business (Lync): organisations, users, policies, telephony (DBCore.OCS)
+-- ============================================================================================
+
+-- A Skype for Business subscription's organisation (SubscriptionId: the subscription): the name the Skype4B
+-- server knows it by and the hosted Active Directory organisation its users belong to (0: none).
+CREATE TABLE HB_tblLyncHosting (
+    LyncHostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    OrgName NVARCHAR(200) NOT NULL DEFAULT N'',
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The SIP domains of a subscription; one is its default.
+CREATE TABLE HB_tblLyncSIPDomains (
+    SIPDomainId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    DomainName NVARCHAR(250) NOT NULL,
+    IsDefault BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The Skype4B users of a subscription, by SIP address (user@SIP domain).
+CREATE TABLE HB_tblLyncUsers (
+    LyncUserId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SIPAddress NVARCHAR(400) NOT NULL,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    EnterpriseVoiceEnabled BIT NOT NULL DEFAULT 0,
+    IsEnabled BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The sold add-ons (of the user's subscription) a user is assigned to.
+CREATE TABLE HB_tblLyncUserAddOns (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    LyncUserId INT NOT NULL,
+    SoldAddOnId INT NOT NULL
+)
+GO
+
+-- The Skype4B policies of a subscription (SoldAddOnId 0) or of a sold add-on, one row per kind: PolicyType is
+-- the name of the BusinessObjects.Hosting.ServiceMangement.Policies property (ClientPolicy, ConferencingPolicy…).
+CREATE TABLE HB_tblLyncPolicies (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    PolicyType NVARCHAR(50) NOT NULL,
+    PolicyName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- The DID (phone number) specification of a subscription (SoldAddOnId 0) or sold add-on: how many numbers of a
+-- country, area and number type it includes.
+CREATE TABLE HB_tblLyncDIDSets (
+    DIDSetId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    CountryId INT NOT NULL,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 1
+)
+GO
+
+-- A customer's phone group: the numbers the customer's Skype4B users may get (one group per customer).
+CREATE TABLE HB_tblOCSPhoneGroups (
+    PhoneGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    GroupName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Description NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Phone numbers: the provider's pool (PhoneGroupId 0) and those given to a phone group. LyncUserId is the user
+-- whose line the number is (0: none). PhoneNumber is unique, as the caller wrote it without spaces and dashes.
+CREATE TABLE HB_tblOCSPhoneNumbers (
+    PhoneNumberId INT IDENTITY(1,1) PRIMARY KEY,
+    PhoneNumber NVARCHAR(20) NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    PhoneGroupId INT NOT NULL DEFAULT 0,
+    LyncUserId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Group jobs of a subscription (JobId, a GUID): ActionTypeId is a Skype4B scheduler job type
+-- (BusinessObjects.Constants.SchedulerJobTypes), Parameters its values joined by "×". Status holds
+-- DBCore.Constants.GroupOperationStatus; Total, Succeeded and Failed count the job's items, Errors says why items
+-- failed (one line each).
+CREATE TABLE HB_tblLyncJobs (
+    JobId NVARCHAR(40) NOT NULL PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ActionTypeId INT NOT NULL,
+    Parameters NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 1,
+    Total INT NOT NULL DEFAULT 0,
+    Succeeded INT NOT NULL DEFAULT 0,
+    Failed INT NOT NULL DEFAULT 0,
+    Errors NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
 -- VPS servers and guests (RemoteServer.VPS.HyperV)
 -- ============================================================================================
 
@@ -1243,6 +1424,12 @@ INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActi
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (22, N'Remote Desktop Services', N'strRDSHostingTitle', 1)
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (23, N'Work Folders', N'strWFHostingTitle', 1)
 INSERT INTO HB_tblPackageTypes (PackageTypeId, PackageTypeName, Trans_Id, IsActive) VALUES (24, N'SIP Hosting', N'strSIPHostingTitle', 1)
+GO
+
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (800, 18, N'Skype for Business users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (801, 18, N'Skype for Business users per add-on unit')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (802, 18, N'Enterprise Voice users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (803, 18, N'SIP domains')
 GO
 
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)

@@ -220,6 +220,21 @@ Namespace RendaVik.TalriRel.DBCore
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Runs statements on one new connection in one transaction: committed when Work returns, rolled back
+        ''' when it throws. Work runs every statement on the command it is given.
+        ''' </summary>
+        Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
+            Using connection As SqlConnection = GetConnection()
+                connection.Open()
+                Using transaction As SqlTransaction = connection.BeginTransaction(), command As SqlCommand = connection.CreateCommand()
+                    command.Transaction = transaction
+                    Work(command)
+                    transaction.Commit()
+                End Using
+            End Using
+        End Sub
+
 #End Region
 
     End Class

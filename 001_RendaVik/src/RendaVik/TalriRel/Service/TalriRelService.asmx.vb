@@ -6,6 +6,7 @@ Imports System.Web.Script.Services
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.DataModels
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
+Imports Utility = RendaVik.TalriRel.Utility
 
 
   Partial Public Class TalriRelService

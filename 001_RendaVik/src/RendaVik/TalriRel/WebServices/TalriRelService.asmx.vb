@@ -9,6 +9,8 @@ Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.DBCore
 Imports Newtonsoft.Json
 Imports RendaVik.TalriRel.BusinessObjects.Constants
+Imports Utility = RendaVik.TalriRel.Utility
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 
 
