@@ -221,6 +221,19 @@ Namespace RendaVik.TalriRel.DBCore
         End Sub
 
         ''' <summary>
+        ''' Reads every row of a reader into a list, one item made from each row, and closes the reader.
+        ''' </summary>
+        Friend Shared Function ReadList(Of T)(ByVal Reader As SqlDataReader, ByVal Make As Func(Of SqlDataReader, T)) As List(Of T)
+            Dim items As New List(Of T)
+            Using Reader
+                While Reader.Read()
+                    items.Add(Make(Reader))
+                End While
+            End Using
+            Return items
+        End Function
+
+        ''' <summary>
         ''' Runs statements on one new connection in one transaction: committed when Work returns, rolled back
         ''' when it throws. Work runs every statement on the command it is given.
         ''' </summary>

@@ -155,16 +155,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         Private Shared Function ReadResources(ByVal Reader As SqlDataReader) As List(Of ResourceInfo)
-            Dim resources As New List(Of ResourceInfo)
-            Using Reader
-                While Reader.Read()
-                    resources.Add(New ResourceInfo With {
-                        .ResourceId = CInt(Reader("ResourceId")),
-                        .ResourceName = DBCore.General.ToText(Reader("ResourceName")),
-                        .Quantity = CInt(Reader("Quantity"))})
-                End While
-            End Using
-            Return resources
+            Return DBCore.General.ReadList(Reader, Function(row) New ResourceInfo With {
+                .ResourceId = CInt(row("ResourceId")),
+                .ResourceName = DBCore.General.ToText(row("ResourceName")),
+                .Quantity = CInt(row("Quantity"))})
         End Function
 
         ''' <summary>
@@ -257,18 +251,12 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Sub
 
         Private Function ReadDIDSets(ByVal SoldAddonId As Integer) As List(Of DIDSet)
-            Dim sets As New List(Of DIDSet)
-            Using reader As SqlDataReader = DBCore.OCS.GetDIDSets(_HostingId, SoldAddonId)
-                While reader.Read()
-                    sets.Add(New DIDSet With {
-                        .DIDSetId = CInt(reader("DIDSetId")),
-                        .CountryId = CInt(reader("CountryId")),
-                        .Area = DBCore.General.ToText(reader("Area")),
-                        .NumberType = DBCore.General.ToText(reader("NumberType")),
-                        .Quantity = CInt(reader("Quantity"))})
-                End While
-            End Using
-            Return sets
+            Return DBCore.General.ReadList(DBCore.OCS.GetDIDSets(_HostingId, SoldAddonId), Function(row) New DIDSet With {
+                .DIDSetId = CInt(row("DIDSetId")),
+                .CountryId = CInt(row("CountryId")),
+                .Area = DBCore.General.ToText(row("Area")),
+                .NumberType = DBCore.General.ToText(row("NumberType")),
+                .Quantity = CInt(row("Quantity"))})
         End Function
 
 #End Region

@@ -13,19 +13,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' The subscription's users by SIP address.
         ''' </summary>
         Public Function GetUsers() As List(Of LyncUserSummary)
-            Dim users As New List(Of LyncUserSummary)
-            Using reader As SqlDataReader = DBCore.OCS.GetLyncUsers(Nothing, _HostingId)
-                While reader.Read()
-                    users.Add(New LyncUserSummary With {
-                        .LyncUserId = CInt(reader("LyncUserId")),
-                        .SIPAddress = DBCore.General.ToText(reader("SIPAddress")),
-                        .DisplayName = DBCore.General.ToText(reader("DisplayName")),
-                        .PhoneNumber = DBCore.General.ToText(reader("PhoneNumber")),
-                        .EnterpriseVoiceEnabled = CBool(reader("EnterpriseVoiceEnabled")),
-                        .Enabled = CBool(reader("IsEnabled"))})
-                End While
-            End Using
-            Return users
+            Return DBCore.General.ReadList(DBCore.OCS.GetLyncUsers(Nothing, _HostingId), Function(row) New LyncUserSummary With {
+                .LyncUserId = CInt(row("LyncUserId")),
+                .SIPAddress = DBCore.General.ToText(row("SIPAddress")),
+                .DisplayName = DBCore.General.ToText(row("DisplayName")),
+                .PhoneNumber = DBCore.General.ToText(row("PhoneNumber")),
+                .EnterpriseVoiceEnabled = CBool(row("EnterpriseVoiceEnabled")),
+                .Enabled = CBool(row("IsEnabled"))})
         End Function
 
         ''' <summary>
@@ -150,11 +144,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                     .EnterpriseVoiceEnabled = CBool(reader("EnterpriseVoiceEnabled")),
                     .Enabled = CBool(reader("IsEnabled"))}
             End Using
-            Using reader As SqlDataReader = DBCore.OCS.GetLyncUserAddons(Nothing, LyncUserId)
-                While reader.Read()
-                    user.SoldAddonIds.Add(CInt(reader("SoldAddOnId")))
-                End While
-            End Using
+            user.SoldAddonIds = DBCore.General.ReadList(DBCore.OCS.GetLyncUserAddons(Nothing, LyncUserId), Function(row) CInt(row("SoldAddOnId")))
             Return user
         End Function
 

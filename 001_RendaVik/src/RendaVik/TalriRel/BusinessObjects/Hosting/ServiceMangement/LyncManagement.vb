@@ -93,13 +93,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' The subscription's SIP domains, the default one first.
         ''' </summary>
         Public Function GetDomains() As List(Of String)
-            Dim domains As New List(Of String)
-            Using reader As SqlDataReader = DBCore.OCS.GetSIPDomains(Nothing, _HostingId)
-                While reader.Read()
-                    domains.Add(DBCore.General.ToText(reader("DomainName")))
-                End While
-            End Using
-            Return domains
+            Return DBCore.General.ReadList(DBCore.OCS.GetSIPDomains(Nothing, _HostingId), Function(row) DBCore.General.ToText(row("DomainName")))
         End Function
 
         ''' <summary>
@@ -192,19 +186,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' The add-ons sold on the subscription and not cancelled.
         ''' </summary>
         Public Function GetSoldAddons() As List(Of SoldAddonInfo)
-            Dim addons As New List(Of SoldAddonInfo)
-            Using reader As SqlDataReader = DBCore.OCS.GetSoldAddons(Nothing, _HostingId)
-                While reader.Read()
-                    addons.Add(New SoldAddonInfo With {
-                        .SoldAddonId = CInt(reader("SoldAddOnId")),
-                        .AddonTypeId = CInt(reader("AddOnTypeId")),
-                        .AddonName = DBCore.General.ToText(reader("AddOnTypeName")),
-                        .Quantity = CInt(reader("Quantity")),
-                        .Status = CInt(reader("Status")),
-                        .AssignedUsers = DBCore.General.ToInt(reader("AssignedUsers"))})
-                End While
-            End Using
-            Return addons
+            Return DBCore.General.ReadList(DBCore.OCS.GetSoldAddons(Nothing, _HostingId), Function(row) New SoldAddonInfo With {
+                .SoldAddonId = CInt(row("SoldAddOnId")),
+                .AddonTypeId = CInt(row("AddOnTypeId")),
+                .AddonName = DBCore.General.ToText(row("AddOnTypeName")),
+                .Quantity = CInt(row("Quantity")),
+                .Status = CInt(row("Status")),
+                .AssignedUsers = DBCore.General.ToInt(row("AssignedUsers"))})
         End Function
 
         ''' <summary>

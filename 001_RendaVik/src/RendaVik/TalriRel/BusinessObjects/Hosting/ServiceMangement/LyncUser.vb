@@ -19,8 +19,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Property SIPAddress As String = String.Empty
 
+        ''' <summary>
+        ''' The user's first name.
+        ''' </summary>
         Public Property FirstName As String = String.Empty
 
+        ''' <summary>
+        ''' The user's last name.
+        ''' </summary>
         Public Property LastName As String = String.Empty
 
         ''' <summary>

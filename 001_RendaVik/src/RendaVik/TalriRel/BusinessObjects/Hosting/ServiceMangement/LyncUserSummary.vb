@@ -8,10 +8,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
 #Region "Properties"
 
+        ''' <summary>
+        ''' The user's id.
+        ''' </summary>
         Public Property LyncUserId As Integer
 
+        ''' <summary>
+        ''' The SIP address (user@domain).
+        ''' </summary>
         Public Property SIPAddress As String = String.Empty
 
+        ''' <summary>
+        ''' The name shown to other users.
+        ''' </summary>
         Public Property DisplayName As String = String.Empty
 
         ''' <summary>
@@ -19,8 +28,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Property PhoneNumber As String = String.Empty
 
+        ''' <summary>
+        ''' Enterprise Voice (calls to and from phones).
+        ''' </summary>
         Public Property EnterpriseVoiceEnabled As Boolean
 
+        ''' <summary>
+        ''' Whether the user may sign in.
+        ''' </summary>
         Public Property Enabled As Boolean
 
 #End Region

@@ -14,6 +14,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
 #Region "Properties"
 
+        ''' <summary>
+        ''' The group's id (set when it is added).
+        ''' </summary>
         Public Property PhoneGroupId As Integer
 
         ''' <summary>
@@ -21,10 +24,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Property CompanyId As Integer
 
+        ''' <summary>
+        ''' The customer (of CompanyId) whose users get their lines from the group.
+        ''' </summary>
         Public Property CustomerId As Integer
 
+        ''' <summary>
+        ''' The group's name.
+        ''' </summary>
         Public Property PhoneGroupName As String = String.Empty
 
+        ''' <summary>
+        ''' A note on the group.
+        ''' </summary>
         Public Property Description As String = String.Empty
 
         ''' <summary>
@@ -92,19 +104,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Sub
 
         Private Shared Function ReadGroups(ByVal Reader As SqlDataReader) As List(Of PhoneGroup)
-            Dim groups As New List(Of PhoneGroup)
-            Using Reader
-                While Reader.Read()
-                    groups.Add(New PhoneGroup With {
-                        .PhoneGroupId = CInt(Reader("PhoneGroupId")),
-                        .CompanyId = CInt(Reader("CompanyId")),
-                        .CustomerId = CInt(Reader("CustomerId")),
-                        .PhoneGroupName = DBCore.General.ToText(Reader("GroupName")),
-                        .Description = DBCore.General.ToText(Reader("Description")),
-                        .NumberCount = DBCore.General.ToInt(Reader("NumberCount"))})
-                End While
-            End Using
-            Return groups
+            Return DBCore.General.ReadList(Reader, Function(row) New PhoneGroup With {
+                .PhoneGroupId = CInt(row("PhoneGroupId")),
+                .CompanyId = CInt(row("CompanyId")),
+                .CustomerId = CInt(row("CustomerId")),
+                .PhoneGroupName = DBCore.General.ToText(row("GroupName")),
+                .Description = DBCore.General.ToText(row("Description")),
+                .NumberCount = DBCore.General.ToInt(row("NumberCount"))})
         End Function
 
 #End Region
@@ -254,20 +260,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         Friend Shared Function ReadNumbers(ByVal Reader As SqlDataReader) As List(Of OCSPhoneNumber)
-            Dim numbers As New List(Of OCSPhoneNumber)
-            Using Reader
-                While Reader.Read()
-                    numbers.Add(New OCSPhoneNumber With {
-                        .PhoneNumberId = CInt(Reader("PhoneNumberId")),
-                        .PhoneNumber = DBCore.General.ToText(Reader("PhoneNumber")),
-                        .CountryId = DBCore.General.ToInt(Reader("CountryId")),
-                        .Area = DBCore.General.ToText(Reader("Area")),
-                        .NumberType = DBCore.General.ToText(Reader("NumberType")),
-                        .PhoneGroupId = DBCore.General.ToInt(Reader("PhoneGroupId")),
-                        .LyncUserId = DBCore.General.ToInt(Reader("LyncUserId"))})
-                End While
-            End Using
-            Return numbers
+            Return DBCore.General.ReadList(Reader, Function(row) New OCSPhoneNumber With {
+                .PhoneNumberId = CInt(row("PhoneNumberId")),
+                .PhoneNumber = DBCore.General.ToText(row("PhoneNumber")),
+                .CountryId = DBCore.General.ToInt(row("CountryId")),
+                .Area = DBCore.General.ToText(row("Area")),
+                .NumberType = DBCore.General.ToText(row("NumberType")),
+                .PhoneGroupId = DBCore.General.ToInt(row("PhoneGroupId")),
+                .LyncUserId = DBCore.General.ToInt(row("LyncUserId"))})
         End Function
 
 #End Region

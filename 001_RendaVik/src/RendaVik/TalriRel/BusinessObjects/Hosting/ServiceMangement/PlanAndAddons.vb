@@ -14,6 +14,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Property Id As Integer
 
+        ''' <summary>
+        ''' The package's or add-on type's name.
+        ''' </summary>
         Public Property Name As String = String.Empty
 
         ''' <summary>

@@ -8,10 +8,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
 #Region "Properties"
 
+        ''' <summary>
+        ''' The sold add-on's id.
+        ''' </summary>
         Public Property SoldAddonId As Integer
 
+        ''' <summary>
+        ''' Its add-on type.
+        ''' </summary>
         Public Property AddonTypeId As Integer
 
+        ''' <summary>
+        ''' The add-on type's name.
+        ''' </summary>
         Public Property AddonName As String = String.Empty
 
         ''' <summary>

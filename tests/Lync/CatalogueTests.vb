@@ -1,0 +1,33 @@
+Imports RendaVik.O365.DataModels.Constants
+Imports Xunit
+
+''' <summary>
+''' Job C12: the texts of the group actions and jobs (Helper.12–18) and the Skype4B error messages
+''' (LyncErrorHandler), as the pages use them.
+''' </summary>
+Public Class CatalogueTests
+
+    <Fact>
+    Public Sub JobTextOfAnActionTypeHasItsParametersFilledIn()
+        Assert.Equal("Update user <b>ann@<wbr>example.test</b>", Helper.GetO365CommandText(GroupActions.UpdateUser, "ann@example.test"))
+        Assert.Equal("Add Skype for Business User", Helper.GetCommandText(CStr(RendaVik.TalriRel.BusinessObjects.Constants.Scheduler_Lync_Add_User), 18, "ann×bob"))
+        Assert.Equal(16, Helper.GetActionTypes("18").Count)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownActionTypeHasNoText()
+        Assert.Equal("Resource string for 9999 is not found", Assert.Throws(Of Exception)(Function() Helper.GetO365CommandText(CType(9999, GroupActions), "x")).Message)
+        Assert.Equal("", Helper.GetCommandText("99", 18, "x"))
+        Assert.Empty(Helper.GetActionTypes("77"))
+    End Sub
+
+    <Fact>
+    Public Sub PowerShellErrorBecomesItsMessage()
+        Assert.Equal("Error! A queue with this name already exists.",
+                     LyncErrorHandler.HandleErrorForQueues("Cannot insert duplicate key row in object 'dbo.Queues' with unique index 'IX_Queues_Name'."))
+        Assert.Equal("Error! The response group was not found.", LyncErrorHandler.HandleErrorForGroups("Cannot find the instance ""sales"" of the agent group."))
+        Assert.Equal("Error! The one to one enforcement failed. ", LyncErrorHandler.HandleErrorForCSMeetingRooms("The one to one enforcement failed. at C:\Program Files\Skype\x.ps1"))
+        Assert.Equal("Error! Something else.", LyncErrorHandler.HandleErrorForGroups("Something else."))
+    End Sub
+
+End Class
