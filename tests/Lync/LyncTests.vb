@@ -5,8 +5,8 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Jobs A18, A19 and A20: Skype4B users, phone groups and numbers, policies, resources and the package switch,
-''' through the classes the web methods call (LyncManagement, PhoneGroup, ServiceHostingBase) in a request of
+''' Jobs A18, A19 and A20: Skype4B users, phone groups and numbers, policies and resources,
+''' through the classes the web methods call (LyncManagement, PhoneGroup) in a request of
 ''' company 1; the Skype4B server is the remote agent stand-in.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
@@ -109,7 +109,7 @@ Public Class LyncTests
     End Sub
 
     <Fact>
-    Public Sub ResourcesBoundTheUsersAndASwitchIsQueuedOnce()
+    Public Sub ResourcesBoundTheUsers()
         Dim subscription = _lync.NewSubscription(users:=1)
         Dim lync As New LyncManagement(1, subscription)
         lync.AddLyncUser(User("eve"))
@@ -117,12 +117,6 @@ Public Class LyncTests
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() lync.SetSubscriptionResources({New ResourceInfo With {.ResourceId = 800, .Quantity = 0}}.ToList()))
         lync.SetSubscriptionResources({New ResourceInfo With {.ResourceId = 800, .Quantity = 3}}.ToList())
         Assert.Equal({3, 1}, lync.GetSubscriptionResources().Where(Function(r) r.ResourceId = 800).Select(Function(r) {r.Quantity, r.Used}).Single())
-
-        Dim package = _lync.Scalar("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName) VALUES (1, 18, N'Skype Pro'); SELECT CAST(SCOPE_IDENTITY() AS INT)")
-        Dim price = _lync.Scalar("INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 20); SELECT CAST(SCOPE_IDENTITY() AS INT)", package)
-        Dim switch = Function() ServiceHostingBase.SwitchPackage(subscription, 1, Constants.ServiceTypes.Skype4B, 1, package, price, "more users")
-        Assert.Equal(package, _lync.Scalar("SELECT NewPackageId FROM HB_tblServiceQueue WHERE QueueId = @p0", CInt(switch())))
-        Assert.Throws(Of InvalidOperationException)(switch)
     End Sub
 
 End Class

@@ -692,26 +692,6 @@ CREATE TABLE HB_tblSoldAddOnResources (
 )
 GO
 
--- The service queue: changes of a subscription the provisioning service carries out in turn (DBCore.Queue).
--- TaskType 'SwitchPackage': move the subscription to NewPackageId, billed by its price PackagePriceId (in billing
--- cycle CycleId). Status: 1 queued, 2 running, 3 done, 4 failed (StatusText says why).
-CREATE TABLE HB_tblServiceQueue (
-    QueueId INT IDENTITY(1,1) PRIMARY KEY,
-    SubscriptionId INT NOT NULL,
-    PackageTypeId INT NOT NULL,
-    TaskType NVARCHAR(50) NOT NULL,
-    NewPackageId INT NOT NULL DEFAULT 0,
-    PackagePriceId INT NOT NULL DEFAULT 0,
-    CycleId INT NOT NULL DEFAULT 0,
-    EmployeeId INT NOT NULL DEFAULT 0,
-    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
-    Status INT NOT NULL DEFAULT 1,
-    StatusText NVARCHAR(MAX) NOT NULL DEFAULT N'',
-    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
-    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
-)
-GO
-
 -- A Microsoft 365 subscription's tenant (SubscriptionId: the subscription): the CSP partner profile it is sold
 -- through, the country and the culture (e.g. en-us) of its offers, and whether its billing is deferred.
 CREATE TABLE HB_tblO365Hosting (
