@@ -1655,6 +1655,122 @@ CREATE TABLE HB_tblADPasswordPolicies (
 GO
 
 -- ============================================================================================
+-- Skype for Business (Lync): organisations, users, policies, telephony (DBCore.OCS)
+-- ============================================================================================
+
+-- A Skype for Business subscription's organisation (SubscriptionId: the subscription): the name the Skype4B
+-- server knows it by and the hosted Active Directory organisation its users belong to (0: none).
+CREATE TABLE HB_tblLyncHosting (
+    LyncHostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    OrgName NVARCHAR(200) NOT NULL DEFAULT N'',
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The SIP domains of a subscription; one is its default.
+CREATE TABLE HB_tblLyncSIPDomains (
+    SIPDomainId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    DomainName NVARCHAR(250) NOT NULL,
+    IsDefault BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The Skype4B users of a subscription, by SIP address (user@SIP domain).
+CREATE TABLE HB_tblLyncUsers (
+    LyncUserId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SIPAddress NVARCHAR(400) NOT NULL,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    EnterpriseVoiceEnabled BIT NOT NULL DEFAULT 0,
+    IsEnabled BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The sold add-ons (of the user's subscription) a user is assigned to.
+CREATE TABLE HB_tblLyncUserAddOns (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    LyncUserId INT NOT NULL,
+    SoldAddOnId INT NOT NULL
+)
+GO
+
+-- The Skype4B policies of a subscription (SoldAddOnId 0) or of a sold add-on, one row per kind: PolicyType is
+-- the name of the BusinessObjects.Hosting.ServiceMangement.Policies property (ClientPolicy, ConferencingPolicy…).
+CREATE TABLE HB_tblLyncPolicies (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    PolicyType NVARCHAR(50) NOT NULL,
+    PolicyName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- The DID (phone number) specification of a subscription (SoldAddOnId 0) or sold add-on: how many numbers of a
+-- country, area and number type it includes.
+CREATE TABLE HB_tblLyncDIDSets (
+    DIDSetId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    CountryId INT NOT NULL,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 1
+)
+GO
+
+-- A customer's phone group: the numbers the customer's Skype4B users may get (one group per customer).
+CREATE TABLE HB_tblOCSPhoneGroups (
+    PhoneGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    GroupName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Description NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Phone numbers: the provider's pool (PhoneGroupId 0) and those given to a phone group. LyncUserId is the user
+-- whose line the number is (0: none). PhoneNumber is unique, as the caller wrote it without spaces and dashes.
+CREATE TABLE HB_tblOCSPhoneNumbers (
+    PhoneNumberId INT IDENTITY(1,1) PRIMARY KEY,
+    PhoneNumber NVARCHAR(20) NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    PhoneGroupId INT NOT NULL DEFAULT 0,
+    LyncUserId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Group jobs of a subscription (JobId, a GUID): ActionTypeId is a Skype4B scheduler job type
+-- (BusinessObjects.Constants.SchedulerJobTypes), Parameters its values joined by "×". Status holds
+-- DBCore.Constants.GroupOperationStatus; Total, Succeeded and Failed count the job's items, Errors says why items
+-- failed (one line each).
+CREATE TABLE HB_tblLyncJobs (
+    JobId NVARCHAR(40) NOT NULL PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ActionTypeId INT NOT NULL,
+    Parameters NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 1,
+    Total INT NOT NULL DEFAULT 0,
+    Succeeded INT NOT NULL DEFAULT 0,
+    Failed INT NOT NULL DEFAULT 0,
+    Errors NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
 -- VPS servers and guests (RemoteServer.VPS.HyperV)
 -- ============================================================================================
 
@@ -1885,6 +2001,12 @@ GO
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (282, 16, N'Resource mailboxes')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (285, 16, N'User mailboxes')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (326, 16, N'Shared mailboxes')
+GO
+
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (800, 18, N'Skype for Business users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (801, 18, N'Skype for Business users per add-on unit')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (802, 18, N'Enterprise Voice users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (803, 18, N'SIP domains')
 GO
 
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)
