@@ -513,6 +513,33 @@ CREATE TABLE HB_tblAddOnPrices (
 )
 GO
 
+-- The resources (quotas) a service is measured by, numbered per service (PackageTypeId). Skype for Business
+-- (18): 800 users, 801 users per unit of an add-on, 802 Enterprise Voice users, 803 SIP domains.
+CREATE TABLE HB_tblResources (
+    ResourceId INT NOT NULL PRIMARY KEY,
+    PackageTypeId INT NOT NULL,
+    ResourceName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- What a package gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblPackageResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- What one unit of an add-on type gives of a resource (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblAddOnTypeResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    AddOnTypeId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
 -- The components of a Remote Desktop Services package (applications, desktops, user licences), each priced per
 -- payment group and billing cycle.
 CREATE TABLE HB_tblRDSPackagePrices (
@@ -601,6 +628,7 @@ GO
 
 -- A subscription: one hosted service account of a customer, of any package type, billed by a sold package.
 -- The per-service tables of later issues hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+-- VerifyQuota: the provisioning service is to compare what the subscription uses with what it now holds.
 CREATE TABLE HB_tblSubscriptions (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     PackageTypeId INT NOT NULL,
@@ -613,6 +641,7 @@ CREATE TABLE HB_tblSubscriptions (
     IsSuspended BIT NOT NULL DEFAULT 0,
     IsCancelled BIT NOT NULL DEFAULT 0,
     ResellerPackage BIT NOT NULL DEFAULT 0,
+    VerifyQuota BIT NOT NULL DEFAULT 0,
     CreatedByEmployeeId INT NOT NULL DEFAULT 0,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
@@ -620,9 +649,40 @@ CREATE TABLE HB_tblSubscriptions (
 )
 GO
 
+-- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
+-- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
+-- Priority: the order waiting entries are taken in, lower first.
+CREATE TABLE HB_tblServiceQueue (
+    QueueId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AccountId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    Action NVARCHAR(50) NOT NULL,
+    PackageId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 0,
+    Priority INT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ProcessedDate DATETIME NULL
+)
+GO
+
 CREATE TABLE HB_tblResellerHostingComments (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     AccountId INT NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The history of a sold add-on: who changed it and why.
+CREATE TABLE HB_tblAddOnNotes (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     EmployeeId INT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
@@ -644,6 +704,24 @@ CREATE TABLE HB_tblSoldAddOns (
     Status INT NOT NULL DEFAULT 1,
     IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A subscription's own quantity of a resource, in place of its package's (Quantity; -1 is unlimited).
+CREATE TABLE HB_tblSubscriptionResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
+)
+GO
+
+-- A sold add-on's own quantity of a resource per unit, in place of its add-on type's.
+CREATE TABLE HB_tblSoldAddOnResources (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Quantity INT NOT NULL DEFAULT 0
 )
 GO
 
@@ -798,6 +876,8 @@ GO
 
 -- An invoice line. AccountId/PackageTypeId: the subscription (or sold add-on, type 15) billed; ItemId the
 -- sold package or add-on. IsProrated marks a one-off part-period line; CycleId 18 is a one-off cycle.
+-- Price/Amount/TotalAmount are one unit's for one cycle; Quantity units are billed for CycleQuantity cycles.
+-- IsCancelled: the line no longer bills its account (Billing.CancelInvoiceItem).
 CREATE TABLE HB_tblInvoiceDetails (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     InvoiceId INT NOT NULL,
@@ -822,6 +902,8 @@ CREATE TABLE HB_tblInvoiceDetails (
     OInvoicedItemAmount FLOAT NOT NULL DEFAULT 0,
     OInvoicedItemTotal FLOAT NOT NULL DEFAULT 0,
     Quantity INT NOT NULL DEFAULT 1,
+    CycleQuantity INT NOT NULL DEFAULT 1,
+    IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1141,6 +1223,33 @@ CREATE TABLE HB_tblADPasswordPolicies (
     PasswordMustMeetComplexityRequirements BIT NOT NULL DEFAULT 1,
     MaxPasswordAgeDays INT NOT NULL DEFAULT 0,
     PasswordHistoryCount INT NOT NULL DEFAULT 0
+)
+GO
+
+-- ============================================================================================
+-- Skype for Business (Lync): organisations, users, policies, telephony (DBCore.OCS)
+-- ============================================================================================
+
+-- The Skype4B users of a subscription, by SIP address (user@SIP domain).
+CREATE TABLE HB_tblLyncUsers (
+    LyncUserId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SIPAddress NVARCHAR(400) NOT NULL,
+    FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
+    LastName NVARCHAR(100) NOT NULL DEFAULT N'',
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    EnterpriseVoiceEnabled BIT NOT NULL DEFAULT 0,
+    IsEnabled BIT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The sold add-ons (of the user's subscription) a user is assigned to.
+CREATE TABLE HB_tblLyncUserAddOns (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    LyncUserId INT NOT NULL,
+    SoldAddOnId INT NOT NULL
 )
 GO
 

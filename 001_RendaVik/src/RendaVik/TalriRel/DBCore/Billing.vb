@@ -88,15 +88,16 @@ Namespace RendaVik.TalriRel.DBCore
 
         ''' <summary>
         ''' The invoice line that currently bills a subscription or sold add-on: the regular (not
-        ''' prorated) line of the package type and account that runs latest, on an invoice that is not
-        ''' cancelled. Columns: Id, InvoiceId, CycleId, InvoicedFromDate, InvoicedToDate,
-        ''' OInvoicedItemPrice, OInvoicedItemPercentageDiscount, Quantity… and the invoice's PGID.
+        ''' prorated), not cancelled line of the package type and account that runs latest, on an invoice
+        ''' that is not cancelled. Columns: Id, InvoiceId, CycleId, InvoicedFromDate, InvoicedToDate,
+        ''' OInvoicedItemPrice, OInvoicedItemPercentageDiscount, Quantity, CycleQuantity (the cycles the
+        ''' line bills), CurrentTotal (one unit for one cycle: the line's TotalAmount)… and the invoice's PGID.
         ''' </summary>
         Public Shared Function GetCurrentInvoiceDetail(ByVal PackageTypeId As Object, ByVal AccountId As Object) As SqlDataReader
             Return General.ExecuteReader(Nothing,
-                "SELECT TOP 1 d.*, i.PGID FROM HB_tblInvoiceDetails d " &
+                "SELECT TOP 1 d.*, d.TotalAmount AS CurrentTotal, i.PGID FROM HB_tblInvoiceDetails d " &
                 "INNER JOIN HB_tblInvoices i ON i.InvoiceId = d.InvoiceId " &
-                "WHERE d.PackageTypeId = @PackageTypeId AND d.AccountId = @AccountId AND d.IsProrated = 0 AND i.Status <> @Cancelled " &
+                "WHERE d.PackageTypeId = @PackageTypeId AND d.AccountId = @AccountId AND d.IsProrated = 0 AND d.IsCancelled = 0 AND i.Status <> @Cancelled " &
                 "ORDER BY d.InvoicedToDate DESC, d.Id DESC",
                 General.Param("@PackageTypeId", General.ToInt(PackageTypeId)),
                 General.Param("@AccountId", General.ToInt(AccountId)),

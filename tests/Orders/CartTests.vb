@@ -1,0 +1,53 @@
+Imports System.IO
+Imports System.Xml.Serialization
+Imports Xunit
+
+''' <summary>
+''' Job C7: the shopping cart as the store pages use it: order items serialised to XML, written into the
+''' cart's order document (kept as load-balancer temp data), read back, changed and removed.
+''' </summary>
+<Collection(PanelFixture.Collection)>
+Public Class CartTests
+    Implements IClassFixture(Of PanelFixture)
+
+    Public Sub New(db As PanelFixture)
+    End Sub
+
+    Private Shared Function Serialize(Of T)(item As T) As String
+        Using writer As New StringWriter()
+            Call New XmlSerializer(GetType(T)).Serialize(writer, item)
+            Return writer.ToString()
+        End Using
+    End Function
+
+    ''' <summary>Adds an item as the pages do: into the empty last slot of what ReadFile gave, with a new empty slot after it.</summary>
+    Private Shared Sub Add(cart As Cart, item As String)
+        Dim items = If(cart.ItemsCount() = 0, New String(0) {}, cart.ReadFile())
+        items(items.Length - 1) = item
+        ReDim Preserve items(items.Length)
+        cart.WriteFile(items)
+    End Sub
+
+    <Fact>
+    Public Sub TwoItemsQuantityChangedOneRemoved()
+        Dim key = Guid.NewGuid().ToString("N")
+        Dim cart As New Cart("C:\carts\" & key & ".xml", "3", "1")
+        Dim mail As New ExchangeHostingOrder("buyer.example", 11, "0", 4) With {.OrderQuantity = 2}
+        Dim portal As New SharepointHostingOrder("buyer.example", 12, "0", 4, "buyer", "en-us", "team")
+        Add(cart, Serialize(mail))
+        Add(cart, Serialize(portal))
+        Assert.Equal(2, cart.ItemsCount())
+        ' another order form's order in the same cart stays apart
+        Assert.Equal(0, New Cart(key, "4", "1").ItemsCount())
+
+        cart.UpdateItemQuantity(portal.ID, "7")
+        cart.RemoveItem(mail.ID)
+
+        Dim items = cart.ReadFile()
+        Assert.Equal(1, cart.ItemsCount())
+        Dim left = CType(New XmlSerializer(GetType(SharepointHostingOrder)).Deserialize(New StringReader(items(0))), SharepointHostingOrder)
+        Assert.Equal(portal.ID, left.ID)
+        Assert.Equal(7, left.OrderQuantity)
+    End Sub
+
+End Class

@@ -1,0 +1,53 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' The panel's database with what the order jobs sell: customer 601 of company 1, the Exchange package 11
+''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month).
+''' </summary>
+Public Class OrdersFixture
+    Inherits PanelFixture
+
+    Public Const CustomerId = 601
+    Public Const PackageId = 11
+    Public Const AddOnTypeId = 21
+
+    Public Sub New()
+        Execute("SET IDENTITY_INSERT HB_tblCustomers ON; INSERT INTO HB_tblCustomers (CustomerId, CompanyId, FirstName, LastName, CompanyName, PrimaryEmail) " &
+                "VALUES (@p0, 1, N'Ann', N'Buyer', N'Buyer Ltd', N'ann@buyer.example'); SET IDENTITY_INSERT HB_tblCustomers OFF", CustomerId)
+        Execute("SET IDENTITY_INSERT HB_tblPackages ON; INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName) VALUES (@p0, 1, 16, N'Mail Basic'); " &
+                "SET IDENTITY_INSERT HB_tblPackages OFF; INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 30)", PackageId)
+        Execute("SET IDENTITY_INSERT HB_tblAddOnTypes ON; INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (@p0, 1, N'Extra mailbox', 16); " &
+                "SET IDENTITY_INSERT HB_tblAddOnTypes OFF; INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 10)", AddOnTypeId)
+        Execute("INSERT INTO HB_tblResellerMarkups (CompanyId, ItemType, ItemId, Markup, ComissioninPercentage) VALUES (1, 1, @p0, 10, 5)", PackageId)
+    End Sub
+
+    ''' <summary>Runs a query against the panel's database and returns its first value.</summary>
+    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
+        Using connection As New SqlConnection(ConnectionString), command As New SqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            connection.Open()
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' An Exchange subscription of customer 601 with the add-on sold on it, billed monthly on an unpaid invoice
+    ''' of the invoice's company whose line runs from 10 days ago to 20 days ahead at the unit price given.
+    ''' Returns the subscription and the sold add-on.
+    ''' </summary>
+    Public Function SellAddOn(quantity As Integer, unitPrice As Double, Optional invoiceCompanyId As Integer = 1) As (SubscriptionId As Integer, SoldAddOnId As Integer)
+        Dim subscription = CInt(Scalar("INSERT INTO HB_tblSubscriptions (PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (16, @p0, 1, N'Mail'); " &
+                                        "SELECT CAST(SCOPE_IDENTITY() AS INT)", CustomerId))
+        Dim sold = CInt(Scalar("INSERT INTO HB_tblSoldAddOns (AddOnTypeId, AccountId, CustomerId, CompanyId, PGID, CycleId, Quantity, Price) " &
+                               "VALUES (@p0, @p1, @p2, 1, 1, 4, @p3, @p4); SELECT CAST(SCOPE_IDENTITY() AS INT)", AddOnTypeId, subscription, CustomerId, quantity, unitPrice))
+        Dim invoice = CInt(Scalar("INSERT INTO HB_tblInvoices (CompanyId, CustomerId, Amount, InvoiceDate, PGID) VALUES (@p0, @p1, @p2, @p3, 1); " &
+                                  "SELECT CAST(SCOPE_IDENTITY() AS INT)", invoiceCompanyId, CustomerId, quantity * unitPrice, Date.Today.AddDays(-10)))
+        Execute("INSERT INTO HB_tblInvoiceDetails (InvoiceId, CompanyId, AccountId, PackageTypeId, ItemId, Price, Amount, TotalAmount, InvoicedFromDate, InvoicedToDate, " &
+                "CycleId, OInvoicedItemPrice, OInvoicedItemAmount, OInvoicedItemTotal, Quantity) VALUES (@p0, @p1, @p2, 15, @p3, @p4, @p4, @p4, @p5, @p6, 4, @p4, @p4, @p4, @p7)",
+                invoice, invoiceCompanyId, sold, AddOnTypeId, unitPrice, Date.Today.AddDays(-10), Date.Today.AddDays(20), quantity)
+        Return (subscription, sold)
+    End Function
+
+End Class
