@@ -11,6 +11,7 @@ FCGI_PORT=${FCGI_PORT:-9000}
 SQL_PORT=${SQL_PORT:-14330}
 LICENSE_PORT=${LICENSE_PORT:-14331}
 AGENT_PORT=${AGENT_PORT:-14332}
+PAYMENT_PORT=${PAYMENT_PORT:-14333}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -21,6 +22,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" \
        -e "s|http://127.0.0.1:[0-9]*/activate|http://127.0.0.1:$LICENSE_PORT/activate|" \
        -e "s|\"RemoteAgentURL\" value=\"[^\"]*\"|\"RemoteAgentURL\" value=\"http://127.0.0.1:$AGENT_PORT/\"|" \
+       -e "s|http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/|http://127.0.0.1:$PAYMENT_PORT/\1/|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -39,6 +41,11 @@ echo $! > "$RUN/licenseserver.pid"
 nohup dotnet stubs/RemoteAgent/bin/Release/net10.0/RemoteAgent.dll --port "$AGENT_PORT" --store "$RUN/remoteagent.json" \
   --files "$RUN/remoteagent-files" > "$RUN/logs/remoteagent.log" 2>&1 &
 echo $! > "$RUN/remoteagent.pid"
+
+# The payment gateways' stand-in (PayPal, Stripe, Razorpay, SEPA, EPG): it declines every payment.
+nohup dotnet stubs/PaymentGateways/bin/Release/net10.0/PaymentGateways.dll --port "$PAYMENT_PORT" --store "$RUN/payments.json" \
+  > "$RUN/logs/paymentgateways.log" 2>&1 &
+echo $! > "$RUN/paymentgateways.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &

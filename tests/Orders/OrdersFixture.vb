@@ -1,17 +1,37 @@
+Imports System.Configuration
 Imports System.Data.SqlClient
+Imports System.Net
+Imports System.Reflection
+Imports Newtonsoft.Json.Linq
 
 ''' <summary>
 ''' The panel's database with what the order jobs sell: customer 601 of company 1, the Exchange package 11
-''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month).
+''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month); and the
+''' payment gateways' stand-in (stubs/PaymentGateways, test payments allowed) as the panel's SEPA gateway.
 ''' </summary>
 Public Class OrdersFixture
     Inherits PanelFixture
+    Implements IDisposable
 
     Public Const CustomerId = 601
     Public Const PackageId = 11
     Public Const AddOnTypeId = 21
 
+    Private ReadOnly _gateways As StandInProcess
+
+    ''' <summary>The payment gateways' stand-in's address, ending with "/".</summary>
+    Public ReadOnly Property GatewaysUrl As String
+
     Public Sub New()
+        _gateways = New StandInProcess("payment gateways stand-in", StandInProcess.BuiltDll("PaymentGateways"), "--allow-test-payments")
+        GatewaysUrl = $"http://127.0.0.1:{_gateways.Port}/"
+        ' Mono makes ConfigurationManager.AppSettings anew from the elements of its Configuration at each read.
+        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
+        Dim setting = configuration.AppSettings.Settings("SEPA2019ServiceURL")
+        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(setting, False)
+        setting.Value = GatewaysUrl & "sepa/"
+
         Execute("SET IDENTITY_INSERT HB_tblCustomers ON; INSERT INTO HB_tblCustomers (CustomerId, CompanyId, FirstName, LastName, CompanyName, PrimaryEmail) " &
                 "VALUES (@p0, 1, N'Ann', N'Buyer', N'Buyer Ltd', N'ann@buyer.example'); SET IDENTITY_INSERT HB_tblCustomers OFF", CustomerId)
         Execute("SET IDENTITY_INSERT HB_tblPackages ON; INSERT INTO HB_tblPackages (PackageId, CompanyId, PackageTypeId, PackageName) VALUES (@p0, 1, 16, N'Mail Basic'); " &
@@ -19,6 +39,19 @@ Public Class OrdersFixture
         Execute("SET IDENTITY_INSERT HB_tblAddOnTypes ON; INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (@p0, 1, N'Extra mailbox', 16); " &
                 "SET IDENTITY_INSERT HB_tblAddOnTypes OFF; INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 10)", AddOnTypeId)
         Execute("INSERT INTO HB_tblResellerMarkups (CompanyId, ItemType, ItemId, Markup, ComissioninPercentage) VALUES (1, 1, @p0, 10, 5)", PackageId)
+    End Sub
+
+    ''' <summary>A request to the gateways' stand-in (as a pay page or a test makes it); its JSON answer.</summary>
+    Public Function Gateway(path As String, body As JObject) As JObject
+        Using client As New WebClient()
+            client.Headers(HttpRequestHeader.ContentType) = "application/json"
+            Return JObject.Parse(client.UploadString(GatewaysUrl & path, body.ToString()))
+        End Using
+    End Function
+
+    Public Shadows Sub Dispose() Implements IDisposable.Dispose
+        _gateways.Dispose()
+        MyBase.Dispose()
     End Sub
 
     ''' <summary>Runs a query against the panel's database and returns its first value.</summary>
