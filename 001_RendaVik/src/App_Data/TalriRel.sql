@@ -864,6 +864,7 @@ GO
 
 -- A subscription: one hosted service account of a customer, of any package type, billed by a sold package.
 -- The per-service tables of later issues hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+-- VerifyQuota: the provisioning service is to compare what the subscription uses with what it now holds.
 CREATE TABLE HB_tblSubscriptions (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     PackageTypeId INT NOT NULL,
@@ -876,6 +877,7 @@ CREATE TABLE HB_tblSubscriptions (
     IsSuspended BIT NOT NULL DEFAULT 0,
     IsCancelled BIT NOT NULL DEFAULT 0,
     ResellerPackage BIT NOT NULL DEFAULT 0,
+    VerifyQuota BIT NOT NULL DEFAULT 0,
     CreatedByEmployeeId INT NOT NULL DEFAULT 0,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
@@ -883,9 +885,40 @@ CREATE TABLE HB_tblSubscriptions (
 )
 GO
 
+-- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
+-- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
+-- Priority: the order waiting entries are taken in, lower first.
+CREATE TABLE HB_tblServiceQueue (
+    QueueId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AccountId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    Action NVARCHAR(50) NOT NULL,
+    PackageId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 0,
+    Priority INT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ProcessedDate DATETIME NULL
+)
+GO
+
 CREATE TABLE HB_tblResellerHostingComments (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     AccountId INT NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The history of a sold add-on: who changed it and why.
+CREATE TABLE HB_tblAddOnNotes (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     EmployeeId INT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
@@ -1080,6 +1113,8 @@ GO
 
 -- An invoice line. AccountId/PackageTypeId: the subscription (or sold add-on, type 15) billed; ItemId the
 -- sold package or add-on. IsProrated marks a one-off part-period line; CycleId 18 is a one-off cycle.
+-- Price/Amount/TotalAmount are one unit's for one cycle; Quantity units are billed for CycleQuantity cycles.
+-- IsCancelled: the line no longer bills its account (Billing.CancelInvoiceItem).
 CREATE TABLE HB_tblInvoiceDetails (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     InvoiceId INT NOT NULL,
@@ -1104,6 +1139,8 @@ CREATE TABLE HB_tblInvoiceDetails (
     OInvoicedItemAmount FLOAT NOT NULL DEFAULT 0,
     OInvoicedItemTotal FLOAT NOT NULL DEFAULT 0,
     Quantity INT NOT NULL DEFAULT 1,
+    CycleQuantity INT NOT NULL DEFAULT 1,
+    IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
