@@ -65,8 +65,8 @@ Partial Public Class Helper
     End Function
 
     ''' <summary>
-    ''' The signed-in member of staff when it is a sub-reseller's (its EmployeeId, which the
-    ''' sub-reseller's lists and figures are narrowed by), else "0".
+    ''' The signed-in sub-reseller's employee id ("0" when a sub-reseller is not signed in): the lists of
+    ''' resellers, customers and totals are then those of the sub-reseller's company.
     ''' </summary>
     Public Shared ReadOnly Property SubResellerId As String
         Get
@@ -76,15 +76,20 @@ Partial Public Class Helper
     End Property
 
     ''' <summary>
-    ''' The role of the signed-in member of staff (HB_tblEmployees.RoleId), 0 for customers.
+    ''' The role (HB_tblRoles.RoleId) of the signed-in member of staff, "0" for a customer. Looked up once
+    ''' per sign-in and kept in the session as StaffRoleId.
     ''' </summary>
-    Public Shared ReadOnly Property StaffRoleId As Integer
+    Public Shared ReadOnly Property StaffRoleId As String
         Get
-            If Not IsLoggedInAsEmployee() Then Return 0
-            Using employee As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(HttpContext.Current.Session("EmployeeId"))
-                If employee.Read() Then Return CInt(employee("RoleId"))
-            End Using
-            Return 0
+            If Not IsLoggedInAsEmployee() Then Return "0"
+            If HttpContext.Current.Session("StaffRoleId") Is Nothing Then
+                Dim roleId As String = "0"
+                Using employee As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(HttpContext.Current.Session("EmployeeId"))
+                    If employee.Read() Then roleId = Convert.ToString(employee("RoleId"))
+                End Using
+                HttpContext.Current.Session("StaffRoleId") = roleId
+            End If
+            Return Convert.ToString(HttpContext.Current.Session("StaffRoleId"))
         End Get
     End Property
 

@@ -22,9 +22,9 @@ Imports RendaVik.TalriRel.DataModels
 Imports RendaVik.TalriRel.DataModels.Hosting
 Imports RendaVik.TalriRel.RemoteServer
 Imports RendaVik.TalriRel.Utility
-Imports RendaVik.O365.DataModels
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports Utility = RendaVik.TalriRel.Utility
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
+Imports RendaVik.O365.DataModels
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

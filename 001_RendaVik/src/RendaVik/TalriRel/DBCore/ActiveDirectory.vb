@@ -19,14 +19,6 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' The hosted organisation row (HB_tblHostedOrganizations): HostedOrgId, CustomerID (the owning
-        ''' customer), CompanyId, OrganizationName, OUInternalName… No row when there is none.
-        ''' </summary>
-        Public Shared Function GetHostedOrg(ByVal HostedOrgId As Object) As SqlDataReader
-            Return General.ReadRowById(Nothing, "HB_tblHostedOrganizations", "HostedOrgId", HostedOrgId)
-        End Function
-
-        ''' <summary>
         ''' The account type row: AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity.
         ''' </summary>
         Public Shared Function GetUserAccountType(ByVal AccountTypeId As Object) As SqlDataReader

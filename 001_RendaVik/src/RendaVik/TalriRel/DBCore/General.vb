@@ -221,29 +221,31 @@ Namespace RendaVik.TalriRel.DBCore
         End Sub
 
         ''' <summary>
-        ''' Runs the work on one connection in one transaction: all of it is written or none.
+        ''' Reads every row of a reader into a list, one item made from each row, and closes the reader.
+        ''' </summary>
+        Friend Shared Function ReadList(Of T)(ByVal Reader As SqlDataReader, ByVal Make As Func(Of SqlDataReader, T)) As List(Of T)
+            Dim items As New List(Of T)
+            Using Reader
+                While Reader.Read()
+                    items.Add(Make(Reader))
+                End While
+            End Using
+            Return items
+        End Function
+
+        ''' <summary>
+        ''' Runs statements on one new connection in one transaction: committed when Work returns, rolled back
+        ''' when it throws. Work runs every statement on the command it is given.
         ''' </summary>
         Friend Shared Sub InTransaction(ByVal Work As Action(Of SqlCommand))
-            Dim connection As SqlConnection = GetConnection()
-            Dim transaction As SqlTransaction = Nothing
-            Try
+            Using connection As SqlConnection = GetConnection()
                 connection.Open()
-                transaction = connection.BeginTransaction()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                Work(cmd)
-                transaction.Commit()
-            Catch
-                If transaction IsNot Nothing Then
-                    Try
-                        transaction.Rollback()
-                    Catch
-                    End Try
-                End If
-                Throw
-            Finally
-                CloseConnection(connection)
-            End Try
+                Using transaction As SqlTransaction = connection.BeginTransaction(), command As SqlCommand = connection.CreateCommand()
+                    command.Transaction = transaction
+                    Work(command)
+                    transaction.Commit()
+                End Using
+            End Using
         End Sub
 
 #End Region

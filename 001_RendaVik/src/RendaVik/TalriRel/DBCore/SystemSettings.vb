@@ -460,14 +460,6 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@CompanyId", General.ToInt(CompanyId)))
         End Function
 
-        ''' <summary>
-        ''' The active countries, by name: CountryId, CountryName, Country_ISO_2, Country_ISO_3.
-        ''' </summary>
-        Public Shared Function GetCountries() As SqlDataReader
-            Return General.ExecuteReader(Nothing,
-                "SELECT CountryId, CountryName, Country_ISO_2, Country_ISO_3 FROM HB_tblCountries WHERE IsActive = 1 ORDER BY CountryName")
-        End Function
-
 #End Region
 
 #Region "Time zones"
@@ -716,9 +708,10 @@ Namespace RendaVik.TalriRel.DBCore
         ''' active subscriptions of each service (WebCount, DomainNameCount, CRMOrgCount, ExchOrgCount,
         ''' SPOrgCount, OCSOrgCount, VPSCount, O365Count, WFHOrgCount, WorkFoldersCount, RDSOrgCount,
         ''' SIPAccountsCount, HVoiceAccountsCount), the hosted organisations and directory users
-        ''' (ADOrgCount, ADUserCount) and the resources the subscriptions use (HB_tblSubscriptionResources:
-        ''' DBCount, DBUserCount, PleskDomainsCount, CRMUserCount, ExchMBCount, SPUserCount,
-        ''' OCSUserCount). Of the company ("-1": the provider) and, when CustomerId is above 0, of that
+        ''' (ADOrgCount, ADUserCount), the Exchange mailboxes and Skype for Business users (ExchMBCount,
+        ''' OCSUserCount) and what the subscriptions of services the panel keeps no records of use, as
+        ''' their servers last counted it (HB_tblSubscriptionResourceUsage: DBCount, DBUserCount,
+        ''' PleskDomainsCount, CRMUserCount, SPUserCount). Of the company ("-1": the provider) and, when CustomerId is above 0, of that
         ''' customer, within the dashboard's scope.
         ''' </summary>
         Public Shared Sub GetUsageCountForReports(ByVal CompanyId As Object, ByVal CustomerId As Object, ByVal SubResellerID As Object,
@@ -747,11 +740,15 @@ Namespace RendaVik.TalriRel.DBCore
             Next
             For Each figure In {New With {.Name = "DBCount", .Kind = "Database"}, New With {.Name = "DBUserCount", .Kind = "DatabaseUser"},
                                 New With {.Name = "PleskDomainsCount", .Kind = "PleskDomain"}, New With {.Name = "CRMUserCount", .Kind = "CRMUser"},
-                                New With {.Name = "ExchMBCount", .Kind = "Mailbox"}, New With {.Name = "SPUserCount", .Kind = "SharePointUser"},
-                                New With {.Name = "OCSUserCount", .Kind = "SkypeUser"}}
-                columns.Add("(SELECT ISNULL(SUM(r.Used), 0) FROM HB_tblSubscriptionResources r INNER JOIN HB_tblSubscriptions s ON s.Id = r.SubscriptionId " &
+                                New With {.Name = "SPUserCount", .Kind = "SharePointUser"}}
+                columns.Add("(SELECT ISNULL(SUM(r.Used), 0) FROM HB_tblSubscriptionResourceUsage r INNER JOIN HB_tblSubscriptions s ON s.Id = r.SubscriptionId " &
                             "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND r.ResourceKind = N'" & figure.Kind & "' AND " & scope & ") AS " & figure.Name)
             Next
+            columns.Add("(SELECT COUNT(*) FROM HB_tblExchangeMailboxes m INNER JOIN HB_tblExchangeOrganizations o ON o.OrganizationId = m.OrganizationId " &
+                        "INNER JOIN HB_tblSubscriptions s ON s.Id = o.ExchHostingId INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
+                        "WHERE s.IsCancelled = 0 AND " & scope & ") AS ExchMBCount")
+            columns.Add("(SELECT COUNT(*) FROM HB_tblLyncUsers u INNER JOIN HB_tblSubscriptions s ON s.Id = u.SubscriptionId " &
+                        "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND " & scope & ") AS OCSUserCount")
             columns.Add("(SELECT COUNT(*) FROM HB_tblHostedOrganizations o INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId WHERE cu.StillCustomer = 1 AND " & scope & ") AS ADOrgCount")
             columns.Add("(SELECT COUNT(*) FROM HB_tblADUsers u INNER JOIN HB_tblHostedOrganizations o ON o.HostedOrgId = u.HostedOrgId " &
                         "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = o.CustomerId WHERE cu.StillCustomer = 1 AND " & scope & ") AS ADUserCount")

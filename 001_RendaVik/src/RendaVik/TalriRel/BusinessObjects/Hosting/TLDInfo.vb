@@ -1,183 +1,186 @@
 Imports System.Data.SqlClient
-Imports General = RendaVik.TalriRel.DBCore.General
 
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting
 
     ''' <summary>
-    ''' A domain-name extension (TLD) a company sells: its own, or one of the companies above it
-    ''' (the provider's catalogue reaches every reseller).
+    ''' A domain-name extension (TLD, HB_tblDomainTLDs) a company sells: its own TLDs and its parent
+    ''' company's.
     ''' </summary>
     <Serializable()>
     Public Class TLDInfo
 
+#Region "Properties"
         Public Property TLDId As Integer
 
         ''' <summary>
-        ''' The extension without its dot, e.g. "com".
+        ''' The extension without the dot, e.g. "com".
         ''' </summary>
         Public Property TLD As String = String.Empty
 
-        ''' <summary>
-        ''' The registrar that registers it (0: none chosen).
-        ''' </summary>
-        Public Property RegistrarId As Integer
+        Public Property CategoryId As Integer
+
+        Public Property CategoryName As String = String.Empty
 
         ''' <summary>
-        ''' The active TLDs the company sells, by name.
+        ''' The shortest registration, in years.
+        ''' </summary>
+        Public Property MinimumTerm As Integer
+#End Region
+
+#Region "Shared functions"
+        ''' <summary>
+        ''' The condition on a TLD row "t" that company @CompanyId sells it.
+        ''' </summary>
+        Private Const SoldByCompany As String = "(t.CompanyId = @CompanyId OR t.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))"
+
+        ''' <summary>
+        ''' The active TLDs the company sells, by extension.
         ''' </summary>
         Public Shared Function GetTLDList(ByVal CompanyId As Integer) As List(Of TLDInfo)
-            Return Read(String.Empty, General.Param("@CompanyId", CompanyId))
+            Return GetTLDList(CompanyId, -1)
         End Function
 
         ''' <summary>
-        ''' The active TLDs the company sells that are priced in the payment group, by name.
+        ''' The active TLDs the company sells that have a price in the payment group (-1: any), by extension.
         ''' </summary>
         Public Shared Function GetTLDList(ByVal CompanyId As Integer, ByVal PaymentGroupId As Integer) As List(Of TLDInfo)
-            Return Read(" AND EXISTS (SELECT 1 FROM HB_tblDomainTLDPrices p WHERE p.TLDID = t.TLDID AND p.PGID = @PGID)",
-                        General.Param("@CompanyId", CompanyId), General.Param("@PGID", PaymentGroupId))
+            Dim tlds As New List(Of TLDInfo)
+            Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
+                "SELECT t.TLDID, t.TLD, t.CategoryId, ISNULL(c.CategoryName, '') AS CategoryName, t.MinimumTerm FROM HB_tblDomainTLDs t " &
+                "LEFT JOIN HB_tblTLDCategories c ON c.CategoryId = t.CategoryId " &
+                "WHERE t.IsActive = 1 AND " & SoldByCompany & " " &
+                "AND (@PGID = -1 OR t.TLDID IN (SELECT TLDID FROM HB_tblDomainTLDPrices WHERE PGID = @PGID)) ORDER BY t.TLD",
+                DBCore.General.Param("@CompanyId", CompanyId),
+                DBCore.General.Param("@PGID", PaymentGroupId))
+                While reader.Read()
+                    tlds.Add(New TLDInfo With {
+                        .TLDId = CInt(reader("TLDID")),
+                        .TLD = DBCore.General.ToText(reader("TLD")),
+                        .CategoryId = CInt(reader("CategoryId")),
+                        .CategoryName = DBCore.General.ToText(reader("CategoryName")),
+                        .MinimumTerm = CInt(reader("MinimumTerm"))})
+                End While
+            End Using
+            Return tlds
         End Function
 
         ''' <summary>
-        ''' The condition on a TLD (alias t) that the company (parameter @CompanyId) sells it: its own,
-        ''' its parent's or its parent's parent's.
+        ''' The payment groups a TLD the company sells is priced in, the default first. Empty when the
+        ''' company does not sell it.
         ''' </summary>
-        Friend Const SoldByCompany As String =
-            "t.CompanyId IN (SELECT c.CompanyId FROM HB_tblCompanies c WHERE c.CompanyId = @CompanyId " &
-            "UNION SELECT c.ParentCompanyId FROM HB_tblCompanies c WHERE c.CompanyId = @CompanyId " &
-            "UNION SELECT p.ParentCompanyId FROM HB_tblCompanies c INNER JOIN HB_tblCompanies p ON p.CompanyId = c.ParentCompanyId WHERE c.CompanyId = @CompanyId)"
-
-        Private Shared Function Read(ByVal Condition As String, ByVal ParamArray Parameters() As SqlParameter) As List(Of TLDInfo)
-            Dim found As New List(Of TLDInfo)
-            Using reader As SqlDataReader = General.ExecuteReader(Nothing,
-                "SELECT t.TLDID, t.TLD, t.RegistrarId FROM HB_tblDomainTLDs t WHERE t.IsActive = 1 AND " & SoldByCompany & Condition & " ORDER BY t.TLD",
-                Parameters)
-                While reader.Read()
-                    found.Add(New TLDInfo With {.TLDId = CInt(reader("TLDID")), .TLD = reader("TLD").ToString(), .RegistrarId = CInt(reader("RegistrarId"))})
-                End While
+        Public Shared Function GetPaymentGroupsOfTLD(ByVal TLDId As Integer, ByVal CompanyId As Integer) As List(Of PaymentGroup)
+            Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
+                "SELECT pg.PGID, pg.PGName, pg.CurrencySymbol, pg.CurrencyCode, pg.IsDefault FROM HB_tblPaymentGroups pg " &
+                "WHERE pg.PGID IN (SELECT tp.PGID FROM HB_tblDomainTLDPrices tp INNER JOIN HB_tblDomainTLDs t ON t.TLDID = tp.TLDID " &
+                "WHERE tp.TLDID = @TLDID AND " & SoldByCompany & ") ORDER BY pg.IsDefault DESC, pg.PGID",
+                DBCore.General.Param("@TLDID", TLDId),
+                DBCore.General.Param("@CompanyId", CompanyId))
+                Return PaymentGroup.ReadAll(reader)
             End Using
-            Return found
         End Function
+#End Region
 
     End Class
 
     ''' <summary>
-    ''' The price of registering a TLD for one period (CycleId: the price row of HB_tblDomainTLDPrices)
-    ''' in a payment group, as a company charges it: the listed price less its discount and, for a
-    ''' commission-based reseller, plus the reseller's markup on the TLD.
+    ''' What a domain name of a TLD costs for a registration period (a TLD price row) in a payment group,
+    ''' as a company sells it: the list price, its discount, the transfer and renewal prices, the price
+    ''' the customer pays (a transfer adds the transfer price) and what the company earns on it. A
+    ''' commission-based reseller earns neither markup nor commission here (its income is the provider's
+    ''' commission); the provider and product-based resellers earn their markup and commission on the TLD.
     ''' </summary>
     <Serializable()>
     Public Class TLDPriceInfo
 
+#Region "Properties"
         Public Property TLDId As Integer
+
         Public Property TLD As String = String.Empty
+
         Public Property PaymentGroupId As Integer
-        Public Property CycleId As Integer
-        Public Property Years As Integer
-        Public Property Price As Double
+
         Public Property CurrencySymbol As String = String.Empty
+
+        ''' <summary>
+        ''' The price row (the registration period) priced.
+        ''' </summary>
+        Public Property CycleId As Integer
+
+        Public Property Years As Integer
+
+        Public Property OrderType As Constants.DomainOrderTypes
+
+        Public Property Price As Double
+
+        ''' <summary>
+        ''' In percent.
+        ''' </summary>
+        Public Property Discount As Double
+
+        Public Property TransferPrice As Double
+
+        Public Property RenewalPrice As Double
+
+        ''' <summary>
+        ''' What the customer pays.
+        ''' </summary>
+        Public Property SalesPrice As Double
+
+        ''' <summary>
+        ''' The markup and the commission the company earns on the sale, as amounts.
+        ''' </summary>
+        Public Property Markup As Double
+
+        Public Property Commission As Double
+#End Region
 
         Public Sub New()
         End Sub
 
         ''' <summary>
-        ''' Looks the price up. A TLD the company does not sell, or a period that is not the TLD's in
-        ''' that payment group, throws ArgumentException.
+        ''' Prices a registration period of a TLD the company sells. Throws "No record found" when
+        ''' CycleId is not a price of that TLD in that payment group, or the company does not sell the TLD.
         ''' </summary>
         Public Sub New(ByVal TLDId As Integer, ByVal PaymentGroupId As Integer, ByVal CycleId As Integer, ByVal CompanyId As Integer,
-                       ByVal OrderType As Constants.DomainOrderTypes, ByVal IsCommissionReseller As Boolean)
-            If OrderType <> Constants.DomainOrderTypes.Registration Then Throw New ArgumentOutOfRangeException(NameOf(OrderType))
-            Using reader As SqlDataReader = General.ExecuteReader(Nothing,
-                "SELECT t.TLD, p.Years, p.Price, p.Discount, g.CurrencySymbol, ISNULL(m.Markup, 0) AS Markup " &
-                "FROM HB_tblDomainTLDs t INNER JOIN HB_tblDomainTLDPrices p ON p.TLDID = t.TLDID INNER JOIN HB_tblPaymentGroups g ON g.PGID = p.PGID " &
-                "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = 3 AND m.ItemId = t.TLDID AND m.CompanyId = @CompanyId " &
-                "WHERE t.TLDID = @TLDID AND p.CycleId = @CycleId AND p.PGID = @PGID AND t.IsActive = 1 AND " & TLDInfo.SoldByCompany,
-                General.Param("@CompanyId", CompanyId), General.Param("@TLDID", TLDId), General.Param("@CycleId", CycleId), General.Param("@PGID", PaymentGroupId))
-                If Not reader.Read() Then
-                    Throw New ArgumentException("TLD " & TLDId & " has no registration price " & CycleId & " in payment group " & PaymentGroupId & " for the company.")
+                       ByVal OrderType As Constants.DomainOrderTypes, ByVal IsCommissionBasedReseller As Boolean)
+            Using priceRow As SqlDataReader = DomainHostingBilling.GetDomainPrice(CycleId)
+                If Not priceRow.Read() OrElse CInt(priceRow("TLDID")) <> TLDId OrElse CInt(priceRow("PGID")) <> PaymentGroupId Then
+                    Throw New DataException("No record found: price " & CycleId & " of TLD " & TLDId & " in payment group " & PaymentGroupId & ".")
                 End If
-                Me.TLDId = TLDId
-                Me.PaymentGroupId = PaymentGroupId
-                Me.CycleId = CycleId
-                TLD = reader("TLD").ToString()
-                Years = CInt(reader("Years"))
-                CurrencySymbol = reader("CurrencySymbol").ToString()
-                Dim net As Double = CDbl(reader("Price")) - CDbl(reader("Discount"))
-                If IsCommissionReseller Then net += net * CDbl(reader("Markup")) / 100
-                Price = Utility.Utility.RoundTo2(net)
+                Me.Years = CInt(priceRow("Years"))
+                Me.Price = DBCore.Billing.ToDouble(priceRow("Price"))
+                Me.Discount = DBCore.Billing.ToDouble(priceRow("Discount"))
+                Me.TransferPrice = DBCore.Billing.ToDouble(priceRow("TransferPrice"))
+                Me.RenewalPrice = DBCore.Billing.ToDouble(priceRow("RenewalPrice"))
             End Using
+            Me.TLDId = TLDId
+            Me.PaymentGroupId = PaymentGroupId
+            Me.CycleId = CycleId
+            Me.OrderType = OrderType
+            Me.CurrencySymbol = DBCore.General.ToText(DBCore.General.ExecuteScalar(Nothing,
+                "SELECT CurrencySymbol FROM HB_tblPaymentGroups WHERE PGID = @PGID", DBCore.General.Param("@PGID", PaymentGroupId)))
+
+            Dim markupRate As Double = 0
+            Dim commissionRate As Double = 0
+            Using tldRow As SqlDataReader = DBCore.Domain.GetTLDByTLDId(TLDId, CompanyId)
+                If Not tldRow.Read() OrElse Not TLDInfo.GetTLDList(CompanyId).Exists(Function(t) t.TLDId = TLDId) Then
+                    Throw New DataException("No record found: TLD " & TLDId & " is not sold by company " & CompanyId & ".")
+                End If
+                Me.TLD = DBCore.General.ToText(tldRow("TLD"))
+                If Not IsCommissionBasedReseller Then
+                    markupRate = DBCore.Billing.ToDouble(tldRow("Markup"))
+                    commissionRate = DBCore.Billing.ToDouble(tldRow("ComissioninPercentage"))
+                End If
+            End Using
+
+            ' The discount is taken off first; GetPriceTLD then adds a transfer's price and splits the
+            ' income (nothing for a commission-based reseller).
+            Dim sales As Double = Utility.Utility.RoundTo2(Me.Price - Me.Price * Me.Discount / 100)
+            Utility.Utility.GetPriceTLD(CInt(OrderType).ToString(), 0, Me.Price, markupRate, IsCommissionBasedReseller, sales, commissionRate, Me.TransferPrice)
+            Me.SalesPrice = sales
+            Me.Markup = markupRate
+            Me.Commission = commissionRate
         End Sub
-
-    End Class
-
-    ''' <summary>
-    ''' A category of TLDs (generic, country code…), for grouping them in a shop.
-    ''' </summary>
-    <Serializable()>
-    Public Class TLDCategories
-
-        Public Property CategoryId As Integer
-        Public Property CategoryName As String = String.Empty
-
-        Public Shared Function GetCategories() As List(Of TLDCategories)
-            Return LookupList.Read("HB_tblTLDCategories", Function(id, name) New TLDCategories With {.CategoryId = id, .CategoryName = name})
-        End Function
-
-    End Class
-
-    ''' <summary>
-    ''' The purpose a domain is registered for, which some registries ask for (e.g. the .us nexus
-    ''' purposes).
-    ''' </summary>
-    <Serializable()>
-    Public Class TLDPurpose
-
-        Public Property PurposeId As Integer
-        Public Property PurposeCode As String = String.Empty
-        Public Property PurposeName As String = String.Empty
-
-        Public Shared Function GetPurposes() As List(Of TLDPurpose)
-            Return LookupList.Read("HB_tblTLDPurposes", Function(id, name) New TLDPurpose With {.PurposeId = id, .PurposeName = name}, "PurposeCode",
-                                   Sub(item, code) item.PurposeCode = code)
-        End Function
-
-    End Class
-
-    ''' <summary>
-    ''' The legal type of a registrant, which some registries ask for (e.g. the .ca legal types).
-    ''' </summary>
-    <Serializable()>
-    Public Class TLDLegalTypes
-
-        Public Property LegalTypeId As Integer
-        Public Property LegalTypeCode As String = String.Empty
-        Public Property LegalTypeName As String = String.Empty
-
-        Public Shared Function GetLegalTypes() As List(Of TLDLegalTypes)
-            Return LookupList.Read("HB_tblTLDLegalTypes", Function(id, name) New TLDLegalTypes With {.LegalTypeId = id, .LegalTypeName = name}, "LegalTypeCode",
-                                   Sub(item, code) item.LegalTypeCode = code)
-        End Function
-
-    End Class
-
-    ''' <summary>
-    ''' Reads a list of the domain look-up tables (Id, Name and, for some, a Code column), by name.
-    ''' </summary>
-    Friend NotInheritable Class LookupList
-
-        Friend Shared Function Read(Of T)(ByVal Table As String, ByVal Make As Func(Of Integer, String, T),
-                                          Optional ByVal CodeColumn As String = Nothing, Optional ByVal SetCode As Action(Of T, String) = Nothing) As List(Of T)
-            Dim found As New List(Of T)
-            ' Table and CodeColumn are this file's own constant names.
-            Using reader As SqlDataReader = General.ExecuteReader(Nothing,
-                "SELECT Id, Name" & If(CodeColumn Is Nothing, String.Empty, ", " & CodeColumn) & " FROM " & Table & " WHERE IsActive = 1 ORDER BY Name")
-                While reader.Read()
-                    Dim item As T = Make(CInt(reader("Id")), reader("Name").ToString())
-                    If SetCode IsNot Nothing Then SetCode(item, reader(CodeColumn).ToString())
-                    found.Add(item)
-                End While
-            End Using
-            Return found
-        End Function
 
     End Class
 
