@@ -1,0 +1,87 @@
+Imports System.Data.SqlClient
+Imports Newtonsoft.Json.Linq
+Imports RendaVik.O365.DataModels.Entities.CSP.Output
+
+Namespace RendaVik.TalriRel.BusinessObjects
+
+    Partial Public Class CountryInfo
+
+#Region "Lists and look-ups"
+
+        ''' <summary>
+        ''' The name of the appSetting that holds the address of the IP-to-country look-up (an address is
+        ''' looked up at IPToCountryURL + "json/{address}").
+        ''' </summary>
+        Public Const IPToCountryURLSetting As String = "IPToCountryURL"
+
+        ''' <summary>
+        ''' The active countries, by name.
+        ''' </summary>
+        Public Shared Function GetList() As List(Of CountryInfo)
+            Dim countries As New List(Of CountryInfo)
+            Using reader As SqlDataReader = DBCore.SystemSettings.GetCountries()
+                While reader.Read()
+                    countries.Add(New CountryInfo With {
+                        .CountryId = CInt(reader("CountryId")),
+                        .CountryName = DBCore.General.ToText(reader("CountryName")),
+                        .CountryISOCode = DBCore.General.ToText(reader("Country_ISO_2"))})
+                End While
+            End Using
+            Return countries
+        End Function
+
+        ''' <summary>
+        ''' The country of the panel's list an IP address (IPv4 or IPv6) is in, as the IP-to-country
+        ''' look-up places it; Nothing when the look-up knows no country for it or the country is not in
+        ''' the panel's list. Throws when the look-up cannot be asked or refuses the address.
+        ''' </summary>
+        Public Shared Function GetByIP(ByVal IPAddress As String) As CountryInfo
+            Dim baseUrl As String = ConfigurationManager.AppSettings(IPToCountryURLSetting)
+            If String.IsNullOrWhiteSpace(baseUrl) Then
+                Throw New ConfigurationErrorsException("The appSetting " & IPToCountryURLSetting & " (the IP-to-country look-up's address) is missing.")
+            End If
+            Dim requestError As CSPRequestError = Nothing
+            Dim answer As String = RestRequestHelper.ProcessRestRequest(baseUrl.TrimEnd("/"c) & "/json/" & Uri.EscapeDataString(If(IPAddress, String.Empty).Trim()),
+                "GET", String.Empty, New Dictionary(Of String, String) From {{"Accept", "application/json"}}, requestError)
+            If requestError IsNot Nothing Then
+                If requestError.Code = "NotFound" Then Return Nothing
+                Throw New InvalidOperationException("IP-to-country look-up of " & IPAddress & ": " & requestError.Description)
+            End If
+            Return Find(New CountryInfo With {.CountryISOCode = CStr(JObject.Parse(answer)("countryCode"))})
+        End Function
+
+#End Region
+
+    End Class
+
+    Partial Public Class StateInfo
+
+        Public Property StateId As Integer
+
+        ''' <summary>
+        ''' The postal abbreviation, e.g. "NY".
+        ''' </summary>
+        Public Property StateCode As String = String.Empty
+
+        Public Property CountryId As Integer
+
+        ''' <summary>
+        ''' The states of a country, by name. Empty for a country with none listed.
+        ''' </summary>
+        Public Shared Function GetList(ByVal CountryId As Integer) As List(Of StateInfo)
+            Dim states As New List(Of StateInfo)
+            Using reader As SqlDataReader = DBCore.SystemSettings.GetStates(CountryId)
+                While reader.Read()
+                    states.Add(New StateInfo With {
+                        .StateId = CInt(reader("StateId")),
+                        .StateName = DBCore.General.ToText(reader("StateName")),
+                        .StateCode = DBCore.General.ToText(reader("StateCode")),
+                        .CountryId = CInt(reader("CountryId"))})
+                End While
+            End Using
+            Return states
+        End Function
+
+    End Class
+
+End Namespace
