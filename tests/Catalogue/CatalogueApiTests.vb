@@ -1,0 +1,111 @@
+Imports Newtonsoft.Json.Linq
+Imports RendaVik.TalriRel.BusinessObjects.Hosting
+Imports Xunit
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
+
+''' <summary>
+''' Jobs A5, A6, A7 through TalriRelService with the API user's header, on the shipped catalogue: plans of
+''' a service type, TLD lists and prices, domain availability at the registrar, the country of an address,
+''' countries, states and taxes, the CSP plans of a web store. The cycles, payment groups and add-ons of a
+''' plan are read through the business objects their web methods call (TalriRelService.13 and .15 are not
+''' in the build yet).
+''' </summary>
+<Collection(PanelFixture.Collection)>
+Public Class CatalogueApiTests
+    Implements IClassFixture(Of CatalogueFixture)
+
+    Private ReadOnly _db As CatalogueFixture
+
+    Public Sub New(db As CatalogueFixture)
+        _db = db
+    End Sub
+
+    <Fact>
+    Public Sub PlansOfAServiceTypeForCustomersOrResellers()
+        Assert.Equal({"Web Basic", "Web Pro"}, _db.Service().GetPlansList(1, False).Select(Function(p) p.PlanName))
+        Assert.Equal({"Exchange Standard"}, _db.Service().GetPlansList(16, False).Select(Function(p) p.PlanName))
+        Assert.Equal({"Exchange for Resellers"}, _db.Service().GetPlansList(16, True).Select(Function(p) p.PlanName))
+        ' Only Web Basic has a price in the Euro group.
+        Assert.Equal({1}, _db.Service().GetPlansByPaymentGroup(1, "2", False).Select(Function(p) p.PlanId))
+
+        ' Reseller 61 sells its provider's web plans, but may not sell Exchange.
+        Assert.Equal(2, _db.Service(CatalogueFixture.ResellerLogin).GetPlansList(1, False).Length)
+        Assert.StartsWith("DefaultErrorExchange", Assert.Throws(Of AuthenticationException)(Function() _db.Service(CatalogueFixture.ResellerLogin).GetPlansList(16, False)).Message)
+        Assert.Throws(Of AuthenticationException)(Function() _db.Service(password:="wrong").GetPlansList(1, False))
+    End Sub
+
+    <Fact>
+    Public Sub CyclesPaymentGroupsAndAddOnsOfAPlan()
+        ' The plan's prices in a group it uses, and none in a group it does not use (Web Pro has no Euro price).
+        Dim cycles = BillingCycle.GetCyclesList(2, 1, 1)
+        Assert.Equal({"Monthly", "Yearly"}, cycles.Select(Function(c) c.CycleName))
+        Assert.Equal({12.0, 120.0}, cycles.Select(Function(c) c.Price))
+        Assert.Empty(BillingCycle.GetCyclesList(2, 2, 1))
+        Assert.Equal({1, 2}, HostingPlan.GetPaymentGroupsOfPlan(1, 1).Select(Function(g) g.PaymentGroupId))
+
+        ' Add-ons of a package priced in the group, their cycles and groups (for a reseller too); a TLD's add-on.
+        Assert.Equal({"Extra storage 10 GB", "PHP version choice"}, AddOnInfo.GetList(1, 1, 1, 1).Select(Function(a) a.AddOnName))
+        Assert.Empty(AddOnInfo.GetList(1, 1, 2, 1))
+        Assert.Equal({"Privacy protection"}, AddOnInfo.GetList(1, 1, 1, 10).Select(Function(a) a.AddOnName))
+        Assert.Equal({"Monthly", "Yearly"}, AddOnInfo.GetBillingCycleOfAddOn(1, 1, 1).Select(Function(c) c.CycleName))
+        Assert.Equal({1}, AddOnInfo.GetPaymentGroupsOfAddOn(1, 61).Select(Function(g) g.PaymentGroupId))
+    End Sub
+
+    <Fact>
+    Public Sub TLDListsAndPrices()
+        Assert.Equal({"ca", "com", "io", "net", "org", "us"}, _db.Service().GetTLDsByPaymentGroup(1).Select(Function(t) t.TLD))
+        Assert.Equal({"com", "de"}, _db.Service().GetTLDsByPaymentGroup(2).Select(Function(t) t.TLD))
+        Assert.Equal({"1 Year(s)", "2 Year(s)"}, _db.Service().GetDomainCycles(1, 1).Select(Function(c) c.CycleName))
+        Assert.Equal({1, 2}, _db.Service().GetDomainPaymentGroups(1, 0).Select(Function(g) g.PaymentGroupId))
+        Assert.Equal(4, _db.Service().GetTLDLegalTypes().Length)
+
+        ' Two years of .com: 24 less 5 %.
+        Dim price = _db.Service().GetTLDPrice(1, 1, 2)
+        Assert.Equal({24.0, 22.8}, {price.Price, price.SalesPrice})
+        ' A price row of another TLD is refused.
+        Assert.Throws(Of DataException)(Function() _db.Service().GetTLDPrice(2, 1, 2))
+        ' A reseller without domain registration gets no TLD list.
+        Assert.Throws(Of AuthenticationException)(Function() _db.Service(CatalogueFixture.ResellerLogin).GetTLDs())
+    End Sub
+
+    <Fact>
+    Public Sub DomainAvailabilityAtTheRegistrar()
+        Assert.True(_db.Service().CheckDomainAvailability("free-name", "com", "").ResponseStatus)
+        Dim taken = _db.Service().CheckDomainAvailability("taken-name", "com", "")
+        Assert.Equal({"False", "Not Available for Registration/Transfer"}, {taken.ResponseStatus.ToString(), taken.ResponseMessage})
+        ' .de is at a registrar that checks nothing; a bad name is the registrar's error.
+        Assert.StartsWith("Note: Domain checking is not available", _db.Service().CheckDomainAvailability("any", "de", "").ResponseMessage)
+        Assert.StartsWith("Error in domain lookup. '-bad-'", _db.Service().CheckDomainAvailability("-bad-", "com", "").ResponseMessage)
+    End Sub
+
+    <Fact>
+    Public Sub CountryOfAnAddressCountriesStatesAndTaxes()
+        _db.Service().GetCountryByIP("10.4.1.2", ApiFixture.Login, ApiFixture.Password)
+        Assert.Equal("Germany", CStr(JObject.Parse(_db.Request.ResponseText())("CountryName")))
+        Assert.Throws(Of AuthenticationException)(Sub() _db.Service().GetCountryByIP("10.4.1.2", ApiFixture.Login, "wrong"))
+
+        Assert.Contains(_db.Service().GetCountries(), Function(c) c.CountryISOCode = "DE")
+        Assert.Equal({"British Columbia", "Ontario", "Quebec"}, _db.Service().GetStates(2).Select(Function(s) s.StateName))
+
+        _db.Execute("INSERT INTO HB_tblTaxRates (CompanyId, CountryId, TaxType, TaxRate) VALUES (1, 9, N'VAT', 19), (1, 0, N'Sales tax', 5)")
+        Try
+            Dim taxes = _db.Service().GetTaxationSettings(610)
+            Assert.Equal({"VAT", "19"}, {taxes.TaxType, taxes.TaxRate.ToString()})
+            ' Another company's customer is refused.
+            Assert.Throws(Of Exception)(Function() _db.Service(CatalogueFixture.ResellerLogin).GetTaxationSettings(610))
+        Finally
+            _db.Execute("DELETE FROM HB_tblTaxRates")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CSPPlansOfAWebStoreWithTheOffersItShows()
+        _db.Service().GetCSPPackagesByStoreCountryLocalePaymentGroupAndOffers("1", "US", "en-us", "USD", "4", "PRD-BASIC:0001", ApiFixture.Login, ApiFixture.Password)
+        Dim plan = JArray.Parse(_db.Request.ResponseText()).Single()
+        Assert.Equal("Microsoft 365 Business", CStr(plan("PackageName")))
+        ' Only the offer the store shows; the group was named by its ISO code, which the offer carries as its sign.
+        Dim offer = plan("PackageOffers").Single()
+        Assert.Equal({"PRD-BASIC:0001", "6", "Monthly", "USD"}, {CStr(offer("MSOfferId")), CStr(offer("OfferPrice")), CStr(offer("BillingCycle")), CStr(offer("CurrencySymbol"))})
+    End Sub
+
+End Class
