@@ -4,8 +4,8 @@ Imports Xunit
 Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 ''' <summary>
-''' Jobs A5, A6, A7 through TalriRelService with the API user's header, on the shipped catalogue: plans of
-''' a service type, TLD lists and prices, domain availability at the registrar, the country of an address,
+''' Jobs A5, A6, A7 through TalriRelService with the API user's header, on the shipped catalogue: reference
+''' data and the services a company sells, plans of a service type, TLD lists and prices, domain availability at the registrar, the country of an address,
 ''' countries, states and taxes, the CSP plans of a web store. The cycles, payment groups and add-ons of a
 ''' plan are read through the business objects their web methods call (TalriRelService.13 and .15 are not
 ''' in the build yet).
@@ -32,6 +32,27 @@ Public Class CatalogueApiTests
         Assert.Equal(2, _db.Service(CatalogueFixture.ResellerLogin).GetPlansList(1, False).Length)
         Assert.StartsWith("DefaultErrorExchange", Assert.Throws(Of AuthenticationException)(Function() _db.Service(CatalogueFixture.ResellerLogin).GetPlansList(16, False)).Message)
         Assert.Throws(Of AuthenticationException)(Function() _db.Service(password:="wrong").GetPlansList(1, False))
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceDataAndTheServicesACompanySells()
+        Assert.Contains(_db.Service().GetLocales(), Function(l) l.Culture = "de-de" AndAlso l.DecimalSeparator = ",")
+        Assert.Equal("(UTC-08:00) Pacific Time (US & Canada)", _db.Service().GetTimeZones().First(Function(z) z.TimeZoneId = "Pacific Standard Time").DisplayName)
+        Assert.Contains(_db.Service().GetISOCurrencies(), Function(c) c.ISOSymbol = "EUR" AndAlso c.CurrencySymbol = "€")
+        ' A company offers the languages it chose, else every active one.
+        Assert.Equal(7, _db.Service().GetCompanyLanguages().Length)
+        _db.Execute("INSERT INTO HB_tblCompanyLanguages (CompanyId, LanguageId) VALUES (61, 1), (61, 2)")
+        Try
+            Assert.Equal({"de-de", "en-us"}, _db.Service(CatalogueFixture.ResellerLogin).GetCompanyLanguages().Select(Function(l) l.LanguageCode))
+        Finally
+            _db.Execute("DELETE FROM HB_tblCompanyLanguages")
+        End Try
+        ' Reseller 61 may sell web hosting, but neither Exchange nor domain names.
+        Dim services = _db.Service(CatalogueFixture.ResellerLogin).GetAvailableServices().Select(Function(s) s.Name).ToList()
+        Assert.Contains("SharedHosting", services)
+        Assert.DoesNotContain("Exchange", services)
+        Assert.DoesNotContain("DomainHosting", services)
+        Assert.False(_db.Service(CatalogueFixture.ResellerLogin).GetCompanySettings().IsExchangeExtensionEnabled)
     End Sub
 
     <Fact>
