@@ -14,6 +14,7 @@ AGENT_PORT=${AGENT_PORT:-14332}
 REGISTRAR_PORT=${REGISTRAR_PORT:-14334}
 IP2COUNTRY_PORT=${IP2COUNTRY_PORT:-14335}
 CSP_PORT=${CSP_PORT:-14336}
+PAYMENT_PORT=${PAYMENT_PORT:-14333}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -27,6 +28,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|\"DomainRegistrarURL\" value=\"[^\"]*\"|\"DomainRegistrarURL\" value=\"http://127.0.0.1:$REGISTRAR_PORT/\"|" \
        -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
        -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
+       -e "s|http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/|http://127.0.0.1:$PAYMENT_PORT/\1/|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -56,6 +58,10 @@ nohup dotnet stubs/IPToCountry/bin/Release/net10.0/IPToCountry.dll --port "$IP2C
 echo $! > "$RUN/iptocountry.pid"
 nohup dotnet stubs/CSPCatalogue/bin/Release/net10.0/CSPCatalogue.dll --port "$CSP_PORT" > "$RUN/logs/cspcatalogue.log" 2>&1 &
 echo $! > "$RUN/cspcatalogue.pid"
+# The payment gateways' stand-in (PayPal, Stripe, Razorpay, SEPA, EPG): it declines every payment.
+nohup dotnet stubs/PaymentGateways/bin/Release/net10.0/PaymentGateways.dll --port "$PAYMENT_PORT" --store "$RUN/payments.json" \
+  > "$RUN/logs/paymentgateways.log" 2>&1 &
+echo $! > "$RUN/paymentgateways.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &

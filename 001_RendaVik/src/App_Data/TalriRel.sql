@@ -205,6 +205,48 @@ CREATE TABLE HB_tblKeyCloakAuthUsers (
 )
 GO
 
+-- A company's login lock-down policy (BusinessObjects.AccessControlOperations, LoginLockdownPolicyHelper): an
+-- account that fails to sign in MaxAllowedAttempts times within WithinDuration minutes is locked; a lock is lifted
+-- UnblockAfter minutes after it was set (negative: only staff lift it). SkipLocalAddresses: sign-ins from this
+-- machine or a private network are not counted. A company without a row has the lock-down switched off.
+CREATE TABLE HB_tblLoginLockdownPolicies (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    IsEnabled BIT NOT NULL DEFAULT 0,
+    MaxAllowedAttempts INT NOT NULL DEFAULT 5,
+    WithinDuration INT NOT NULL DEFAULT 15,
+    UnblockAfter INT NOT NULL DEFAULT 30,
+    SkipLocalAddresses BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Failed sign-ins: the login tried, when (UTC) and why it failed.
+CREATE TABLE HB_tblFailedLoginAttempts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Account NVARCHAR(400) NOT NULL,
+    AttemptDateTimeUtc DATETIME NOT NULL,
+    FailureReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- Locked accounts. AccountType is the login type name, AccountId the employee, customer or contact id. LockedBy
+-- and UnlockedBy: the employee who set or lifted the lock, 0 for the policy.
+CREATE TABLE HB_tblLoginLockedoutAccounts (
+    LockId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    Account NVARCHAR(400) NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    AccountType NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsUnlocked BIT NOT NULL DEFAULT 0,
+    LockedAtDateTimeUtc DATETIME NOT NULL,
+    LockedBy INT NOT NULL DEFAULT 0,
+    ClientIP NVARCHAR(64) NOT NULL DEFAULT N'',
+    BrowserInfo NVARCHAR(512) NOT NULL DEFAULT N'',
+    UnlockedAtDateTimeUtc DATETIME NULL,
+    UnlockedBy INT NOT NULL DEFAULT 0,
+    UnlockReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- ============================================================================================
 -- Reference data
 -- ============================================================================================
@@ -822,6 +864,7 @@ GO
 
 -- A subscription: one hosted service account of a customer, of any package type, billed by a sold package.
 -- The per-service tables of later issues hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+-- VerifyQuota: the provisioning service is to compare what the subscription uses with what it now holds.
 CREATE TABLE HB_tblSubscriptions (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     PackageTypeId INT NOT NULL,
@@ -834,6 +877,7 @@ CREATE TABLE HB_tblSubscriptions (
     IsSuspended BIT NOT NULL DEFAULT 0,
     IsCancelled BIT NOT NULL DEFAULT 0,
     ResellerPackage BIT NOT NULL DEFAULT 0,
+    VerifyQuota BIT NOT NULL DEFAULT 0,
     CreatedByEmployeeId INT NOT NULL DEFAULT 0,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
@@ -841,9 +885,40 @@ CREATE TABLE HB_tblSubscriptions (
 )
 GO
 
+-- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
+-- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
+-- Priority: the order waiting entries are taken in, lower first.
+CREATE TABLE HB_tblServiceQueue (
+    QueueId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AccountId INT NOT NULL,
+    PackageTypeId INT NOT NULL,
+    Action NVARCHAR(50) NOT NULL,
+    PackageId INT NOT NULL DEFAULT 0,
+    CycleId INT NOT NULL DEFAULT 0,
+    EmployeeId INT NOT NULL DEFAULT 0,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 0,
+    Priority INT NOT NULL DEFAULT 1,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    ProcessedDate DATETIME NULL
+)
+GO
+
 CREATE TABLE HB_tblResellerHostingComments (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     AccountId INT NOT NULL,
+    Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    EmployeeId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The history of a sold add-on: who changed it and why.
+CREATE TABLE HB_tblAddOnNotes (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SoldAddOnId INT NOT NULL,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     EmployeeId INT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
@@ -1038,6 +1113,8 @@ GO
 
 -- An invoice line. AccountId/PackageTypeId: the subscription (or sold add-on, type 15) billed; ItemId the
 -- sold package or add-on. IsProrated marks a one-off part-period line; CycleId 18 is a one-off cycle.
+-- Price/Amount/TotalAmount are one unit's for one cycle; Quantity units are billed for CycleQuantity cycles.
+-- IsCancelled: the line no longer bills its account (Billing.CancelInvoiceItem).
 CREATE TABLE HB_tblInvoiceDetails (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     InvoiceId INT NOT NULL,
@@ -1062,6 +1139,8 @@ CREATE TABLE HB_tblInvoiceDetails (
     OInvoicedItemAmount FLOAT NOT NULL DEFAULT 0,
     OInvoicedItemTotal FLOAT NOT NULL DEFAULT 0,
     Quantity INT NOT NULL DEFAULT 1,
+    CycleQuantity INT NOT NULL DEFAULT 1,
+    IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1959,6 +2038,8 @@ GO
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (282, 16, N'Resource mailboxes')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (285, 16, N'User mailboxes')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (326, 16, N'Shared mailboxes')
+GO
+
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (800, 18, N'Skype for Business users')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (801, 18, N'Skype for Business users per add-on unit')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (802, 18, N'Enterprise Voice users')
@@ -2011,11 +2092,14 @@ SET IDENTITY_INSERT HB_tblRoles OFF
 GO
 
 -- The administrator and the API user of company 1.
--- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The administrator signs in as "admin@talrirel.example" with the password "TalriRel-Admin1": login and password
+-- are stored encrypted with the EncryptionKey that Web.config ships (an installation that changes the key sets them
+-- again). Change the password after installing.
+-- The API user's PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
 SET IDENTITY_INSERT HB_tblEmployees ON
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
-VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
+VALUES (1, 1, 1, N'Panel', N'Administrator', N'admin@talrirel.example', N'dUrpwNgaLSeoVQrABgWxNNXYuwYotmquvObBDDU4qCg=', N'ZhPWD08Q++PeTNDKscQkog==', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
 VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
