@@ -5,11 +5,11 @@ Imports Newtonsoft.Json.Linq
 Imports RendaVik.TalriRel.RemoteServer
 
 ''' <summary>
-''' The panel's database and the remote agent stand-in (stubs/RemoteAgent) as the Skype4B server, with the
-''' panel's RemoteAgentURL pointed at it; Skype4B subscriptions of company 1 made on demand.
+''' The panel's database with the API user of company 1 (ApiFixture) and the remote agent stand-in (stubs/RemoteAgent)
+''' as the Skype4B server, with the panel's RemoteAgentURL pointed at it; Skype4B subscriptions of company 1 made on demand.
 ''' </summary>
 Public Class LyncFixture
-    Inherits PanelFixture
+    Inherits ApiFixture
     Implements IDisposable
 
     Private ReadOnly _store As String = Path.Combine(Path.GetTempPath(), "talrirel-agent-" & Guid.NewGuid().ToString("N") & ".json")

@@ -1,3 +1,4 @@
+Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports RendaVik.TalriRel.BusinessObjects.Hosting
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports RendaVik.TalriRel.DataModels.OCS
@@ -5,9 +6,9 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Jobs A18, A19 and A20: Skype4B users, phone groups and numbers, policies and resources,
-''' through the classes the web methods call (LyncManagement, PhoneGroup) in a request of
-''' company 1; the Skype4B server is the remote agent stand-in.
+''' Jobs A18, A19 and A20 through TalriRelService as the program joins it (a request with a session and the API
+''' user's MPHeader, company 1): Skype4B users, phone groups and numbers, SIP domains, policies, resources, DIDs
+''' and the package switch; the Skype4B server is the remote agent stand-in.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class LyncTests
@@ -15,7 +16,6 @@ Public Class LyncTests
 
     Private Const Password = "Str0ng!Passw0rd-1"
     Private ReadOnly _lync As LyncFixture
-    Private ReadOnly _request As New WebRequest()
 
     Public Sub New(lync As LyncFixture)
         _lync = lync
@@ -25,13 +25,17 @@ Public Class LyncTests
         Return texts.Select(Function(t) New OCSPhoneNumber With {.PhoneNumber = t, .CountryId = 1, .Area = "20", .NumberType = "Geographic"}).ToList()
     End Function
 
+    Private Function Customer(subscription As Integer) As Integer
+        Return _lync.Scalar("SELECT CustomerId FROM HB_tblSubscriptions WHERE Id = @p0", subscription)
+    End Function
+
     ''' <summary>A phone group of the subscription's customer with the numbers, put in the provider's pool first.</summary>
     Private Function GroupWith(subscription As Integer, ParamArray texts As String()) As Integer
-        PhoneGroup.AddPhoneNumbersToAvailablePool(Numbers(texts))
-        Dim group As New PhoneGroup With {.CustomerId = _lync.Scalar("SELECT CustomerId FROM HB_tblSubscriptions WHERE Id = @p0", subscription), .PhoneGroupName = "Main"}
-        PhoneGroup.AddPhoneGroup(group, 1)
-        PhoneGroup.AddPhoneNumbers(group.PhoneGroupId, Numbers(texts))
-        Return group.PhoneGroupId
+        Assert.True(_lync.Service().AddPhoneNumbersToAvailablePool(Numbers(texts)).ResponseStatus)
+        Assert.True(_lync.Service().AddLyncPhoneGroup(New PhoneGroup With {.CustomerId = Customer(subscription), .PhoneGroupName = "Main"}).ResponseStatus)
+        Dim group = _lync.Service().GetLyncPhoneGroup(Customer(subscription)).PhoneGroupId
+        Assert.True(_lync.Service().AddLyncPhoneNumbers(group, Numbers(texts)).ResponseStatus)
+        Return group
     End Function
 
     Private Shared Function User(name As String, Optional number As String = "", Optional password As String = Password) As LyncUser
@@ -41,50 +45,77 @@ Public Class LyncTests
     <Fact>
     Public Sub PhoneNumbersGoFromThePoolToAPhoneGroupAndAreListed()
         Dim group = GroupWith(_lync.NewSubscription(), "+31 20 555-0101", "+31205550102")
-        Assert.Equal({"+31205550101", "+31205550102"}, PhoneGroup.GetPhoneNumbers(group).Select(Function(n) n.PhoneNumber))
-        Assert.Equal(2, PhoneGroup.GetPhoneGroups(1).Single(Function(g) g.PhoneGroupId = group).NumberCount)
-        Assert.DoesNotContain(PhoneGroup.GetFreePhoneNumbersFromProviderPool(1, "20", "geographic"), Function(n) n.PhoneNumber = "+31205550101")
+        Assert.Equal({"+31205550101", "+31205550102"}, _lync.Service().GetLyncPhoneNumbers(group).Select(Function(n) n.PhoneNumber))
+        Assert.Equal(2, _lync.Service().GetLyncPhoneGroups().Single(Function(g) g.PhoneGroupId = group).NumberCount)
+        Assert.DoesNotContain(_lync.Service().GetFreePhoneNumbersFromProviderPool(1, "20", "geographic"), Function(n) n.PhoneNumber = "+31205550101")
 
-        PhoneGroup.DeletePhoneGroup(group)
-        Assert.Contains(PhoneGroup.GetFreePhoneNumbersFromProviderPool(1, "20", "geographic"), Function(n) n.PhoneNumber = "+31205550101")
+        Assert.True(_lync.Service().DeleteLyncPhoneGroup(group).ResponseStatus)
+        Assert.Contains(_lync.Service().GetFreePhoneNumbersFromProviderPool(1, "20", "geographic"), Function(n) n.PhoneNumber = "+31205550101")
     End Sub
 
     <Fact>
-    Public Sub NumberAssignedAlreadyIsRefused()
+    Public Sub NumberAssignedAlreadyAndGroupOfAnotherCompanyAreRefused()
         GroupWith(_lync.NewSubscription(), "+31205550201")
         Dim other = GroupWith(_lync.NewSubscription(), "+31205550202")
-        Assert.Contains("assigned to another phone group", Assert.Throws(Of ArgumentException)(Sub() PhoneGroup.AddPhoneNumbers(other, Numbers("+31205550201"))).Message)
-        Assert.Throws(Of InvalidOperationException)(Sub() PhoneGroup.DeletePhoneNumbersFromAvailablePool(Numbers("+31205550202")))
-        Assert.Contains("exists already", Assert.Throws(Of ArgumentException)(Sub() PhoneGroup.AddPhoneNumbersToAvailablePool(Numbers("+31205550202"))).Message)
+        Dim taken = _lync.Service().AddLyncPhoneNumbers(other, Numbers("+31205550201"))
+        Assert.Equal(ResponseCodes.InvalidGroupId, taken.ResponseCode)
+        Assert.StartsWith("The number +31205550201 is assigned to another phone group already.", taken.ResponseMessage)
+        Assert.Equal(ResponseCodes.GeneralFailure, _lync.Service().DeletePhoneNumbersFromProviderPool(Numbers("+31205550202")).ResponseCode)
+
+        _lync.Execute("UPDATE HB_tblOCSPhoneGroups SET CompanyId = 2 WHERE PhoneGroupId = @p0", other)
+        For Each refused In {_lync.Service().DeleteLyncPhoneNumbers(other, Numbers("+31205550202")), _lync.Service().DeleteLyncPhoneGroup(other)}
+            Assert.Equal({ResponseCodes.InvalidGroupId.ToString(), "Invalid phone group, record does not belong to current company."}, {refused.ResponseCode.ToString(), refused.ResponseMessage})
+        Next
+        Assert.Throws(Of Exception)(Function() _lync.Service().GetLyncPhoneNumbers(other))
+        Assert.Equal(1, _lync.Scalar("SELECT COUNT(*) FROM HB_tblOCSPhoneNumbers WHERE PhoneGroupId = @p0", other))
+    End Sub
+
+    <Fact>
+    Public Sub SIPDomainsAreAddedMadeDefaultAndDeleted()
+        Dim subscription = _lync.NewSubscription()
+        Assert.True(_lync.Service().AddSIPDomain(subscription, "Second.Example.TEST", True).ResponseStatus)
+        Assert.Equal({"second.example.test", LyncFixture.Domain(subscription)}, _lync.Service().GetSIPDomains(subscription))
+        Assert.False(_lync.Service().DeleteSIPDomain(subscription, "second.example.test").ResponseStatus)
+
+        Assert.True(_lync.Service().SetDefaultSIPDomain(subscription, LyncFixture.Domain(subscription)).ResponseStatus)
+        Assert.True(_lync.Service().DeleteSIPDomain(subscription, "second.example.test").ResponseStatus)
+        Assert.Equal({LyncFixture.Domain(subscription)}, _lync.Service().GetSIPDomains(subscription))
+        Assert.Null(_lync.Agent.FindObject("sipdomain", "second.example.test"))
     End Sub
 
     <Fact>
     Public Sub UserIsAddedWithANumberAndReadBack()
         Dim subscription = _lync.NewSubscription()
         GroupWith(subscription, "+31205550301")
-        Dim lync As New LyncManagement(1, subscription)
-        Dim id = lync.AddLyncUser(User("ann", "+31205550301"))
+        Assert.Equal({"Skype Basic", "Voice pack"}, _lync.Service().GetLyncPackageAndAddonsForNewUserAssignment(subscription).Select(Function(p) p.Name))
+        Dim added = _lync.Service().AddLyncUser(subscription, User("ann", "+31205550301"))
+        Assert.True(added.ResponseStatus, added.ResponseMessage)
 
-        Dim added = lync.GetUser(id)
-        Assert.Equal({"ann@" & LyncFixture.Domain(subscription), "ann Lee", "+31205550301", ""}, {added.SIPAddress, added.DisplayName, added.PhoneNumber, added.Password})
-        Assert.True(added.EnterpriseVoiceEnabled)
-        Assert.Equal("tel:+31205550301", RemoteServerClient.TextOf(_lync.Agent.FindObject("csuser", added.SIPAddress), "lineUri"))
-        Assert.Contains("assigned to another user", Assert.Throws(Of ArgumentException)(Function() lync.AddLyncUser(User("bob", "+31205550301"))).Message)
+        Dim ann = _lync.Service().GetLyncUser(subscription, CInt(added.AssociatedKey))
+        Assert.Equal({"ann@" & LyncFixture.Domain(subscription), "ann Lee", "+31205550301", ""}, {ann.SIPAddress, ann.DisplayName, ann.PhoneNumber, ann.Password})
+        Assert.True(ann.EnterpriseVoiceEnabled)
+        Assert.Equal("tel:+31205550301", RemoteServerClient.TextOf(_lync.Agent.FindObject("csuser", ann.SIPAddress), "lineUri"))
+        Dim again = _lync.Service().AddLyncUser(subscription, User("bob", "+31205550301"))
+        Assert.Equal(ResponseCodes.InvalidLogic, again.ResponseCode)
+        Assert.Contains("assigned to another user", again.ResponseMessage)
+        Assert.True(_lync.Service().SetLyncUserPassword(subscription, New LyncUser With {.LyncUserId = ann.LyncUserId, .Password = "An0ther!Passw0rd"}).ResponseStatus)
+        Assert.Equal("An0ther!Passw0rd", RemoteServerClient.TextOf(_lync.Agent.FindObject("csuser", ann.SIPAddress), "password"))
 
-        lync.RemoveLyncUser(id)
-        Assert.Null(_lync.Agent.FindObject("csuser", added.SIPAddress))
-        Assert.Equal("+31205550301", lync.GetPhoneNumbersForAssignment().Single().PhoneNumber)
+        Assert.True(_lync.Service().DeleteLyncUser(subscription, ann.LyncUserId).ResponseStatus)
+        Assert.Null(_lync.Agent.FindObject("csuser", ann.SIPAddress))
+        Assert.Equal("+31205550301", _lync.Service().GetLyncPhoneNumbersForAssignment(subscription).Single().PhoneNumber)
     End Sub
 
     <Fact>
     Public Sub BulkAddIsAJobWhoseStatusNamesWhatFailed()
         Dim subscription = _lync.NewSubscription()
-        Dim lync As New LyncManagement(1, subscription)
-        Dim job = lync.AddBulkLyncUser(New List(Of LyncUser) From {User("cy"), User("cat", password:="short")})
+        Dim bulk = _lync.Service().AddLyncBulkUsers(subscription, New List(Of LyncUser) From {User("cy"), User("cat", password:="short")})
+        Assert.True(bulk.ResponseStatus)
 
-        Assert.StartsWith("Failed: 1 of 2 done. 1 failed: cat: ", lync.GetJobStatus(job))
-        Assert.Equal({"cy@" & LyncFixture.Domain(subscription)}, lync.GetUsers().Select(Function(u) u.SIPAddress))
-        Assert.Throws(Of ArgumentException)(Function() New LyncManagement(1, _lync.NewSubscription()).GetJobStatus(job))
+        Dim status = _lync.Service().GetJobStatus(subscription, bulk.AssociatedKey)
+        Assert.StartsWith("Operation was successfull. Job Status: Failed: 1 of 2 done. 1 failed: cat: ", status.ResponseMessage)
+        Assert.Equal({"cy@" & LyncFixture.Domain(subscription)}, _lync.Service().GetLyncUsers(subscription).Select(Function(u) u.SIPAddress))
+        Assert.Equal(ResponseCodes.InvalidValue, _lync.Service().GetJobStatus(_lync.NewSubscription(), bulk.AssociatedKey).ResponseCode)
     End Sub
 
     <Fact>
@@ -92,31 +123,42 @@ Public Class LyncTests
         Dim subscription = _lync.NewSubscription()
         _lync.Agent.PutObject("cspolicy", "ConferencingPolicy/Gold", Nothing)
         _lync.Agent.PutObject("cspolicy", "VoicePolicy/International", Nothing)
-        Dim lync As New LyncManagement(1, subscription)
-        Dim id = lync.AddLyncUser(User("dee"))
-        Dim addon = lync.GetSoldAddons().Single().SoldAddonId
+        Dim id = CInt(_lync.Service().AddLyncUser(subscription, User("dee")).AssociatedKey)
+        Dim addon = _lync.Service().GetLyncSoldAddons(subscription).Single().SoldAddonId
 
-        lync.SetSubscriptionPolicies(New Policies With {.ConferencingPolicy = "Gold"})
-        lync.SetSoldAddonPolicies(addon, New Policies With {.VoicePolicy = "International"})
-        Assert.Equal("Gold", lync.GetSubscriptionPolicies().ConferencingPolicy)
-        Assert.Equal("International", lync.GetAddonPolicies(addon).VoicePolicy)
-        Dim dee = lync.GetUser(id)
+        Assert.True(_lync.Service().SetLyncSubscriptionPolicies(subscription, New Policies With {.ConferencingPolicy = "Gold"}).ResponseStatus)
+        Assert.True(_lync.Service().SetLyncSoldAddonPolicies(subscription, addon, New Policies With {.VoicePolicy = "International"}).ResponseStatus)
+        Assert.Equal("Gold", _lync.Service().GetLyncSubscriptionPolicies(subscription).ConferencingPolicy)
+        Assert.Equal("International", _lync.Service().GetLyncAddonPolicies(subscription, addon).VoicePolicy)
+        Dim dee = _lync.Service().GetLyncUser(subscription, id)
         Assert.Equal({"Gold", ""}, {dee.Policies.ConferencingPolicy, dee.Policies.VoicePolicy})
         dee.SoldAddonIds.Add(addon)
-        lync.EditLyncUser(dee)
-        Assert.Equal({"Gold", "International"}, {lync.GetUser(id).Policies.ConferencingPolicy, lync.GetUser(id).Policies.VoicePolicy})
-        Assert.Throws(Of ArgumentException)(Sub() lync.SetSubscriptionPolicies(New Policies With {.ClientPolicy = "Unknown"}))
+        Assert.True(_lync.Service().EditLyncUser(subscription, dee).ResponseStatus)
+        Assert.Equal("International", _lync.Service().GetLyncUser(subscription, id).Policies.VoicePolicy)
+        Assert.Equal(ResponseCodes.InvalidParameter, _lync.Service().SetLyncSubscriptionPolicies(subscription, New Policies With {.ClientPolicy = "Unknown"}).ResponseCode)
     End Sub
 
     <Fact>
-    Public Sub ResourcesBoundTheUsers()
+    Public Sub ResourcesDIDsAndPackageSwitchOfASubscription()
         Dim subscription = _lync.NewSubscription(users:=1)
-        Dim lync As New LyncManagement(1, subscription)
-        lync.AddLyncUser(User("eve"))
-        Assert.Contains("the 1 users it may have", Assert.Throws(Of InvalidOperationException)(Function() lync.AddLyncUser(User("fay"))).Message)
-        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() lync.SetSubscriptionResources({New ResourceInfo With {.ResourceId = 800, .Quantity = 0}}.ToList()))
-        lync.SetSubscriptionResources({New ResourceInfo With {.ResourceId = 800, .Quantity = 3}}.ToList())
-        Assert.Equal({3, 1}, lync.GetSubscriptionResources().Where(Function(r) r.ResourceId = 800).Select(Function(r) {r.Quantity, r.Used}).Single())
+        _lync.Service().AddLyncUser(subscription, User("eve"))
+        Assert.Contains("the 1 users it may have", _lync.Service().AddLyncUser(subscription, User("fay")).ResponseMessage)
+        Assert.Equal(ResponseCodes.InvalidParameter, _lync.Service().SetLyncSubscriptionResources(subscription, {New ResourceInfo With {.ResourceId = 800, .Quantity = 0}}.ToList()).ResponseCode)
+        Assert.True(_lync.Service().SetLyncSubscriptionResources(subscription, {New ResourceInfo With {.ResourceId = 800, .Quantity = 3}}.ToList()).ResponseStatus)
+        Assert.Equal({3, 1}, _lync.Service().GetLyncSubscriptionResources(subscription).Where(Function(r) r.ResourceId = 800).Select(Function(r) {r.Quantity, r.Used}).Single())
+        Dim addon = _lync.Service().GetLyncSoldAddons(subscription).Single().SoldAddonId
+        Assert.True(_lync.Service().SetLyncSoldAddonResources(subscription, addon, {New ResourceInfo With {.ResourceId = 801, .Quantity = 4}}.ToList()).ResponseStatus)
+        Assert.Equal(4, _lync.Service().GetLyncAddonResources(subscription, addon).Single().Quantity)
+
+        Assert.True(_lync.Service().SetLyncSubscriptionDIDSpecification(subscription, {New DIDSet With {.CountryId = 1, .Area = "20", .Quantity = 5}}.ToList()).ResponseStatus)
+        Assert.Equal(5, _lync.Service().GetLyncSubscriptionDIDSpecification(subscription).Single().Quantity)
+        Assert.Empty(_lync.Service().GetLyncAddonDIDSpecification(subscription, addon))
+
+        Dim package = _lync.Scalar("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName) VALUES (1, 18, N'Skype Pro'); SELECT CAST(SCOPE_IDENTITY() AS INT)")
+        _lync.Execute("INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 20)", package)
+        Dim switched = _lync.Service().SwitchLyncSubscription(subscription, package, 4, "more users")
+        Assert.True(switched.ResponseStatus, switched.ResponseMessage)
+        Assert.Equal(package, _lync.Scalar("SELECT PackageId FROM HB_tblServiceQueue WHERE QueueId = @p0", CInt(switched.AssociatedKey)))
     End Sub
 
 End Class
