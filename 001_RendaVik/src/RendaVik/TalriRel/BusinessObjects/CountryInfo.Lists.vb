@@ -18,16 +18,12 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' The active countries, by name.
         ''' </summary>
         Public Shared Function GetList() As List(Of CountryInfo)
-            Dim countries As New List(Of CountryInfo)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetCountries()
-                While reader.Read()
-                    countries.Add(New CountryInfo With {
-                        .CountryId = CInt(reader("CountryId")),
-                        .CountryName = DBCore.General.ToText(reader("CountryName")),
-                        .CountryISOCode = DBCore.General.ToText(reader("Country_ISO_2"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New CountryInfo With {
+                    .CountryId = CInt(row("CountryId")),
+                    .CountryName = DBCore.General.ToText(row("CountryName")),
+                    .CountryISOCode = DBCore.General.ToText(row("Country_ISO_2"))})
             End Using
-            Return countries
         End Function
 
         ''' <summary>
@@ -69,17 +65,13 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' The states of a country, by name. Empty for a country with none listed.
         ''' </summary>
         Public Shared Function GetList(ByVal CountryId As Integer) As List(Of StateInfo)
-            Dim states As New List(Of StateInfo)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetStates(CountryId)
-                While reader.Read()
-                    states.Add(New StateInfo With {
-                        .StateId = CInt(reader("StateId")),
-                        .StateName = DBCore.General.ToText(reader("StateName")),
-                        .StateCode = DBCore.General.ToText(reader("StateCode")),
-                        .CountryId = CInt(reader("CountryId"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New StateInfo With {
+                    .StateId = CInt(row("StateId")),
+                    .StateName = DBCore.General.ToText(row("StateName")),
+                    .StateCode = DBCore.General.ToText(row("StateCode")),
+                    .CountryId = CInt(row("CountryId"))})
             End Using
-            Return states
         End Function
 
     End Class

@@ -48,16 +48,12 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' IsDefault (as DBCore's priced-payment-group readers return them), in its order.
         ''' </summary>
         Friend Shared Function ReadAll(ByVal Reader As SqlDataReader) As List(Of PaymentGroup)
-            Dim groups As New List(Of PaymentGroup)
-            While Reader.Read()
-                groups.Add(New PaymentGroup With {
-                    .PaymentGroupId = CInt(Reader("PGID")),
-                    .PaymentGroupName = DBCore.General.ToText(Reader("PGName")),
-                    .CurrencySymbol = DBCore.General.ToText(Reader("CurrencySymbol")),
-                    .CurrencyCode = DBCore.General.ToText(Reader("CurrencyCode")),
-                    .IsDefault = CBool(Reader("IsDefault"))})
-            End While
-            Return groups
+            Return DBCore.General.ReadList(Reader, Function(row) New PaymentGroup With {
+                .PaymentGroupId = CInt(row("PGID")),
+                .PaymentGroupName = DBCore.General.ToText(row("PGName")),
+                .CurrencySymbol = DBCore.General.ToText(row("CurrencySymbol")),
+                .CurrencyCode = DBCore.General.ToText(row("CurrencyCode")),
+                .IsDefault = CBool(row("IsDefault"))})
         End Function
 #End Region
 

@@ -24,16 +24,12 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' The languages the company offers (every active language when it has chosen none), by name.
         ''' </summary>
         Public Shared Function GetCompanyLanguages(ByVal CompanyId As Integer) As List(Of TalriRelLanguage)
-            Dim languages As New List(Of TalriRelLanguage)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetCompanyLanguages(CompanyId)
-                While reader.Read()
-                    languages.Add(New TalriRelLanguage With {
-                        .LanguageId = CInt(reader("LanguageId")),
-                        .LanguageCode = DBCore.General.ToText(reader("Code")),
-                        .LanguageName = DBCore.General.ToText(reader("Name"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New TalriRelLanguage With {
+                    .LanguageId = CInt(row("LanguageId")),
+                    .LanguageCode = DBCore.General.ToText(row("Code")),
+                    .LanguageName = DBCore.General.ToText(row("Name"))})
             End Using
-            Return languages
         End Function
 #End Region
 

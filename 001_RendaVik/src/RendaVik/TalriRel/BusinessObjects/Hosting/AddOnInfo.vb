@@ -53,7 +53,6 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 offeredWith = "SELECT AddOnTypeId FROM HB_tblPackageAddOns WHERE PackageId = @PackageId AND " &
                     "(CompanyId = @CompanyId OR CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))"
             End If
-            Dim addOns As New List(Of AddOnInfo)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT a.AddOnTypeId, a.AddOnTypeName, a.Description, a.PackageTypeId FROM HB_tblAddOnTypes a " &
                 "WHERE a.IsActive = 1 AND a.AddOnTypeId IN (" & offeredWith & ") AND " & SoldByCompany & " " &
@@ -61,15 +60,12 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 DBCore.General.Param("@PackageId", PackageId),
                 DBCore.General.Param("@CompanyId", CompanyId),
                 DBCore.General.Param("@PGID", PaymentGroupId))
-                While reader.Read()
-                    addOns.Add(New AddOnInfo With {
-                        .AddOnId = CInt(reader("AddOnTypeId")),
-                        .AddOnName = DBCore.General.ToText(reader("AddOnTypeName")),
-                        .Description = DBCore.General.ToText(reader("Description")),
-                        .ServiceTypeId = CInt(reader("PackageTypeId"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New AddOnInfo With {
+                    .AddOnId = CInt(row("AddOnTypeId")),
+                    .AddOnName = DBCore.General.ToText(row("AddOnTypeName")),
+                    .Description = DBCore.General.ToText(row("Description")),
+                    .ServiceTypeId = CInt(row("PackageTypeId"))})
             End Using
-            Return addOns
         End Function
 
         ''' <summary>

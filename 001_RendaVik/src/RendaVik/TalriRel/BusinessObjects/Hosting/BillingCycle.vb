@@ -68,18 +68,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 DBCore.General.Param("@TLDID", TLDId),
                 DBCore.General.Param("@PGID", PaymentGroupId),
                 DBCore.General.Param("@CompanyId", CompanyId))
-                Dim cycles As New List(Of BillingCycle)
-                While reader.Read()
-                    Dim years As Integer = CInt(reader("Years"))
-                    cycles.Add(New BillingCycle With {
-                        .CycleId = CInt(reader("PriceId")),
-                        .BillingCycleId = DBCore.General.ToInt(reader("BillingCycleId")),
-                        .CycleName = years & " Year(s)",
-                        .PaymentGroupId = CInt(reader("PGID")),
-                        .Price = DBCore.Billing.ToDouble(reader("Price")),
-                        .Discount = DBCore.Billing.ToDouble(reader("Discount"))})
-                End While
-                Return cycles
+                Return DBCore.General.ReadList(reader, Function(row) New BillingCycle With {
+                    .CycleId = CInt(row("PriceId")),
+                    .BillingCycleId = DBCore.General.ToInt(row("BillingCycleId")),
+                    .CycleName = CInt(row("Years")) & " Year(s)",
+                    .PaymentGroupId = CInt(row("PGID")),
+                    .Price = DBCore.Billing.ToDouble(row("Price")),
+                    .Discount = DBCore.Billing.ToDouble(row("Discount"))})
             End Using
         End Function
 
@@ -88,18 +83,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' SetupPrice, Price and Discount, in its order.
         ''' </summary>
         Friend Shared Function ReadAll(ByVal Reader As SqlDataReader) As List(Of BillingCycle)
-            Dim cycles As New List(Of BillingCycle)
-            While Reader.Read()
-                cycles.Add(New BillingCycle With {
-                    .CycleId = CInt(Reader("PriceId")),
-                    .BillingCycleId = CInt(Reader("CycleId")),
-                    .CycleName = DBCore.General.ToText(Reader("CycleName")),
-                    .PaymentGroupId = CInt(Reader("PGID")),
-                    .SetupPrice = DBCore.Billing.ToDouble(Reader("SetupPrice")),
-                    .Price = DBCore.Billing.ToDouble(Reader("Price")),
-                    .Discount = DBCore.Billing.ToDouble(Reader("Discount"))})
-            End While
-            Return cycles
+            Return DBCore.General.ReadList(Reader, Function(row) New BillingCycle With {
+                .CycleId = CInt(row("PriceId")),
+                .BillingCycleId = CInt(row("CycleId")),
+                .CycleName = DBCore.General.ToText(row("CycleName")),
+                .PaymentGroupId = CInt(row("PGID")),
+                .SetupPrice = DBCore.Billing.ToDouble(row("SetupPrice")),
+                .Price = DBCore.Billing.ToDouble(row("Price")),
+                .Discount = DBCore.Billing.ToDouble(row("Discount"))})
         End Function
 #End Region
 

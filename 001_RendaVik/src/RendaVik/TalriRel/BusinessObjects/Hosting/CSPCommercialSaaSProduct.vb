@@ -41,7 +41,6 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' priced in the payment group, by name and billing cycle.
         ''' </summary>
         Public Shared Function GetAll(ByVal CompanyId As Integer, ByVal PlanId As Integer, ByVal PaymentGroupId As Integer) As List(Of CSPCommercialSaaSProduct)
-            Dim products As New List(Of CSPCommercialSaaSProduct)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT s.PackageId, s.ProductId, s.SkuId, s.ProductName, s.PublisherName, s.PGId, s.CycleId, bc.CycleName, s.SetupPrice, s.Price " &
                 "FROM HB_tblO365PackageSaaSProducts s INNER JOIN HB_tblPackages p ON p.PackageId = s.PackageId " &
@@ -51,21 +50,18 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 DBCore.General.Param("@PackageId", PlanId),
                 DBCore.General.Param("@PGID", PaymentGroupId),
                 DBCore.General.Param("@CompanyId", CompanyId))
-                While reader.Read()
-                    products.Add(New CSPCommercialSaaSProduct With {
-                        .PlanId = CInt(reader("PackageId")),
-                        .ProductId = DBCore.General.ToText(reader("ProductId")),
-                        .SkuId = DBCore.General.ToText(reader("SkuId")),
-                        .ProductName = DBCore.General.ToText(reader("ProductName")),
-                        .PublisherName = DBCore.General.ToText(reader("PublisherName")),
-                        .PaymentGroupId = CInt(reader("PGId")),
-                        .BillingCycleId = CInt(reader("CycleId")),
-                        .CycleName = DBCore.General.ToText(reader("CycleName")),
-                        .SetupPrice = DBCore.Billing.ToDouble(reader("SetupPrice")),
-                        .UnitPrice = DBCore.Billing.ToDouble(reader("Price"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New CSPCommercialSaaSProduct With {
+                    .PlanId = CInt(row("PackageId")),
+                    .ProductId = DBCore.General.ToText(row("ProductId")),
+                    .SkuId = DBCore.General.ToText(row("SkuId")),
+                    .ProductName = DBCore.General.ToText(row("ProductName")),
+                    .PublisherName = DBCore.General.ToText(row("PublisherName")),
+                    .PaymentGroupId = CInt(row("PGId")),
+                    .BillingCycleId = CInt(row("CycleId")),
+                    .CycleName = DBCore.General.ToText(row("CycleName")),
+                    .SetupPrice = DBCore.Billing.ToDouble(row("SetupPrice")),
+                    .UnitPrice = DBCore.Billing.ToDouble(row("Price"))})
             End Using
-            Return products
         End Function
 #End Region
 

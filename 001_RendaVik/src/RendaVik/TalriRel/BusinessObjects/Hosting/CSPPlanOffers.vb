@@ -37,7 +37,6 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' payment group and billing cycle, by name.
         ''' </summary>
         Public Shared Function GetAll(ByVal CompanyId As Integer, ByVal PlanId As Integer, ByVal PaymentGroupId As Integer, ByVal BillingCycleId As Integer) As List(Of CSPPlanOffers)
-            Dim offers As New List(Of CSPPlanOffers)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT o.PackageId, o.OfferId, o.OfferName, o.PGId, o.CycleId, o.SetupPrice, o.Price FROM HB_tblO365PackageOffers o " &
                 "INNER JOIN HB_tblPackages p ON p.PackageId = o.PackageId " &
@@ -47,18 +46,15 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 DBCore.General.Param("@PGID", PaymentGroupId),
                 DBCore.General.Param("@CycleId", BillingCycleId),
                 DBCore.General.Param("@CompanyId", CompanyId))
-                While reader.Read()
-                    offers.Add(New CSPPlanOffers With {
-                        .PlanId = CInt(reader("PackageId")),
-                        .OfferId = DBCore.General.ToText(reader("OfferId")),
-                        .OfferName = DBCore.General.ToText(reader("OfferName")),
-                        .PaymentGroupId = CInt(reader("PGId")),
-                        .BillingCycleId = CInt(reader("CycleId")),
-                        .SetupPrice = DBCore.Billing.ToDouble(reader("SetupPrice")),
-                        .UnitPrice = DBCore.Billing.ToDouble(reader("Price"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New CSPPlanOffers With {
+                    .PlanId = CInt(row("PackageId")),
+                    .OfferId = DBCore.General.ToText(row("OfferId")),
+                    .OfferName = DBCore.General.ToText(row("OfferName")),
+                    .PaymentGroupId = CInt(row("PGId")),
+                    .BillingCycleId = CInt(row("CycleId")),
+                    .SetupPrice = DBCore.Billing.ToDouble(row("SetupPrice")),
+                    .UnitPrice = DBCore.Billing.ToDouble(row("Price"))})
             End Using
-            Return offers
         End Function
 #End Region
 

@@ -101,16 +101,12 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         End Function
 
         Private Shared Function ReadAll(ByVal Reader As SqlDataReader) As List(Of HostingPlan)
-            Dim plans As New List(Of HostingPlan)
-            While Reader.Read()
-                plans.Add(New HostingPlan With {
-                    .PlanId = CInt(Reader("PackageId")),
-                    .PlanName = DBCore.General.ToText(Reader("PackageName")),
-                    .Description = DBCore.General.ToText(Reader("Description")),
-                    .ServiceTypeId = CInt(Reader("PackageTypeId")),
-                    .IsResellerPlan = CBool(Reader("IsResellerPackage"))})
-            End While
-            Return plans
+            Return DBCore.General.ReadList(Reader, Function(row) New HostingPlan With {
+                .PlanId = CInt(row("PackageId")),
+                .PlanName = DBCore.General.ToText(row("PackageName")),
+                .Description = DBCore.General.ToText(row("Description")),
+                .ServiceTypeId = CInt(row("PackageTypeId")),
+                .IsResellerPlan = CBool(row("IsResellerPackage"))})
         End Function
 #End Region
 

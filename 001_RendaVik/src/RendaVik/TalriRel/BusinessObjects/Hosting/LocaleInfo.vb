@@ -33,19 +33,15 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' The active locales, by name.
         ''' </summary>
         Public Shared Function GetLocales() As List(Of LocaleInfo)
-            Dim locales As New List(Of LocaleInfo)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetLocales()
-                While reader.Read()
-                    locales.Add(New LocaleInfo With {
-                        .LocaleId = CInt(reader("LocaleId")),
-                        .Culture = DBCore.General.ToText(reader("Culture")),
-                        .Name = DBCore.General.ToText(reader("Name")),
-                        .DecimalSeparator = DBCore.General.ToText(reader("Separater")),
-                        .GroupSeparator = DBCore.General.ToText(reader("GroupSeparater")),
-                        .FormatString = DBCore.General.ToText(reader("FormatString"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New LocaleInfo With {
+                    .LocaleId = CInt(row("LocaleId")),
+                    .Culture = DBCore.General.ToText(row("Culture")),
+                    .Name = DBCore.General.ToText(row("Name")),
+                    .DecimalSeparator = DBCore.General.ToText(row("Separater")),
+                    .GroupSeparator = DBCore.General.ToText(row("GroupSeparater")),
+                    .FormatString = DBCore.General.ToText(row("FormatString"))})
             End Using
-            Return locales
         End Function
 #End Region
 

@@ -16,14 +16,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' The categories, by name.
         ''' </summary>
         Public Shared Function GetCategories() As List(Of TLDCategories)
-            Dim categories As New List(Of TLDCategories)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT CategoryId, CategoryName FROM HB_tblTLDCategories ORDER BY CategoryName")
-                While reader.Read()
-                    categories.Add(New TLDCategories With {.CategoryId = CInt(reader("CategoryId")), .CategoryName = DBCore.General.ToText(reader("CategoryName"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New TLDCategories With {.CategoryId = CInt(row("CategoryId")), .CategoryName = DBCore.General.ToText(row("CategoryName"))})
             End Using
-            Return categories
         End Function
 
     End Class

@@ -44,7 +44,6 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' The active TLDs the company sells that have a price in the payment group (-1: any), by extension.
         ''' </summary>
         Public Shared Function GetTLDList(ByVal CompanyId As Integer, ByVal PaymentGroupId As Integer) As List(Of TLDInfo)
-            Dim tlds As New List(Of TLDInfo)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT t.TLDID, t.TLD, t.CategoryId, ISNULL(c.CategoryName, '') AS CategoryName, t.MinimumTerm FROM HB_tblDomainTLDs t " &
                 "LEFT JOIN HB_tblTLDCategories c ON c.CategoryId = t.CategoryId " &
@@ -52,16 +51,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 "AND (@PGID = -1 OR t.TLDID IN (SELECT TLDID FROM HB_tblDomainTLDPrices WHERE PGID = @PGID)) ORDER BY t.TLD",
                 DBCore.General.Param("@CompanyId", CompanyId),
                 DBCore.General.Param("@PGID", PaymentGroupId))
-                While reader.Read()
-                    tlds.Add(New TLDInfo With {
-                        .TLDId = CInt(reader("TLDID")),
-                        .TLD = DBCore.General.ToText(reader("TLD")),
-                        .CategoryId = CInt(reader("CategoryId")),
-                        .CategoryName = DBCore.General.ToText(reader("CategoryName")),
-                        .MinimumTerm = CInt(reader("MinimumTerm"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New TLDInfo With {
+                    .TLDId = CInt(row("TLDID")),
+                    .TLD = DBCore.General.ToText(row("TLD")),
+                    .CategoryId = CInt(row("CategoryId")),
+                    .CategoryName = DBCore.General.ToText(row("CategoryName")),
+                    .MinimumTerm = CInt(row("MinimumTerm"))})
             End Using
-            Return tlds
         End Function
 
         ''' <summary>

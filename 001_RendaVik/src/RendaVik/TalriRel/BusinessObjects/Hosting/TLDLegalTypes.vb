@@ -23,18 +23,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' The legal types, by TLD and code.
         ''' </summary>
         Public Shared Function GetLegalTypes() As List(Of TLDLegalTypes)
-            Dim types As New List(Of TLDLegalTypes)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT LegalTypeId, TLD, LegalTypeCode, LegalTypeName FROM HB_tblTLDLegalTypes ORDER BY TLD, LegalTypeCode")
-                While reader.Read()
-                    types.Add(New TLDLegalTypes With {
-                        .LegalTypeId = CInt(reader("LegalTypeId")),
-                        .TLD = DBCore.General.ToText(reader("TLD")),
-                        .LegalTypeCode = DBCore.General.ToText(reader("LegalTypeCode")),
-                        .LegalTypeName = DBCore.General.ToText(reader("LegalTypeName"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New TLDLegalTypes With {
+                    .LegalTypeId = CInt(row("LegalTypeId")),
+                    .TLD = DBCore.General.ToText(row("TLD")),
+                    .LegalTypeCode = DBCore.General.ToText(row("LegalTypeCode")),
+                    .LegalTypeName = DBCore.General.ToText(row("LegalTypeName"))})
             End Using
-            Return types
         End Function
 
     End Class

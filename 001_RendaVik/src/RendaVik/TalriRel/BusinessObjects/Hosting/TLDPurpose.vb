@@ -19,17 +19,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' The purposes, by code.
         ''' </summary>
         Public Shared Function GetPurposes() As List(Of TLDPurpose)
-            Dim purposes As New List(Of TLDPurpose)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT PurposeId, PurposeCode, PurposeName FROM HB_tblTLDPurposes ORDER BY PurposeCode")
-                While reader.Read()
-                    purposes.Add(New TLDPurpose With {
-                        .PurposeId = CInt(reader("PurposeId")),
-                        .PurposeCode = DBCore.General.ToText(reader("PurposeCode")),
-                        .PurposeName = DBCore.General.ToText(reader("PurposeName"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New TLDPurpose With {
+                    .PurposeId = CInt(row("PurposeId")),
+                    .PurposeCode = DBCore.General.ToText(row("PurposeCode")),
+                    .PurposeName = DBCore.General.ToText(row("PurposeName"))})
             End Using
-            Return purposes
         End Function
 
     End Class

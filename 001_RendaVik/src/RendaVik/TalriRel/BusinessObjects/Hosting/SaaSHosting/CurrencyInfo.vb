@@ -29,17 +29,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         ''' The active currencies, by ISO code.
         ''' </summary>
         Public Shared Function GetCurrencies() As List(Of CurrencyInfo)
-            Dim currencies As New List(Of CurrencyInfo)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetCurrencies()
-                While reader.Read()
-                    currencies.Add(New CurrencyInfo With {
-                        .CurrencyId = CInt(reader("CurrencyId")),
-                        .CurrencyName = DBCore.General.ToText(reader("CurrencyName")),
-                        .CurrencySymbol = DBCore.General.ToText(reader("CurrencySymbol")),
-                        .ISOSymbol = DBCore.General.ToText(reader("ISOSymbol"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New CurrencyInfo With {
+                    .CurrencyId = CInt(row("CurrencyId")),
+                    .CurrencyName = DBCore.General.ToText(row("CurrencyName")),
+                    .CurrencySymbol = DBCore.General.ToText(row("CurrencySymbol")),
+                    .ISOSymbol = DBCore.General.ToText(row("ISOSymbol"))})
             End Using
-            Return currencies
         End Function
 #End Region
 

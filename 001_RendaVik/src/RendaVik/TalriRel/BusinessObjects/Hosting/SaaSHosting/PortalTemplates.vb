@@ -27,21 +27,17 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         ''' The site templates of a SharePoint plan, by name. Empty for a plan with none.
         ''' </summary>
         Public Shared Function GetPackageTemplates(ByVal PackageId As String) As List(Of PortalTemplates)
-            Dim templates As New List(Of PortalTemplates)
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT t.TemplateId, t.TemplateName, t.TemplateCode, t.Description FROM HB_tblSharePointTemplates t " &
                 "INNER JOIN HB_tblPackageSharePointTemplates pt ON pt.TemplateId = t.TemplateId " &
                 "WHERE pt.PackageId = @PackageId ORDER BY t.TemplateName",
                 DBCore.General.Param("@PackageId", DBCore.General.ToInt(PackageId)))
-                While reader.Read()
-                    templates.Add(New PortalTemplates With {
-                        .TemplateId = CInt(reader("TemplateId")),
-                        .TemplateName = DBCore.General.ToText(reader("TemplateName")),
-                        .TemplateCode = DBCore.General.ToText(reader("TemplateCode")),
-                        .Description = DBCore.General.ToText(reader("Description"))})
-                End While
+                Return DBCore.General.ReadList(reader, Function(row) New PortalTemplates With {
+                    .TemplateId = CInt(row("TemplateId")),
+                    .TemplateName = DBCore.General.ToText(row("TemplateName")),
+                    .TemplateCode = DBCore.General.ToText(row("TemplateCode")),
+                    .Description = DBCore.General.ToText(row("Description"))})
             End Using
-            Return templates
         End Function
 #End Region
 
