@@ -845,7 +845,8 @@ GO
 
 -- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
 -- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
--- Priority: the order waiting entries are taken in, lower first.
+-- Priority: the order waiting entries are taken in, lower first. Parameters: what the provisioning service needs
+-- besides the account (a new subscription's order as placed, XML), or empty.
 CREATE TABLE HB_tblServiceQueue (
     QueueId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -857,6 +858,7 @@ CREATE TABLE HB_tblServiceQueue (
     CycleId INT NOT NULL DEFAULT 0,
     EmployeeId INT NOT NULL DEFAULT 0,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Parameters NVARCHAR(MAX) NOT NULL DEFAULT N'',
     Status INT NOT NULL DEFAULT 0,
     Priority INT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
@@ -919,8 +921,22 @@ CREATE TABLE HB_tblSoldAddOnResources (
 )
 GO
 
+-- A company's Microsoft CSP partner profile, which Microsoft 365 plans are sold through (HB_tblPackages.PartnerProfileID):
+-- the partner's tenant and the application the panel calls Microsoft's partner services as (ApplicationSecret encrypted).
+CREATE TABLE HB_tblCSPPartnerProfiles (
+    PartnerProfileId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    ProfileName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PartnerTenantId NVARCHAR(200) NOT NULL DEFAULT N'',
+    ApplicationId NVARCHAR(200) NOT NULL DEFAULT N'',
+    ApplicationSecret NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
 -- A Microsoft 365 subscription's tenant (SubscriptionId: the subscription): the CSP partner profile it is sold
 -- through, the country and the culture (e.g. en-us) of its offers, and whether its billing is deferred.
+-- MSAgreementTemplateId: the Microsoft Customer Agreement the customer accepted when ordering.
 CREATE TABLE HB_tblO365Hosting (
     O365HostingId INT IDENTITY(1,1) PRIMARY KEY,
     SubscriptionId INT NOT NULL,
@@ -928,6 +944,7 @@ CREATE TABLE HB_tblO365Hosting (
     CountryId INT NOT NULL DEFAULT 0,
     LocaleId NVARCHAR(20) NOT NULL DEFAULT N'',
     DeferBilling BIT NOT NULL DEFAULT 0,
+    MSAgreementTemplateId NVARCHAR(100) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO

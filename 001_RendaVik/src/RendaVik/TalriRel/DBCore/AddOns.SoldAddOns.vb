@@ -68,6 +68,58 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@EmployeeId", General.ToInt(EmployeeId)))
         End Sub
 
+        ''' <summary>
+        ''' One price of an add-on type the company sells (its own or its parent company's), by its id
+        ''' (HB_tblAddOnPrices.AddOnPriceId, the "CycleId" add-ons are ordered with): AddOnPriceId,
+        ''' AddOnTypeId, PGID, CycleId (the billing cycle), SetupPrice, Price, with the add-on type's
+        ''' AddOnTypeName and PackageTypeId. No row otherwise.
+        ''' </summary>
+        Public Shared Function GetAddOnPrice(ByVal AddOnPriceId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT ap.AddOnPriceId, ap.AddOnTypeId, ap.PGID, ap.CycleId, ap.SetupPrice, ap.Price, a.AddOnTypeName, a.PackageTypeId " &
+                "FROM HB_tblAddOnPrices ap INNER JOIN HB_tblAddOnTypes a ON a.AddOnTypeId = ap.AddOnTypeId " &
+                "WHERE ap.AddOnPriceId = @AddOnPriceId AND ap.IsActive = 1 AND a.IsActive = 1 AND " &
+                "(a.CompanyId = @CompanyId OR a.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))",
+                General.Param("@AddOnPriceId", General.ToInt(AddOnPriceId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' Records an add-on sold on a subscription (AccountId) and returns its SoldAddOnId.
+        ''' </summary>
+        ''' <param name="CycleId">The billing cycle it is charged per.</param>
+        ''' <param name="Price">One unit's price for one cycle.</param>
+        Public Shared Function InsertSoldAddOn(ByVal Cmd As SqlCommand, ByVal AddOnTypeId As Integer, ByVal AccountId As Integer, ByVal CustomerId As Integer,
+                                               ByVal CompanyId As Integer, ByVal PGID As Integer, ByVal CycleId As Integer, ByVal Quantity As Integer,
+                                               ByVal Price As Double) As Integer
+            Return General.ExecuteInsert(Cmd,
+                "INSERT INTO HB_tblSoldAddOns (AddOnTypeId, AccountId, CustomerId, CompanyId, PGID, CycleId, Quantity, Price, Status, CreatedDate) " &
+                "VALUES (@AddOnTypeId, @AccountId, @CustomerId, @CompanyId, @PGID, @CycleId, @Quantity, @Price, 1, GETDATE())",
+                General.Param("@AddOnTypeId", AddOnTypeId),
+                General.Param("@AccountId", AccountId),
+                General.Param("@CustomerId", CustomerId),
+                General.Param("@CompanyId", CompanyId),
+                General.Param("@PGID", PGID),
+                General.Param("@CycleId", CycleId),
+                General.Param("@Quantity", Quantity),
+                General.Param("@Price", Math.Round(Price, 2)))
+        End Function
+
+
+        ''' <summary>
+        ''' The add-ons sold on a subscription of the package type, cancelled ones too, by SoldAddOnId: every
+        ''' column of HB_tblSoldAddOns with the add-on type's AddOnTypeName, Description and PackageTypeId.
+        ''' </summary>
+        Public Shared Function GetSoldAddOnsOfSubscription(ByVal SubscriptionId As Integer, ByVal PackageTypeId As Integer) As DataTable
+            Return General.FillTable(Nothing, "SoldAddOns",
+                "SELECT sa.*, t.AddOnTypeName, t.Description, t.PackageTypeId FROM HB_tblSoldAddOns sa " &
+                "INNER JOIN HB_tblAddOnTypes t ON t.AddOnTypeId = sa.AddOnTypeId " &
+                "INNER JOIN HB_tblSubscriptions s ON s.Id = sa.AccountId " &
+                "WHERE sa.AccountId = @SubscriptionId AND s.PackageTypeId = @PackageTypeId ORDER BY sa.SoldAddOnId",
+                General.Param("@SubscriptionId", SubscriptionId),
+                General.Param("@PackageTypeId", PackageTypeId))
+        End Function
+
 #End Region
 
     End Class

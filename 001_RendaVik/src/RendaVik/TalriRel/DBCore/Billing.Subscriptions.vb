@@ -77,26 +77,11 @@ Namespace RendaVik.TalriRel.DBCore
                 Throw New DataException("No record found: account " & account & " of package type " & packageType & ".")
             End If
             If SkipIfQueued Then
-                Dim queued As Object = General.ExecuteScalar(Cmd,
-                    "SELECT TOP 1 QueueId FROM HB_tblServiceQueue WHERE AccountId = @AccountId AND PackageTypeId = @PackageTypeId " &
-                    "AND Action = @Action AND Status = 0 ORDER BY QueueId",
-                    General.Param("@AccountId", account),
-                    General.Param("@PackageTypeId", packageType),
-                    General.Param("@Action", action))
-                If queued IsNot Nothing Then Return queued.ToString()
+                Dim queued As Integer = ServiceHosting.GetWaitingServiceJob(Cmd, account, packageType, action)
+                If queued > 0 Then Return queued.ToString()
             End If
-            Return General.ExecuteInsert(Cmd,
-                "INSERT INTO HB_tblServiceQueue (CompanyId, CustomerId, AccountId, PackageTypeId, Action, EmployeeId, Comments, Status, Priority, CreatedDate) " &
-                "VALUES (@CompanyId, @CustomerId, @AccountId, @PackageTypeId, @Action, @EmployeeId, @Comments, @Status, @Priority, GETDATE())",
-                General.Param("@CompanyId", General.ToInt(CompanyId)),
-                General.Param("@CustomerId", CInt(customer)),
-                General.Param("@AccountId", account),
-                General.Param("@PackageTypeId", packageType),
-                General.Param("@Action", action),
-                General.Param("@EmployeeId", General.ToInt(EmployeeId)),
-                General.Param("@Comments", If(Comments, String.Empty)),
-                General.Param("@Status", General.ToInt(Status)),
-                General.Param("@Priority", General.ToInt(Priority, 1))).ToString()
+            Return ServiceHosting.InsertServiceJob(Cmd, General.ToInt(CompanyId), CInt(customer), account, packageType, action, 0, 0,
+                                                   General.ToInt(EmployeeId), Comments, String.Empty, General.ToInt(Priority, 1)).ToString()
         End Function
 
 #End Region

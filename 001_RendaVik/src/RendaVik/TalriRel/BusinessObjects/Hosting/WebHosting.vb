@@ -1,0 +1,31 @@
+Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
+
+Namespace RendaVik.TalriRel.BusinessObjects.Hosting
+
+    ''' <summary>
+    ''' An order of shared web hosting (service type 1) for a domain.
+    ''' </summary>
+    <Serializable()>
+    Public Class WebHosting
+        Inherits ServiceHostingBase
+
+        Public Sub New()
+            HostingTypeId = CInt(Utility.Constants.PackageTypes.WebHosting)
+        End Sub
+
+        Protected Overrides ReadOnly Property ServiceName As String
+            Get
+                Return "Web Hosting"
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' A web site is hosted for a domain.
+        ''' </summary>
+        Protected Overrides Sub CheckOrder(ByVal Price As OrderPrice)
+            RequireDomainName()
+        End Sub
+
+    End Class
+
+End Namespace
