@@ -205,6 +205,48 @@ CREATE TABLE HB_tblKeyCloakAuthUsers (
 )
 GO
 
+-- A company's login lock-down policy (BusinessObjects.AccessControlOperations, LoginLockdownPolicyHelper): an
+-- account that fails to sign in MaxAllowedAttempts times within WithinDuration minutes is locked; a lock is lifted
+-- UnblockAfter minutes after it was set (negative: only staff lift it). SkipLocalAddresses: sign-ins from this
+-- machine or a private network are not counted. A company without a row has the lock-down switched off.
+CREATE TABLE HB_tblLoginLockdownPolicies (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    IsEnabled BIT NOT NULL DEFAULT 0,
+    MaxAllowedAttempts INT NOT NULL DEFAULT 5,
+    WithinDuration INT NOT NULL DEFAULT 15,
+    UnblockAfter INT NOT NULL DEFAULT 30,
+    SkipLocalAddresses BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Failed sign-ins: the login tried, when (UTC) and why it failed.
+CREATE TABLE HB_tblFailedLoginAttempts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Account NVARCHAR(400) NOT NULL,
+    AttemptDateTimeUtc DATETIME NOT NULL,
+    FailureReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- Locked accounts. AccountType is the login type name, AccountId the employee, customer or contact id. LockedBy
+-- and UnlockedBy: the employee who set or lifted the lock, 0 for the policy.
+CREATE TABLE HB_tblLoginLockedoutAccounts (
+    LockId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    Account NVARCHAR(400) NOT NULL,
+    AccountId INT NOT NULL DEFAULT 0,
+    AccountType NVARCHAR(50) NOT NULL DEFAULT N'',
+    IsUnlocked BIT NOT NULL DEFAULT 0,
+    LockedAtDateTimeUtc DATETIME NOT NULL,
+    LockedBy INT NOT NULL DEFAULT 0,
+    ClientIP NVARCHAR(64) NOT NULL DEFAULT N'',
+    BrowserInfo NVARCHAR(512) NOT NULL DEFAULT N'',
+    UnlockedAtDateTimeUtc DATETIME NULL,
+    UnlockedBy INT NOT NULL DEFAULT 0,
+    UnlockReason NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- ============================================================================================
 -- Reference data
 -- ============================================================================================
@@ -1670,6 +1712,27 @@ GO
 -- Skype for Business (Lync): organisations, users, policies, telephony (DBCore.OCS)
 -- ============================================================================================
 
+-- A Skype for Business subscription's organisation (SubscriptionId: the subscription): the name the Skype4B
+-- server knows it by and the hosted Active Directory organisation its users belong to (0: none).
+CREATE TABLE HB_tblLyncHosting (
+    LyncHostingId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    OrgName NVARCHAR(200) NOT NULL DEFAULT N'',
+    HostedOrgId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The SIP domains of a subscription; one is its default.
+CREATE TABLE HB_tblLyncSIPDomains (
+    SIPDomainId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    DomainName NVARCHAR(250) NOT NULL,
+    IsDefault BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- The Skype4B users of a subscription, by SIP address (user@SIP domain).
 CREATE TABLE HB_tblLyncUsers (
     LyncUserId INT IDENTITY(1,1) PRIMARY KEY,
@@ -1690,6 +1753,74 @@ CREATE TABLE HB_tblLyncUserAddOns (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     LyncUserId INT NOT NULL,
     SoldAddOnId INT NOT NULL
+)
+GO
+
+-- The Skype4B policies of a subscription (SoldAddOnId 0) or of a sold add-on, one row per kind: PolicyType is
+-- the name of the BusinessObjects.Hosting.ServiceMangement.Policies property (ClientPolicy, ConferencingPolicy…).
+CREATE TABLE HB_tblLyncPolicies (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    PolicyType NVARCHAR(50) NOT NULL,
+    PolicyName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
+-- The DID (phone number) specification of a subscription (SoldAddOnId 0) or sold add-on: how many numbers of a
+-- country, area and number type it includes.
+CREATE TABLE HB_tblLyncDIDSets (
+    DIDSetId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SoldAddOnId INT NOT NULL DEFAULT 0,
+    CountryId INT NOT NULL,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 1
+)
+GO
+
+-- A customer's phone group: the numbers the customer's Skype4B users may get (one group per customer).
+CREATE TABLE HB_tblOCSPhoneGroups (
+    PhoneGroupId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    GroupName NVARCHAR(200) NOT NULL DEFAULT N'',
+    Description NVARCHAR(400) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Phone numbers: the provider's pool (PhoneGroupId 0) and those given to a phone group. LyncUserId is the user
+-- whose line the number is (0: none). PhoneNumber is unique, as the caller wrote it without spaces and dashes.
+CREATE TABLE HB_tblOCSPhoneNumbers (
+    PhoneNumberId INT IDENTITY(1,1) PRIMARY KEY,
+    PhoneNumber NVARCHAR(20) NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    Area NVARCHAR(100) NOT NULL DEFAULT N'',
+    NumberType NVARCHAR(50) NOT NULL DEFAULT N'',
+    PhoneGroupId INT NOT NULL DEFAULT 0,
+    LyncUserId INT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- Group jobs of a subscription (JobId, a GUID): ActionTypeId is a Skype4B scheduler job type
+-- (BusinessObjects.Constants.SchedulerJobTypes), Parameters its values joined by "×". Status holds
+-- DBCore.Constants.GroupOperationStatus; Total, Succeeded and Failed count the job's items, Errors says why items
+-- failed (one line each).
+CREATE TABLE HB_tblLyncJobs (
+    JobId NVARCHAR(40) NOT NULL PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ActionTypeId INT NOT NULL,
+    Parameters NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Status INT NOT NULL DEFAULT 1,
+    Total INT NOT NULL DEFAULT 0,
+    Succeeded INT NOT NULL DEFAULT 0,
+    Failed INT NOT NULL DEFAULT 0,
+    Errors NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 
@@ -1926,6 +2057,12 @@ INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (28
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (326, 16, N'Shared mailboxes')
 GO
 
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (800, 18, N'Skype for Business users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (801, 18, N'Skype for Business users per add-on unit')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (802, 18, N'Enterprise Voice users')
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (803, 18, N'SIP domains')
+GO
+
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (2, N'Privileged user', 14, 1)
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (3, N'Service account', 26, 1)
@@ -1972,11 +2109,14 @@ SET IDENTITY_INSERT HB_tblRoles OFF
 GO
 
 -- The administrator and the API user of company 1.
--- PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
+-- The administrator signs in as "admin@talrirel.example" with the password "TalriRel-Admin1": login and password
+-- are stored encrypted with the EncryptionKey that Web.config ships (an installation that changes the key sets them
+-- again). Change the password after installing.
+-- The API user's PassportLogin and PassportPassword: encrypted value set at first start (left empty here).
 SET IDENTITY_INSERT HB_tblEmployees ON
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
-VALUES (1, 1, 1, N'Panel', N'Administrator', N'', N'', N'', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
+VALUES (1, 1, 1, N'Panel', N'Administrator', N'admin@talrirel.example', N'dUrpwNgaLSeoVQrABgWxNNXYuwYotmquvObBDDU4qCg=', N'ZhPWD08Q++PeTNDKscQkog==', 0, 1, 1, 1, 1, 1, 0, N'', GETDATE())
 INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, PrimaryEmail, PassportLogin, PassportPassword, LinkedADUserId,
     LocaleId, LanguageId, IsStillEmployee, IsDefault, IsProviderAdminEmployee, IsAPIUser, APIAllowedIPs, CreatedDate)
 VALUES (2, 1, 1, N'API', N'User', N'', N'', N'', 0, 1, 1, 1, 0, 0, 1, N'', GETDATE())
