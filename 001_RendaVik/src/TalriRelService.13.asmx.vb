@@ -21,6 +21,7 @@ Imports BusinessObjects.Provisioning
 Imports RendaVik.TalriRel.RemoteServer
 Imports BusinessObjects.Provisioning.Billing
 Imports RendaVik.TalriRel.DataModels
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Imports BusinessObjects.Authentication
 Imports Fido2NetLib

@@ -10,6 +10,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports RendaVik.TalriRel.Utility.Constants
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
+Imports O365 = RendaVik.O365
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -21,6 +21,8 @@ Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.Licensing
 Imports Google.Authenticator
+Imports VPSHosting = RendaVik.TalriRel.BusinessObjects.Hosting.VPSHosting
+Imports CRMHosting = RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting.CRMHosting
 
 
 Partial Public Class TalriRelService
