@@ -286,6 +286,37 @@ Namespace RendaVik.TalriRel.DBCore
 
 #End Region
 
+
+        ''' <summary>
+        ''' How many reseller accounts (ResellerCount) and end customers (CustomerCount) of the company
+        ''' ("-1": the provider) have an active subscription that uses more than it has (GetResourceQuota):
+        ''' more Skype for Business users than resource 800 allows, or more Exchange user mailboxes than
+        ''' resource 285 allows; one customer only when CustomerId is above 0. With Cmd it is read on the
+        ''' caller's command.
+        ''' </summary>
+        Public Shared Function SubscriptionResourcesOverUsedClientCount(ByVal Cmd As SqlCommand, ByVal CompanyId As Object, ByVal CustomerId As Object) As SqlDataReader
+            Dim company As Integer = General.ToInt(CompanyId)
+            Dim used As DataTable = General.FillTable(Cmd, "Usage",
+                "SELECT s.Id, s.CustomerId, CASE WHEN cu.OwnerId <> 0 AND cu.OwnerId <> cu.CompanyId THEN 1 ELSE 0 END AS IsReseller, " &
+                "CASE s.PackageTypeId WHEN 18 THEN 800 ELSE 285 END AS ResourceId, " &
+                "CASE s.PackageTypeId WHEN 18 THEN (SELECT COUNT(*) FROM HB_tblLyncUsers u WHERE u.SubscriptionId = s.Id) " &
+                "ELSE (SELECT COUNT(*) FROM HB_tblExchangeMailboxes m INNER JOIN HB_tblExchangeOrganizations o ON o.OrganizationId = m.OrganizationId " &
+                "WHERE o.ExchHostingId = s.Id AND m.MailboxType = N'User Mailbox') END AS Used " &
+                "FROM HB_tblSubscriptions s INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
+                "WHERE s.CompanyId = @CompanyId AND s.IsCancelled = 0 AND cu.StillCustomer = 1 AND s.PackageTypeId IN (16, 18) " &
+                "AND (@CustomerId <= 0 OR s.CustomerId = @CustomerId)",
+                General.Param("@CompanyId", If(company <= 0, 1, company)), General.Param("@CustomerId", General.ToInt(CustomerId)))
+            Dim resellers As New HashSet(Of Integer), customers As New HashSet(Of Integer)
+            For Each row As DataRow In used.Rows
+                Dim quota As Integer = GetResourceQuota(Cmd, CInt(row("Id")), CInt(row("ResourceId")))
+                If quota <> -1 AndAlso CInt(row("Used")) > quota Then
+                    If CInt(row("IsReseller")) = 1 Then resellers.Add(CInt(row("CustomerId"))) Else customers.Add(CInt(row("CustomerId")))
+                End If
+            Next
+            Return General.ExecuteReader(Cmd, "SELECT @ResellerCount AS ResellerCount, @CustomerCount AS CustomerCount",
+                                         General.Param("@ResellerCount", resellers.Count), General.Param("@CustomerCount", customers.Count))
+        End Function
+
     End Class
 
 End Namespace
