@@ -1,16 +1,18 @@
 Imports System.Configuration
 Imports System.Data.SqlClient
+Imports System.IO
 Imports System.Net
 Imports System.Reflection
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>
 ''' The panel's database with what the order jobs sell: customer 601 of company 1, the Exchange package 11
-''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month); and the
-''' payment gateways' stand-in (stubs/PaymentGateways, test payments allowed) as the panel's SEPA gateway.
+''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month); the
+''' payment gateways' stand-in (stubs/PaymentGateways, test payments allowed) as the panel's SEPA gateway; the remote
+''' agent stand-in as the directory servers of the hosted domain hosted.example; and the API user of ApiFixture.
 ''' </summary>
 Public Class OrdersFixture
-    Inherits PanelFixture
+    Inherits ApiFixture
     Implements IDisposable
 
     Public Const CustomerId = 601
@@ -18,9 +20,15 @@ Public Class OrdersFixture
     Public Const AddOnTypeId = 21
 
     Private ReadOnly _gateways As StandInProcess
+    Private ReadOnly _agent As StandInProcess
+    Private ReadOnly _store As String = Path.Combine(Path.GetTempPath(), "talrirel-agent-" & Guid.NewGuid().ToString("N") & ".json")
 
     ''' <summary>The payment gateways' stand-in's address, ending with "/".</summary>
     Public ReadOnly Property GatewaysUrl As String
+
+    ''' <summary>The price rows package 11 and add-on type 21 are ordered at (monthly, payment group 1).</summary>
+    Public ReadOnly Property PackagePriceId As Integer
+    Public ReadOnly Property AddOnPriceId As Integer
 
     Public Sub New()
         _gateways = New StandInProcess("payment gateways stand-in", StandInProcess.BuiltDll("PaymentGateways"), "--allow-test-payments")
@@ -39,7 +47,18 @@ Public Class OrdersFixture
         Execute("SET IDENTITY_INSERT HB_tblAddOnTypes ON; INSERT INTO HB_tblAddOnTypes (AddOnTypeId, CompanyId, AddOnTypeName, PackageTypeId) VALUES (@p0, 1, N'Extra mailbox', 16); " &
                 "SET IDENTITY_INSERT HB_tblAddOnTypes OFF; INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 10)", AddOnTypeId)
         Execute("INSERT INTO HB_tblResellerMarkups (CompanyId, ItemType, ItemId, Markup, ComissioninPercentage) VALUES (1, 1, @p0, 10, 5)", PackageId)
+        _PackagePriceId = CInt(Scalar("SELECT PackagePriceId FROM HB_tblPackagePrices WHERE PackageId = @p0", PackageId))
+        _AddOnPriceId = CInt(Scalar("SELECT AddOnPriceId FROM HB_tblAddOnPrices WHERE AddOnTypeId = @p0", AddOnTypeId))
+
+        _agent = New StandInProcess("remote agent stand-in", StandInProcess.BuiltDll("RemoteAgent"), $"--store ""{_store}""")
+        Execute("SET IDENTITY_INSERT HB_tblADDomains ON; INSERT INTO HB_tblADDomains (ADDomainId, DomainName, DomainNETBIOS, AgentURL) " &
+                "VALUES (9, N'hosted.example', N'HOSTED', @p0); SET IDENTITY_INSERT HB_tblADDomains OFF", $"http://127.0.0.1:{_agent.Port}/")
     End Sub
+
+    ''' <summary>What the directory servers keep (the agent's store).</summary>
+    Public Function AgentStore() As String
+        Return File.ReadAllText(_store)
+    End Function
 
     ''' <summary>A request to the gateways' stand-in (as a pay page or a test makes it); its JSON answer.</summary>
     Public Function Gateway(path As String, body As JObject) As JObject
@@ -51,6 +70,8 @@ Public Class OrdersFixture
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         _gateways.Dispose()
+        _agent.Dispose()
+        File.Delete(_store)
         MyBase.Dispose()
     End Sub
 

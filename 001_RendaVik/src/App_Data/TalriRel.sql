@@ -1288,7 +1288,9 @@ GO
 
 -- A customer's stored payment card (CardId is what payments made with it keep). CardNumber holds the card's
 -- last four digits only; GatewayToken (encrypted) is the payment gateway's reference for charging it.
--- IsEnabled 0: kept for the records of past payments but no longer offered.
+-- IsEnabled 0: kept for the records of past payments but no longer offered. EncryptedCardNumber: the whole
+-- number, encrypted (Utility.Encrypt); CreatedByEmployeeId/CreatedFromIP: who stored the card, from where.
+-- CardType is a card type's name (HB_tblCreditCardTypes).
 CREATE TABLE HB_tblCreditCards (
     CardId INT IDENTITY(1,1) PRIMARY KEY,
     CustomerId INT NOT NULL,
@@ -1299,9 +1301,24 @@ CREATE TABLE HB_tblCreditCards (
     ExpiryMonth INT NOT NULL DEFAULT 0,
     ExpiryYear INT NOT NULL DEFAULT 0,
     GatewayToken NVARCHAR(1000) NOT NULL DEFAULT N'',
+    EncryptedCardNumber NVARCHAR(400) NOT NULL DEFAULT N'',
     IsDefault BIT NOT NULL DEFAULT 0,
     IsEnabled BIT NOT NULL DEFAULT 1,
-    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+    CreatedByEmployeeId INT NOT NULL DEFAULT 0,
+    CreatedFromIP NVARCHAR(50) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The card types customers may store cards of: everyone's (CompanyId 0) or one company's. NumberPattern is the
+-- regular expression the card numbers of the type start with.
+CREATE TABLE HB_tblCreditCardTypes (
+    CardTypeId INT NOT NULL PRIMARY KEY,
+    CompanyId INT NOT NULL DEFAULT 0,
+    CardTypeName NVARCHAR(50) NOT NULL,
+    NumberPattern NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
 )
 GO
 
@@ -2255,6 +2272,13 @@ SET IDENTITY_INSERT HB_tblPaymentGroups ON
 INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (1, 1, N'US Dollar', N'$', N'USD', 1, 1)
 INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (2, 1, N'Euro', N'€', N'EUR', 2, 0)
 SET IDENTITY_INSERT HB_tblPaymentGroups OFF
+GO
+
+-- The card types of the payment cards customers store.
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (1, 0, N'Visa', N'^4')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (2, 0, N'MasterCard', N'^(5[1-5]|2[2-7])')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (3, 0, N'American Express', N'^3[47]')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (4, 0, N'Discover', N'^6(011|5)')
 GO
 
 SET IDENTITY_INSERT HB_tblRoles ON

@@ -340,7 +340,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' </summary>
         Protected Overridable Sub CheckOrder(ByVal Price As OrderPrice)
             If IsSaaS AndAlso OU IsNot Nothing AndAlso OU.OrganizationId > 0 Then
-                Dim owner As Object = General.ExecuteScalar(Nothing, "SELECT CustomerId FROM HB_tblHostedOrgs WHERE HostedOrgId = @HostedOrgId",
+                Dim owner As Object = General.ExecuteScalar(Nothing, "SELECT CustomerId FROM HB_tblHostedOrganizations WHERE HostedOrgId = @HostedOrgId",
                                                             General.Param("@HostedOrgId", OU.OrganizationId))
                 If owner Is Nothing OrElse CInt(owner) <> CustomerId Then
                     Throw New OrderRefusedException(ResponseCodes.O365OrganizationNotFound, "Organisation " & OU.OrganizationId & " is not the customer's.")
