@@ -28,7 +28,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|\"DomainRegistrarURL\" value=\"[^\"]*\"|\"DomainRegistrarURL\" value=\"http://127.0.0.1:$REGISTRAR_PORT/\"|" \
        -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
        -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
-       -e "s|http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/|http://127.0.0.1:$PAYMENT_PORT/\1/|" \
+       -e "s#http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/#http://127.0.0.1:$PAYMENT_PORT/\1/#" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
