@@ -35,14 +35,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Public Property LinkedServiceType As Integer
 
         Public Sub New()
-            HostingTypeId = DBCore.Billing.AddOnPackageTypeId
+            MyBase.New(DBCore.Billing.AddOnPackageTypeId, "Add-on", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Add-on"
-            End Get
-        End Property
 
         Protected Overrides ReadOnly Property OrderedUnits As Integer
             Get

@@ -19,14 +19,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Public Property OrderType As Constants.DomainOrderTypes = Constants.DomainOrderTypes.Registration
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.DomainNames)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.DomainNames), "Domain Name", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Domain Name"
-            End Get
-        End Property
 
         ''' <summary>
         ''' The TLD price CycleId, of the domain name's TLD, which the company sells; PackageId becomes the TLD.

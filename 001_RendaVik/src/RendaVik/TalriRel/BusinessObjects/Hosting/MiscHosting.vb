@@ -15,14 +15,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Public Property Quantity As Integer = 1
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.MiscHosting)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.MiscHosting), "Miscellaneous product", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Miscellaneous product"
-            End Get
-        End Property
 
         Protected Overrides ReadOnly Property OrderedUnits As Integer
             Get

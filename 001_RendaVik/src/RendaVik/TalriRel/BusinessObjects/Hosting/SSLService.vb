@@ -11,14 +11,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Inherits ServiceHostingBase
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.SSLCertificate)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.SSLCertificate), "SSL Certificate", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "SSL Certificate"
-            End Get
-        End Property
 
         ''' <summary>
         ''' A certificate is issued for a domain.

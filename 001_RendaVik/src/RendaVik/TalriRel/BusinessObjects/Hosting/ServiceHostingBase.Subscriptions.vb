@@ -171,23 +171,35 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             End Sub
         End Class
 
+        Private ReadOnly _serviceName As String = "Hosting service"
+        Private ReadOnly _isSaaS As Boolean
+
+        ''' <summary>
+        ''' An order whose service type HostingTypeId names (the serialisers make orders this way).
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' An order of a service type: its package type, its name in responses and whether it is a hosted
+        ''' (SaaS) service that lives in a hosted organisation.
+        ''' </summary>
+        Protected Sub New(ByVal PackageTypeId As Integer, ByVal Name As String, ByVal SaaS As Boolean)
+            HostingTypeId = PackageTypeId
+            _serviceName = Name
+            _isSaaS = SaaS
+        End Sub
+
         ''' <summary>
         ''' The name of the service in responses, e.g. "Exchange Hosting".
         ''' </summary>
-        Protected Overridable ReadOnly Property ServiceName As String
+        Protected ReadOnly Property ServiceName As String
             Get
-                Return "Hosting service"
+                Return _serviceName
             End Get
         End Property
 
-        ''' <summary>
-        ''' The package type of the account the order makes, in invoice lines and the service queue.
-        ''' </summary>
-        Protected Overridable ReadOnly Property AccountPackageTypeId As Integer
-            Get
-                Return HostingTypeId
-            End Get
-        End Property
+
 
         ''' <summary>
         ''' The units ordered.
@@ -201,9 +213,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' <summary>
         ''' The order is of a hosted (SaaS) service that lives in a hosted organisation.
         ''' </summary>
-        Protected Overridable ReadOnly Property IsSaaS As Boolean
+        Protected ReadOnly Property IsSaaS As Boolean
             Get
-                Return False
+                Return _isSaaS
             End Get
         End Property
 
@@ -299,7 +311,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 Dim billedItem As Integer = SaveAccount(cmd, price, employee)
                 SaveServiceDetails(cmd, price)
                 invoiceId = Bill(cmd, price, billedItem, employee, billing, CBool(SendInvoiceEmail))
-                DBCore.ServiceHosting.InsertServiceJob(cmd, CompanyId, CustomerId, HostingId, AccountPackageTypeId, ProvisionAction, price.ItemId, price.BillingCycleId,
+                DBCore.ServiceHosting.InsertServiceJob(cmd, CompanyId, CustomerId, HostingId, HostingTypeId, ProvisionAction, price.ItemId, price.BillingCycleId,
                                                        employee, Comments, ToXml(), 1)
                 transaction.Commit()
             Catch ex As Exception
@@ -416,7 +428,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             Dim invoiceId As String = DBCore.Billing.InsertInvoice(Cmd, CompanyId, CustomerId, NewOrderInvoiceType, amount, tax.Type, tax.Rate, Date.Today, "0", SendEmail,
                                                                    Price.PGID, Comments, EmployeeId, True, tax.T2Type, tax.T2Rate, fromDate, False)
             DBCore.Billing.InsertInvoice_Log(Cmd, invoiceId, CompanyId, amount, "0", EmployeeId, "New subscription " & HostingId & ". " & Comments)
-            Dim lineId As String = DBCore.Billing.InsertInvoiceDetail(Cmd, invoiceId, CompanyId, HostingId, AccountPackageTypeId, BilledItem, shown(Price.SetupPrice),
+            Dim lineId As String = DBCore.Billing.InsertInvoiceDetail(Cmd, invoiceId, CompanyId, HostingId, HostingTypeId, BilledItem, shown(Price.SetupPrice),
                                                                       shown(unitPrice), Price.Discount, shown(unitPrice), shown(unitPrice), fromDate, toDate, False,
                                                                       Price.BillingCycleId, Price.SetupPrice > 0, 0, True, Price.Price, Price.Discount, unitPrice, unitPrice, units)
             DBCore.Billing.InsertInvoiceDetail_Log(Cmd, lineId, shown(unitPrice), Comments, EmployeeId, False)

@@ -19,14 +19,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Public Property PriceFreezed As Boolean
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.VPS)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.VPS), "VPS Hosting", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "VPS Hosting"
-            End Get
-        End Property
 
     End Class
 

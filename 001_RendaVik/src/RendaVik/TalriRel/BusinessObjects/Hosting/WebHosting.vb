@@ -10,14 +10,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Inherits ServiceHostingBase
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.WebHosting)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.WebHosting), "Web Hosting", False)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Web Hosting"
-            End Get
-        End Property
 
         ''' <summary>
         ''' A web site is hosted for a domain.

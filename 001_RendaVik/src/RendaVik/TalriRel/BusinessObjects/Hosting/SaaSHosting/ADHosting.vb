@@ -9,20 +9,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Inherits ServiceHostingBase
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.ActiveDirectory)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.ActiveDirectory), "Active Directory Hosting", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Active Directory Hosting"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 

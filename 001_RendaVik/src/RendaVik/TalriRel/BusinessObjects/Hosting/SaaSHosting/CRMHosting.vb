@@ -28,20 +28,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Public Property ServerId As Integer
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.CRM)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.CRM), "CRM Hosting", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "CRM Hosting"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 

@@ -9,20 +9,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Inherits ServiceHostingBase
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.Exchange)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.Exchange), "Exchange Hosting", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Exchange Hosting"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 

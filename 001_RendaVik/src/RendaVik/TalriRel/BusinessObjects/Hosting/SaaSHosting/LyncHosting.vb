@@ -8,20 +8,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Inherits ServiceHostingBase
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.Lync)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.Lync), "Skype for Business Hosting", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Skype for Business Hosting"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 

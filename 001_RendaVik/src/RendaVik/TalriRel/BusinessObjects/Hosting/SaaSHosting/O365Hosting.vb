@@ -32,20 +32,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Public Property MSAgreementTemplateId As String = String.Empty
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.Office365)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.Office365), "Microsoft 365", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "Microsoft 365"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
         ''' <summary>
         ''' The customer's acceptance of the Microsoft Customer Agreement, where the package's partner profile

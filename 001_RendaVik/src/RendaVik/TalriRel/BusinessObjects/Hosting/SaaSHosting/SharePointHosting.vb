@@ -23,20 +23,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Public Property AdminEmail As String = String.Empty
 
         Public Sub New()
-            HostingTypeId = CInt(Utility.Constants.PackageTypes.SharePoint)
+            MyBase.New(CInt(Utility.Constants.PackageTypes.SharePoint), "SharePoint Hosting", True)
         End Sub
-
-        Protected Overrides ReadOnly Property ServiceName As String
-            Get
-                Return "SharePoint Hosting"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsSaaS As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 
