@@ -11,6 +11,8 @@ FCGI_PORT=${FCGI_PORT:-9000}
 SQL_PORT=${SQL_PORT:-14330}
 LICENSE_PORT=${LICENSE_PORT:-14331}
 AGENT_PORT=${AGENT_PORT:-14332}
+KEYCLOAK_PORT=${KEYCLOAK_PORT:-14334}
+FIDO2_PORT=${FIDO2_PORT:-14335}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -21,6 +23,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$RUN/mail\"|" \
        -e "s|http://127.0.0.1:[0-9]*/activate|http://127.0.0.1:$LICENSE_PORT/activate|" \
        -e "s|\"RemoteAgentURL\" value=\"[^\"]*\"|\"RemoteAgentURL\" value=\"http://127.0.0.1:$AGENT_PORT/\"|" \
+       -e "s|\"PasswordlessAuthAppUrl\" value=\"[^\"]*\"|\"PasswordlessAuthAppUrl\" value=\"http://127.0.0.1:$FIDO2_PORT\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -39,6 +42,13 @@ echo $! > "$RUN/licenseserver.pid"
 nohup dotnet stubs/RemoteAgent/bin/Release/net10.0/RemoteAgent.dll --port "$AGENT_PORT" --store "$RUN/remoteagent.json" \
   --files "$RUN/remoteagent-files" > "$RUN/logs/remoteagent.log" 2>&1 &
 echo $! > "$RUN/remoteagent.pid"
+
+# The sign-in services' stand-ins: KeyCloak (realm "talrirel", client "talrirel") and the FIDO2 service.
+nohup dotnet stubs/KeyCloak/bin/Release/net10.0/KeyCloak.dll --port "$KEYCLOAK_PORT" --client talrirel:talrirel-kc-secret \
+  --user admin@talrirel.example:TalriRel-Admin1 > "$RUN/logs/keycloak.log" 2>&1 &
+echo $! > "$RUN/keycloak.pid"
+nohup dotnet stubs/Fido2/bin/Release/net10.0/Fido2.dll --port "$FIDO2_PORT" --store "$RUN/fido2.json" > "$RUN/logs/fido2.log" 2>&1 &
+echo $! > "$RUN/fido2.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &

@@ -2,8 +2,8 @@ Imports RendaVik.TalriRel.BusinessObjects
 Imports Xunit
 
 ''' <summary>
-''' Job C4, lock-out: LoginLockdownPolicyHelper as the login page drives it (check the account, then record a
-''' failed sign-in) under company policies of the tests' own.
+''' Job C4, lock-out: LoginLockdownPolicyHelper as the login page drives it (check the account, then the password
+''' with SystemSettings.Authenticate, then record a failed sign-in) under company policies of the tests' own.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class LoginLockdownTests
@@ -25,6 +25,20 @@ Public Class LoginLockdownTests
         Return CInt(_panel.Scalar("SELECT COUNT(*) FROM HB_tblFailedLoginAttempts WHERE Account = @p0", account))
     End Function
 
+    ''' <summary>A sign-in as the login page makes it: the lock-down first, then the password; a wrong one is recorded.</summary>
+    Private Shared Function SignIn(lockdown As LoginLockdownPolicyHelper, login As String, password As String) As String
+        Dim check = lockdown.ValidateLoginLockdownPolicy(login, "Admin", 1)
+        If check.IsLockedout Then
+            lockdown.MarkFailedLoginAttempt(login, 1, "Admin", check.LockedoutReason)
+            Return check.LockedoutReason
+        End If
+        Using account = RendaVik.TalriRel.DBCore.SystemSettings.Authenticate(login, password)
+            If account.Read() Then Return "EmployeeId " & account("EmployeeID").ToString()
+        End Using
+        lockdown.MarkFailedLoginAttempt(login, 1, "Admin", "InvalidPassword")
+        Return "InvalidPassword"
+    End Function
+
     <Fact>
     Public Sub FailedSignInsPastThePolicyLockTheAccountUntilThePeriodEnds()
         SetPolicy(1, True, False)
@@ -32,29 +46,26 @@ Public Class LoginLockdownTests
         Dim lockdown As New LoginLockdownPolicyHelper(1)
         Dim events As New List(Of LoginLockdownEventArgs)
         AddHandler lockdown.LoginLockdownEvent, Sub(sender, e) events.Add(e)
+        Const Admin = "admin@talrirel.example"
 
         For attempt = 1 To 3 ' a wrong password counts
-            Assert.False(lockdown.ValidateLoginLockdownPolicy("lena@example.test", "Admin", 71).IsLockedout)
-            lockdown.MarkFailedLoginAttempt("lena@example.test", 71, "Admin", "InvalidPassword")
+            Assert.Equal("InvalidPassword", SignIn(lockdown, Admin, "wrong-" & attempt))
         Next
         Assert.Equal({LoginLockdownLevels.Warning, LoginLockdownLevels.Error}, events.Select(Function(e) e.LockdownLevel).ToArray())
         Assert.Equal(1, events(0).RemainingAttempts)
-        Assert.Equal(1, _panel.Scalar("SELECT COUNT(*) FROM HB_tblLoginLockedoutAccounts WHERE Account = N'lena@example.test' AND CompanyId = 1 AND ClientIP = N'127.0.0.1' AND BrowserInfo LIKE '%Windows NT 10.%'"))
+        Assert.Equal(1, _panel.Scalar("SELECT COUNT(*) FROM HB_tblLoginLockedoutAccounts WHERE Account = @p0 AND CompanyId = 1 AND IsUnlocked = 0 " &
+                                      "AND ClientIP = N'127.0.0.1' AND BrowserInfo LIKE '%Windows NT 10.%'", Admin))
 
-        ' Locked: even the right password is refused, and the refusal itself is not counted.
-        Dim result = lockdown.ValidateLoginLockdownPolicy("lena@example.test", "Admin", 71)
-        Assert.True(result.IsLockedout)
-        Assert.Equal("LoginLockdownPolicyApplied", result.LockedoutReason)
-        lockdown.MarkFailedLoginAttempt("lena@example.test", 71, "Admin", result.LockedoutReason)
-        Assert.Equal(3, FailedCount("lena@example.test"))
+        ' Locked: the right password is refused too, and the refusal itself is not counted.
+        Assert.Equal("LoginLockdownPolicyApplied", SignIn(lockdown, Admin, "TalriRel-Admin1"))
+        Assert.Equal(3, FailedCount(Admin))
 
         ' 31 minutes on, the lock is lifted and counting starts again.
-        _panel.Execute("UPDATE HB_tblLoginLockedoutAccounts SET LockedAtDateTimeUtc = @p0 WHERE Account = N'lena@example.test'", Date.UtcNow.AddMinutes(-31))
-        Assert.False(lockdown.ValidateLoginLockdownPolicy("lena@example.test", "Admin", 71).IsLockedout)
-        Assert.Equal("UnblockAfterPolicyApplied", _panel.Scalar("SELECT UnlockReason FROM HB_tblLoginLockedoutAccounts WHERE Account = N'lena@example.test'"))
-        lockdown.MarkFailedLoginAttempt("lena@example.test", 71, "Admin", "InvalidPassword")
+        _panel.Execute("UPDATE HB_tblLoginLockedoutAccounts SET LockedAtDateTimeUtc = @p0 WHERE Account = @p1", Date.UtcNow.AddMinutes(-31), Admin)
+        Assert.Equal("InvalidPassword", SignIn(lockdown, Admin, "wrong-4"))
+        Assert.Equal("UnblockAfterPolicyApplied", _panel.Scalar("SELECT UnlockReason FROM HB_tblLoginLockedoutAccounts WHERE Account = @p0", Admin))
         Assert.Equal(2, events.Count)
-        Assert.False(lockdown.ValidateLoginLockdownPolicy("lena@example.test", "Admin", 71).IsLockedout)
+        Assert.Equal("EmployeeId 1", SignIn(lockdown, Admin, "TalriRel-Admin1"))
     End Sub
 
     <Theory>
