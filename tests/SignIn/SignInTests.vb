@@ -146,6 +146,10 @@ Public Class SignInTests
         Dim second = AdminRequest()
         second.Context.Request.Cookies.Add(first.Context.Response.Cookies("TalriRel_Locale"))
         Assert.Equal("3|de-de|fr-fr|,|.|0.000,00", Helper.GetLocaleStringFromCookie())
+        second.Session("Locale") = Helper.GetLocaleStringFromCookie()
+        Dim dateInfo = Helper.UpdateLocaleDateInfoInCookie()
+        Assert.Equal("dd.MM.yyyy", JObject.Parse(dateInfo)("pattern").ToString())
+        Assert.Equal(dateInfo, Text.Encoding.GetEncoding(28591).GetString(Convert.FromBase64String(second.Context.Response.Cookies("LocaleDateInfo").Value)))
     End Sub
 
     <Fact>
