@@ -69,7 +69,7 @@ echo $! > "$RUN/paymentgateways.pid"
 nohup dotnet stubs/KeyCloak/bin/Release/net10.0/KeyCloak.dll --port "$KEYCLOAK_PORT" --client talrirel:talrirel-kc-secret \
   --user admin@talrirel.example:TalriRel-Admin1 > "$RUN/logs/keycloak.log" 2>&1 &
 echo $! > "$RUN/keycloak.pid"
-nohup dotnet stubs/Fido2/bin/Release/net10.0/Fido2.dll --port "$FIDO2_PORT" --store "$RUN/fido2.json" > "$RUN/logs/fido2.log" 2>&1 &
+nohup dotnet stubs/Fido2/bin/Release/net10.0/Fido2.dll --port "$FIDO2_PORT" --data "$RUN/fido2.json" > "$RUN/logs/fido2.log" 2>&1 &
 echo $! > "$RUN/fido2.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \

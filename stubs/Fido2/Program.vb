@@ -8,129 +8,60 @@
 '   POST /makeCredential     {"attestationResponse", "options", "browserInfo", "rp"}
 '   POST /assertionOptions?username&userVerification&rp
 '   POST /makeAssertion      {"assertionResponse", "options", "rp"}
-' Answers are JSON with "status" ("ok" or "error") and "errorMessage"; a malformed request gets HTTP 400.
+' Answers are JSON with "status" ("ok" or "error") and "errorMessage"; a malformed request gets HTTP 400. The HTTP front
+' is the one the small stand-ins share (stubs/HttpStandIn).
 
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Text.Json
 Imports System.Text.Json.Nodes
-Imports System.Threading
 
 ''' <summary>
-''' The stand-in's entry point, HTTP front and relying-party checks.
+''' The stand-in's calls and relying-party checks.
 ''' </summary>
 ''' <remarks>
-''' Usage: Fido2 --port N --store FILE [--parent-pid N]. --port 0 takes any free port; FILE keeps the registered
-''' credentials (made when missing). The first line on standard output is "listening on 127.0.0.1:PORT, store FILE".
+''' Usage: Fido2 --port N --data FILE [--parent-pid N]. --port 0 takes any free port; FILE keeps the registered
+''' credentials (made when missing). The first line on standard output is "Fido2 listening on 127.0.0.1:PORT".
 ''' </remarks>
 Public Module Program
 
-    Private ReadOnly Lock As New Object
     Private ReadOnly Challenges As New HashSet(Of String)
     Private _storePath As String
     Private _credentials As JsonArray
 
     Public Function Main(args As String()) As Integer
-        Dim port As Integer? = Nothing, parentPid As Integer? = Nothing
-        Try
-            For i = 0 To args.Length - 1 Step 2
-                Select Case args(i)
-                    Case "--port" : port = Integer.Parse(args(i + 1))
-                    Case "--store" : _storePath = Path.GetFullPath(args(i + 1))
-                    Case "--parent-pid" : parentPid = Integer.Parse(args(i + 1))
-                    Case Else : Throw New ArgumentException($"unknown argument {args(i)}")
-                End Select
-            Next
-            If port Is Nothing OrElse _storePath Is Nothing Then Throw New ArgumentException("--port and --store are needed")
-        Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is IndexOutOfRangeException
-            Console.Error.WriteLine($"Fido2: {ex.Message}")
-            Console.Error.WriteLine("usage: Fido2 --port N --store FILE [--parent-pid N]")
-            Return 2
-        End Try
-        _credentials = If(File.Exists(_storePath), JsonNode.Parse(File.ReadAllText(_storePath)).AsArray(), New JsonArray())
-
-        Dim listener As TcpListener = New TcpListener(IPAddress.Loopback, port.Value)
-        listener.Start()
-        Console.WriteLine($"listening on 127.0.0.1:{CType(listener.LocalEndpoint, IPEndPoint).Port}, store {_storePath}")
-        Console.Out.Flush()
-        If parentPid IsNot Nothing Then WatchParent(parentPid.Value)
-        Do
-            Dim client = listener.AcceptTcpClient()
-            ThreadPool.QueueUserWorkItem(Sub(state) Serve(client))
-        Loop
+        Return HttpStandIn.Run("Fido2", args, AddressOf Load, AddressOf Handle)
     End Function
 
-#Region "HTTP"
-    ''' <summary>Reads one HTTP/1.1 request (request line, headers, body of Content-Length) and answers it.</summary>
-    Private Sub Serve(client As TcpClient)
-        Using connection As TcpClient = client, stream As NetworkStream = client.GetStream()
-            Try
-                Dim requestLine = ReadLine(stream)
-                Dim length = 0, expectsContinue = False
-                Do
-                    Dim header = ReadLine(stream)
-                    If header.Length = 0 Then Exit Do
-                    If header.StartsWith("Content-Length:", StringComparison.OrdinalIgnoreCase) Then length = Integer.Parse(header.Substring(15).Trim())
-                    If header.StartsWith("Expect:", StringComparison.OrdinalIgnoreCase) AndAlso header.Contains("100-continue") Then expectsContinue = True
-                Loop
-                If expectsContinue Then
-                    Dim goOn = Encoding.ASCII.GetBytes("HTTP/1.1 100 Continue" & vbCrLf & vbCrLf)
-                    stream.Write(goOn, 0, goOn.Length)
-                End If
-                Dim body(length - 1) As Byte
-                Dim read = 0
-                While read < length
-                    Dim n = stream.Read(body, read, length - read)
-                    If n = 0 Then Exit While
-                    read += n
-                End While
-                Dim parts = requestLine.Split(" "c)
-                Dim target As New Uri("http://127.0.0.1" & parts(1))
-                Dim status = 200, answer As JsonObject
-                Try
-                    answer = Handle(parts(0), target, Encoding.UTF8.GetString(body))
-                Catch ex As Exception When TypeOf ex Is JsonException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is NullReferenceException
-                    status = 400
-                    answer = New JsonObject From {{"error", "invalid_request"}, {"error_description", ex.Message}}
-                End Try
-                Console.WriteLine($"{DateTime.Now:s} {parts(0)} {target.AbsolutePath} -> {status} {answer("status")} {answer("errorMessage")}")
-                Dim bytes = Encoding.UTF8.GetBytes(answer.ToJsonString())
-                Dim head = Encoding.ASCII.GetBytes($"HTTP/1.1 {status} {If(status = 200, "OK", "Bad Request")}{vbCrLf}Content-Type: application/json; charset=utf-8{vbCrLf}Content-Length: {bytes.Length}{vbCrLf}Connection: close{vbCrLf}{vbCrLf}")
-                stream.Write(head, 0, head.Length)
-                stream.Write(bytes, 0, bytes.Length)
-            Catch ex As IOException
-                ' The client went away.
-            End Try
-        End Using
+    Private Sub Load(given As String)
+        If given Is Nothing Then Throw New ArgumentException("--data FILE (the credentials' store) is needed")
+        _storePath = given
+        _credentials = If(File.Exists(_storePath), JsonNode.Parse(File.ReadAllText(_storePath)).AsArray(), New JsonArray())
     End Sub
 
-    Private Function ReadLine(stream As Stream) As String
-        Dim line As New StringBuilder
-        Do
-            Dim b = stream.ReadByte()
-            If b < 0 OrElse b = 10 Then Exit Do
-            If b <> 13 Then line.Append(ChrW(b))
-        Loop
-        Return line.ToString()
-    End Function
-
-    Private Function Handle(method As String, target As Uri, body As String) As JsonObject
-        If method <> "POST" Then Throw New InvalidOperationException("Send requests with POST.")
-        Dim query = Web.HttpUtility.ParseQueryString(target.Query)
-        SyncLock Lock
-            Select Case target.AbsolutePath.TrimEnd("/"c).Split("/"c).Last()
+    ''' <summary>Answers one call (the front serves one at a time); a malformed request is refused with HTTP 400.</summary>
+    Private Function Handle(request As HttpListenerRequest) As JsonNode
+        If request.HttpMethod <> "POST" Then Throw New StandInError(405, "MethodNotAllowed", "Send requests with POST.")
+        Dim body As String
+        Using reader As New StreamReader(request.InputStream, Encoding.UTF8)
+            body = reader.ReadToEnd()
+        End Using
+        Dim query = request.QueryString
+        Try
+            Select Case request.Url.AbsolutePath.TrimEnd("/"c).Split("/"c).Last()
                 Case "makeCredentialOptions" : Return CredentialOptions(query)
                 Case "makeCredential" : Return MakeCredential(JsonNode.Parse(body).AsObject())
                 Case "assertionOptions" : Return AssertionOptions(query)
                 Case "makeAssertion" : Return MakeAssertion(JsonNode.Parse(body).AsObject())
-                Case Else : Throw New InvalidOperationException($"No such call: {target.AbsolutePath}")
+                Case Else : Throw New StandInError(404, "NotFound", $"No such call: {request.Url.AbsolutePath}")
             End Select
-        End SyncLock
+        Catch ex As Exception When TypeOf ex Is JsonException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is ArgumentException OrElse
+                                   TypeOf ex Is NullReferenceException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidDataException OrElse TypeOf ex Is InvalidCastException
+            Throw New StandInError(400, "InvalidRequest", ex.Message)
+        End Try
     End Function
-#End Region
 
 #Region "Registration"
     ''' <summary>The options for creating a credential: a new challenge, the relying party, the user and the keys accepted.</summary>
@@ -317,22 +248,6 @@ Public Module Program
         Return Convert.FromBase64String(s.PadRight(s.Length + (4 - s.Length Mod 4) Mod 4, "="c))
     End Function
 
-    ''' <summary>Ends the program when the process that started it has ended.</summary>
-    Private Sub WatchParent(pid As Integer)
-        Dim watcher As New Thread(
-            Sub()
-                Do
-                    Thread.Sleep(1000)
-                    Try
-                        If Process.GetProcessById(pid).HasExited Then Exit Do
-                    Catch ex As ArgumentException
-                        Exit Do
-                    End Try
-                Loop
-                Environment.Exit(0)
-            End Sub) With {.IsBackground = True}
-        watcher.Start()
-    End Sub
 #End Region
 
 End Module
