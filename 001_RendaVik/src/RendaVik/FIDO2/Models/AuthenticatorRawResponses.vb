@@ -3,20 +3,14 @@ Imports Newtonsoft.Json
 Namespace RendaVik.FIDO2.Models
 
     ''' <summary>
-    ''' A credential as the browser's WebAuthn call returns it (PublicKeyCredential), with its binary fields as
-    ''' the page sends them: base64url text. The panel hands it on to the sign-in service under the WebAuthn names.
+    ''' A public-key credential as the browser's WebAuthn API returns it, with its binary fields in
+    ''' base64url text. The panel passes it on to the passwordless sign-in service unchanged.
     ''' </summary>
     Public MustInherit Class AuthenticatorRawResponse
 
-        ''' <summary>
-        ''' The credential's id (base64url).
-        ''' </summary>
         <JsonProperty("id")>
         Public Property Id As String
 
-        ''' <summary>
-        ''' The credential's id as bytes (base64url).
-        ''' </summary>
         <JsonProperty("rawId")>
         Public Property RawId As String
 
@@ -24,18 +18,12 @@ Namespace RendaVik.FIDO2.Models
         ''' "public-key".
         ''' </summary>
         <JsonProperty("type")>
-        Public Property Type As String = "public-key"
-
-        ''' <summary>
-        ''' The client extension results, if any.
-        ''' </summary>
-        <JsonProperty("extensions", NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property Extensions As Dictionary(Of String, Object)
+        Public Property Type As String
 
     End Class
 
     ''' <summary>
-    ''' A new credential (navigator.credentials.create): the authenticator's attestation.
+    ''' The credential a browser created when an authenticator was registered.
     ''' </summary>
     Public Class AuthenticatorAttestationRawResponse
         Inherits AuthenticatorRawResponse
@@ -43,23 +31,20 @@ Namespace RendaVik.FIDO2.Models
         <JsonProperty("response")>
         Public Property Response As AttestationResponse
 
-        ''' <summary>
-        ''' The attestation object (CBOR, base64url) and the client data the browser signed (JSON, base64url).
-        ''' </summary>
         Public Class AttestationResponse
 
             <JsonProperty("attestationObject")>
             Public Property AttestationObject As String
 
             <JsonProperty("clientDataJSON")>
-            Public Property ClientDataJSON As String
+            Public Property ClientDataJson As String
 
         End Class
 
     End Class
 
     ''' <summary>
-    ''' A sign-in with a credential (navigator.credentials.get): the authenticator's signed assertion.
+    ''' The assertion a browser made when the user signed in with an authenticator.
     ''' </summary>
     Public Class AuthenticatorAssertionRawResponse
         Inherits AuthenticatorRawResponse
@@ -67,10 +52,6 @@ Namespace RendaVik.FIDO2.Models
         <JsonProperty("response")>
         Public Property Response As AssertionResponse
 
-        ''' <summary>
-        ''' The authenticator data, its signature over that data and the client data's hash, the client data (JSON)
-        ''' and the user handle, each base64url.
-        ''' </summary>
         Public Class AssertionResponse
 
             <JsonProperty("authenticatorData")>
@@ -80,9 +61,9 @@ Namespace RendaVik.FIDO2.Models
             Public Property Signature As String
 
             <JsonProperty("clientDataJSON")>
-            Public Property ClientDataJSON As String
+            Public Property ClientDataJson As String
 
-            <JsonProperty("userHandle", NullValueHandling:=NullValueHandling.Ignore)>
+            <JsonProperty("userHandle")>
             Public Property UserHandle As String
 
         End Class
