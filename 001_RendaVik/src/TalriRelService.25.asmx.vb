@@ -9,6 +9,8 @@ Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.Utility
 Imports O365Admin = RendaVik.O365.DataModels.Admin
 Imports System.Xml
+Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
@@ -272,7 +274,7 @@ Partial Public Class TalriRelService
                 _custContact.PrimaryEmail = _rsp("email")
                 ' A complex password of the company's minimum length is always generated. It is
                 ' used only when "password" is absent or empty.
-                Dim _newPass As String = Utility.GetComplexPassword(Helper.GetMinimumPasswordLength(MPHeader.CompanyId))
+                Dim _newPass As String = Utility.GetComplexPassword(Helper.GetMinimumPasswordLength(MPHeader.CompanyId, CStr(0), CStr(0)))
                 _custContact.PassportPassword = If(_rsp.ContainsKey("password") AndAlso Not String.IsNullOrEmpty(_rsp("password")), _rsp("password"), _newPass)
                 ' The state value also goes into Province.
                 _custContact.Province = _rsp("state")

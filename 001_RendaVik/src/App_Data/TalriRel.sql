@@ -532,13 +532,28 @@ CREATE TABLE HB_tblCustomers (
 GO
 
 -- A customer's contacts. PrimaryEmail is stored encrypted in lower case (DBCore.SystemSettings.EncryptLogin):
--- a contact signs in with it.
+-- a contact signs in with it (if IsLoginAllowed) and PassportPassword (Utility.Encrypt). WHMCSId: the billing
+-- system's (WHMCS) contact id (0: none).
 CREATE TABLE HB_tblCustomerContacts (
     ContactId INT IDENTITY(1,1) PRIMARY KEY,
     CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL DEFAULT 0,
     FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
     LastName NVARCHAR(100) NOT NULL DEFAULT N'',
     PrimaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    PassportPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsLoginAllowed BIT NOT NULL DEFAULT 0,
+    Address1 NVARCHAR(400) NOT NULL DEFAULT N'',
+    Address2 NVARCHAR(400) NOT NULL DEFAULT N'',
+    City NVARCHAR(100) NOT NULL DEFAULT N'',
+    State NVARCHAR(100) NOT NULL DEFAULT N'',
+    Province NVARCHAR(100) NOT NULL DEFAULT N'',
+    Zip NVARCHAR(20) NOT NULL DEFAULT N'',
+    CountryId INT NOT NULL DEFAULT 0,
+    Phone NVARCHAR(50) NOT NULL DEFAULT N'',
+    Mobile NVARCHAR(50) NOT NULL DEFAULT N'',
+    Fax NVARCHAR(50) NOT NULL DEFAULT N'',
+    WHMCSId INT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -594,6 +609,7 @@ CREATE TABLE HB_tblPackages (
     CountryID INT NOT NULL DEFAULT 0,
     LocaleID INT NOT NULL DEFAULT 0,
     PartnerProfileID INT NOT NULL DEFAULT 0,
+    WHMCS_ProdId INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
@@ -923,6 +939,18 @@ CREATE TABLE HB_tblSubscriptions (
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
     UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The billing system's (WHMCS) services and the panel accounts they stand for: WHMCSHostingId the WHMCS service
+-- (or add-on) id, MPHostingId the subscription (HB_tblSubscriptions.Id) or, for MPHostingTypeId 15, the sold add-on.
+CREATE TABLE HB_tblWHMCSToMPHostings (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    WHMCSHostingId INT NOT NULL,
+    MPHostingId INT NOT NULL,
+    MPHostingTypeId INT NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 
