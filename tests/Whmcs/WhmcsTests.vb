@@ -1,0 +1,88 @@
+Imports System.Xml
+Imports RendaVik.TalriRel.BusinessObjects
+Imports RendaVik.TalriRel.BusinessObjects.Constants
+Imports Xunit
+
+''' <summary>
+''' Jobs A23 and A24 through TalriRelService as a WHMCS module calls it: the key/value arrays it sends, the
+''' seeded API user's MPHeader; customer WHMCS client 501 of company 1.
+''' </summary>
+<Collection(PanelFixture.Collection)>
+Public Class WhmcsTests
+    Implements IClassFixture(Of WhmcsFixture)
+
+    Private ReadOnly _db As WhmcsFixture
+    Private Shared _customerId As String
+
+    Public Sub New(db As WhmcsFixture)
+        _db = db
+        If _customerId Is Nothing Then
+            Dim created = _db.Service().CreateCustomer(New Customer With {.FirstName = "Wendy", .LastName = "Hm", .PassportLogin = "wendy@example.test",
+                                                        .PassportPassword = "Pw-wendy1", .WHMCS_UserId = 501, .Country = New CountryInfo With {.CountryISOCode = "NL"}})
+            Assert.True(created.ResponseStatus, created.ResponseMessage)
+            _customerId = created.AssociatedKey
+        End If
+    End Sub
+
+    ''' <summary>The key/value array a WHMCS module sends (as XmlNode()).</summary>
+    Private Shared Function Params(ParamArray pairs As String()) As XmlNode()
+        Dim doc As New XmlDocument()
+        Dim items As New List(Of XmlNode)
+        For i = 0 To pairs.Length - 1 Step 2
+            Dim item = doc.CreateElement("item")
+            item.AppendChild(doc.CreateElement("key")).InnerText = pairs(i)
+            item.AppendChild(doc.CreateElement("value")).InnerText = pairs(i + 1)
+            items.Add(item)
+        Next
+        Return items.ToArray()
+    End Function
+
+    Private Shared Function Contact(userId As String, contactId As String, first As String, email As String, ParamArray extra As String()) As XmlNode()
+        Return Params({"userid", userId, "contactid", contactId, "firstname", first, "lastname", "Contact", "address1", "Main St 1", "address2", "",
+                       "state", "NH", "postcode", "1011AA", "city", "Amsterdam", "country", "NL", "phonenumber", "+31.201234567", "email", email}.Concat(extra).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub AContactIsAddedGivenAPasswordAndDeleted()
+        Assert.Null(_db.Service().AddWHMCSContact(Contact("501", "71", "Carl", "carl@example.test", "password", "Carl-Pass1")))
+        Dim added = CustomerContact.GetByWHMCSId(1, 71)
+        Assert.Equal(CInt(_customerId), added.CustomerId)
+        Assert.Equal("NL", added.Country.CountryISOCode)
+
+        Assert.True(_db.Service().UpdateWHMCSContactChangePassword(Params("contactid", "71", "password", "New-Pass2")).ResponseStatus)
+        Assert.Equal(RendaVik.TalriRel.Utility.Utility.Encrypt("New-Pass2"), _db.Scalar("SELECT PassportPassword FROM HB_tblCustomerContacts WHERE WHMCSId = 71"))
+
+        Assert.True(_db.Service().DeleteWHMCSContact(Params("contactid", "71")).ResponseStatus)
+        Assert.Throws(Of DataException)(Function() CustomerContact.GetByWHMCSId(1, 71))
+    End Sub
+
+    <Fact>
+    Public Sub AContactOfAnUnknownWHMCSUserOrOfAnotherCompanyIsRefused()
+        Dim unknown = _db.Service().AddWHMCSContact(Contact("999", "72", "Nobody", "nobody@example.test", "password", "Pw-nobody1"))
+        Assert.False(unknown.ResponseStatus)
+        Assert.Equal(ResponseCodes.whmcs_invalid_credentials, unknown.ResponseCode)
+        Assert.Equal(ResponseCodes.whmcs_error_in_contact_search,
+                     _db.Service().UpdateWHMCSContactChangePassword(Params("contactid", "72", "password", "Pw-2")).ResponseCode)
+        Assert.False(_db.Service(password:="wrong").AddWHMCSContact(Contact("501", "73", "Eve", "eve@example.test")).ResponseStatus)
+    End Sub
+
+    <Fact>
+    Public Sub AWHMCSServiceSwitchesPackageOnlyWithinItsCompanyAndServiceType()
+        _db.Execute("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName, WHMCS_ProdId) VALUES (1, 19, N'VPS S', 0), (1, 19, N'VPS L', 77), (1, 16, N'Mail', 78), (2, 19, N'Other', 79)")
+        Dim small = CInt(_db.Scalar("SELECT PackageId FROM HB_tblPackages WHERE PackageName = N'VPS S'"))
+        Dim large = CInt(_db.Scalar("SELECT PackageId FROM HB_tblPackages WHERE WHMCS_ProdId = 77"))
+        _db.Execute("INSERT INTO HB_tblPackagePrices (PackageId, CycleId, Price) VALUES (@p0, 4, 10)", large)
+        _db.Execute("INSERT INTO HB_tblSoldPackages (PackageId, CustomerId, CompanyId, CycleId) VALUES (@p0, @p1, 1, 4)", small, CInt(_customerId))
+        _db.Execute("INSERT INTO HB_tblSubscriptions (PackageTypeId, SoldPackageId, CustomerId, CompanyId) VALUES (19, (SELECT MAX(SoldPackageId) FROM HB_tblSoldPackages), @p0, 1)", CInt(_customerId))
+        _db.Execute("INSERT INTO HB_tblWHMCSToMPHostings (CompanyId, WHMCSHostingId, MPHostingId, MPHostingTypeId) VALUES (1, 9001, (SELECT MAX(Id) FROM HB_tblSubscriptions), 19), (2, 9002, 1, 19)")
+
+        Dim switched = _db.Service().SwitchWHMCSSubscriptionPackage("9001", "77")
+        Assert.True(switched.ResponseStatus, switched.ResponseMessage)
+        Assert.Equal(large, CInt(_db.Scalar("SELECT PackageId FROM HB_tblServiceQueue WHERE QueueId = @p0 AND CycleId = 4", CInt(switched.AssociatedKey))))
+
+        Assert.Equal(ResponseCodes.FIELD_MISMATCHED, _db.Service().SwitchWHMCSSubscriptionPackage("9001", "78").ResponseCode)
+        Assert.Equal(ResponseCodes.Product_not_found, _db.Service().SwitchWHMCSSubscriptionPackage("9001", "79").ResponseCode)
+        Assert.Equal(ResponseCodes.whmcs_account_not_found_in_mp, _db.Service().SwitchWHMCSSubscriptionPackage("9002", "77").ResponseCode)
+        Assert.Equal("Hello PHP from ASP.Net ", _db.Service().SayHelloToPHP("9001", "example.test", "501", Params("a", "1"), Params()))
+    End Sub
+End Class
