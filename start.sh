@@ -15,6 +15,8 @@ REGISTRAR_PORT=${REGISTRAR_PORT:-14334}
 IP2COUNTRY_PORT=${IP2COUNTRY_PORT:-14335}
 CSP_PORT=${CSP_PORT:-14336}
 PAYMENT_PORT=${PAYMENT_PORT:-14333}
+KEYCLOAK_PORT=${KEYCLOAK_PORT:-14337}
+FIDO2_PORT=${FIDO2_PORT:-14338}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -29,6 +31,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
        -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
        -e "s#http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/#http://127.0.0.1:$PAYMENT_PORT/\1/#" \
+       -e "s|\"PasswordlessAuthAppUrl\" value=\"[^\"]*\"|\"PasswordlessAuthAppUrl\" value=\"http://127.0.0.1:$FIDO2_PORT\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
 # SQL Server stand-in; the database is made from the schema and seed the first time.
@@ -62,6 +65,12 @@ echo $! > "$RUN/cspcatalogue.pid"
 nohup dotnet stubs/PaymentGateways/bin/Release/net10.0/PaymentGateways.dll --port "$PAYMENT_PORT" --store "$RUN/payments.json" \
   > "$RUN/logs/paymentgateways.log" 2>&1 &
 echo $! > "$RUN/paymentgateways.pid"
+# The sign-in services' stand-ins: KeyCloak (realm "talrirel", client "talrirel") and the FIDO2 service.
+nohup dotnet stubs/KeyCloak/bin/Release/net10.0/KeyCloak.dll --port "$KEYCLOAK_PORT" --client talrirel:talrirel-kc-secret \
+  --user admin@talrirel.example:TalriRel-Admin1 > "$RUN/logs/keycloak.log" 2>&1 &
+echo $! > "$RUN/keycloak.pid"
+nohup dotnet stubs/Fido2/bin/Release/net10.0/Fido2.dll --port "$FIDO2_PORT" --data "$RUN/fido2.json" > "$RUN/logs/fido2.log" 2>&1 &
+echo $! > "$RUN/fido2.pid"
 
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$RUN/site" \
   --socket=tcp:127.0.0.1:$FCGI_PORT --printlog --loglevels=Standard > "$RUN/logs/fcgi.log" 2>&1 &
