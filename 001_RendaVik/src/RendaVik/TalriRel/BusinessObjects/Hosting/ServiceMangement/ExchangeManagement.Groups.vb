@@ -61,10 +61,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             For Each row As DataRow In DBCore.Exchange2007.HMC40.GetDistributionLists(org.OrganizationId, Name, EmailAddress).Rows
                 Dim path As String = row("LDAPGroup").ToString()
                 Dim server As JObject = servers.Find(Function(s) String.Equals(RemoteServer.RemoteServerClient.TextOf(s, "id"), path, StringComparison.OrdinalIgnoreCase))
-                Dim manager As List(Of String) = AddressesOf(recipients, {RemoteServer.RemoteServerClient.TextOf(server, "managedBy")})
                 result.Add(New DistributionList With {
                     .DisplayName = row("DistListName").ToString(), .EmailAddress = row("EmailAddress").ToString(),
-                    .DistributionListType = CType(CInt(row("DistributionListType")), ListType), .ManagedBy = If(manager.Count > 0, manager(0), String.Empty),
+                    .DistributionListType = CType(CInt(row("DistributionListType")), ListType),
+                    .ManagedBy = AddressOfDN(recipients, RemoteServer.RemoteServerClient.TextOf(server, "managedBy")),
                     .RequireSenderAuthentication = CBool(row("RequireSenderAuthentication")),
                     .Members = AddressesOf(recipients, TextList(server, "members")).ToArray()})
             Next
@@ -270,10 +270,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         Public Shared Function GetGroupAdvancedSettings(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal GroupEmail As String) As GroupAdvancedSettings
             Dim org As OrganizationContext = OpenOrganization(OrganizationId, CompanyId)
             Dim server As JObject = ServerGroup(org, OpenGroup(org, GroupEmail))
-            Dim manager As List(Of String) = AddressesOf(LoadRecipients(org), {RemoteServer.RemoteServerClient.TextOf(server, "managedBy")})
             Return New GroupAdvancedSettings With {
                 .DisplayName = RemoteServer.RemoteServerClient.TextOf(server, "displayName"), .Notes = RemoteServer.RemoteServerClient.TextOf(server, "notes"),
-                .ManagedBy = If(manager.Count > 0, manager(0), String.Empty), .HiddenFromAddressLists = Flag(server, "hiddenFromAddressLists"),
+                .ManagedBy = AddressOfDN(LoadRecipients(org), RemoteServer.RemoteServerClient.TextOf(server, "managedBy")), .HiddenFromAddressLists = Flag(server, "hiddenFromAddressLists"),
                 .RequireSenderAuthentication = Flag(server, "requireSenderAuthenticationEnabled"), .MaxReceiveSizeKB = Number(server, "maxReceiveSize")}
         End Function
 

@@ -144,10 +144,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         Public Shared Function GetMailboxForwarding(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal MailboxUPN As String) As Forwarding
             Dim org As OrganizationContext = OpenOrganization(OrganizationId, CompanyId)
             Dim mailbox As JObject = ServerMailbox(org, OpenMailbox(org, MailboxUPN))
-            Dim target As List(Of String) = AddressesOf(LoadRecipients(org), {RemoteServer.RemoteServerClient.TextOf(mailbox, "forwardingAddress")})
+            Dim target As String = AddressOfDN(LoadRecipients(org), RemoteServer.RemoteServerClient.TextOf(mailbox, "forwardingAddress"))
             Return New Forwarding With {
-                .ForwardingEnabled = target.Count > 0, .ForwardTo = If(target.Count > 0, target(0), String.Empty),
-                .DeliverToMailboxAndForward = target.Count > 0 AndAlso Flag(mailbox, "deliverToMailboxAndForward")}
+                .ForwardingEnabled = target.Length > 0, .ForwardTo = target,
+                .DeliverToMailboxAndForward = target.Length > 0 AndAlso Flag(mailbox, "deliverToMailboxAndForward")}
         End Function
 
         ''' <summary>

@@ -214,6 +214,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
+        ''' The primary address of the recipient at an LDAP path, or an empty string (no recipient there).
+        ''' </summary>
+        Friend Shared Function AddressOfDN(ByVal Recipients As List(Of Recipient), ByVal DN As String) As String
+            Return AddressesOf(Recipients, {DN}).DefaultIfEmpty(String.Empty).First()
+        End Function
+
+        ''' <summary>
         ''' The LDAP paths of the recipients of the addresses; an unknown address throws ArgumentException.
         ''' </summary>
         Friend Shared Function DNsOf(ByVal Recipients As List(Of Recipient), ByVal Addresses As IEnumerable(Of String)) As JArray
