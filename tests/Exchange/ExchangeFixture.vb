@@ -9,13 +9,14 @@ Imports Xunit
 ''' of the hosted domain hosted.example: customer Contoso (601) of company 1 with a hosted organisation, an Exchange
 ''' subscription without mailbox limit and one of two user mailboxes, and customer Fabrikam (602) of company 2 with
 ''' its own; the Exchange organisations "contoso" (contoso.example), "contoso-small" (small.contoso.example) and
-''' "fabrikam" (fabrikam.example) are added through ExchangeManagement.
+''' "fabrikam" (fabrikam.example, by company 2's back end) are added. The API user of company 1 calls the
+''' service (ApiFixture.Service).
 ''' </summary>
 Public Class ExchangeFixture
-    Inherits PanelFixture
+    Inherits ApiFixture
     Implements IDisposable
 
-    Public Const Password = "Mailbox-Pass-12"
+    Public Const MailboxPassword = "Mailbox-Pass-12"
     Private ReadOnly _store As String = Path.Combine(Path.GetTempPath(), "talrirel-agent-" & Guid.NewGuid().ToString("N") & ".json")
 
     ''' <summary>The servers' agent.</summary>
@@ -23,7 +24,6 @@ Public Class ExchangeFixture
     Public ReadOnly Property Contoso As Integer
     Public ReadOnly Property ContosoSmall As Integer
     Public ReadOnly Property Fabrikam As Integer
-    Public ReadOnly Property ContosoHostedOrg As Integer = 1
 
     Public Sub New()
         Agent = New StandInProcess("remote agent stand-in", StandInProcess.BuiltDll("RemoteAgent"), $"--store ""{_store}""")
@@ -43,14 +43,12 @@ Public Class ExchangeFixture
                 "INSERT INTO HB_tblSoldPackages (PackageId, CustomerId, CompanyId) VALUES (1, 601, 1), (2, 601, 1), (1, 602, 2); " &
                 "INSERT INTO HB_tblSubscriptions (PackageTypeId, SoldPackageId, CustomerId, CompanyId, SubscriptionName) VALUES " &
                 "(16, 1, 601, 1, N'Contoso mail'), (16, 2, 601, 1, N'Contoso small'), (16, 3, 602, 2, N'Fabrikam mail')")
-        _Contoso = AddOrganization("contoso", "contoso.example", 1, 1, 1)
-        _ContosoSmall = AddOrganization("contoso-small", "small.contoso.example", 2, 1, 1)
-        _Fabrikam = AddOrganization("fabrikam", "fabrikam.example", 3, 2, 2)
+        _Contoso = Added(Service().AddExchangeOrganization(New ExchangeManagement.ExchangeOrganization With {.OrganizationName = "contoso", .DefaultDomain = "contoso.example"}, 1))
+        _ContosoSmall = Added(Service().AddExchangeOrganization(New ExchangeManagement.ExchangeOrganization With {.OrganizationName = "contoso-small", .DefaultDomain = "small.contoso.example"}, 2))
+        _Fabrikam = Added(ExchangeManagement.AddExchangeOrganization(New ExchangeManagement.ExchangeOrganization With {.OrganizationName = "fabrikam", .DefaultDomain = "fabrikam.example"}, 3, 2, "audit"))
     End Sub
 
-    Private Function AddOrganization(name As String, domain As String, hostingId As Integer, hostedOrgId As Integer, companyId As Integer) As Integer
-        Dim response = ExchangeManagement.AddExchangeOrganization(New ExchangeManagement.ExchangeOrganization With {
-            .OrganizationName = name, .DefaultDomain = domain, .HostedOrgId = hostedOrgId}, hostingId, companyId, "audit")
+    Private Shared Function Added(response As ResponseArguments) As Integer
         Assert.True(response.ResponseStatus, response.ResponseMessage)
         Return CInt(response.AssociatedKey)
     End Function
@@ -63,9 +61,8 @@ Public Class ExchangeFixture
     ''' <summary>Adds a user mailbox alias@contoso.example to organisation "contoso" (of company 1) and returns its UPN.</summary>
     Public Function AddMailbox([alias] As String, Optional organizationId As Integer = 0, Optional domain As String = "contoso.example") As String
         Dim upn = [alias] & "@" & domain
-        Dim response = ExchangeManagement.AddMailbox(New ExchangeManagement.ExchangeMailbox With {
-            .DisplayName = [alias].ToUpperInvariant(), .UserPrincipalName = upn, .Password = Password}, If(organizationId = 0, Contoso, organizationId), 1, "audit")
-        Assert.True(response.ResponseStatus, response.ResponseMessage)
+        Added(Service().AddExchangeMailbox(New ExchangeManagement.ExchangeMailbox With {
+            .DisplayName = [alias].ToUpperInvariant(), .UserPrincipalName = upn, .Password = MailboxPassword}, If(organizationId = 0, Contoso, organizationId)))
         Return upn
     End Function
 

@@ -21,7 +21,7 @@ Public Class ExchangeHelperTests
     <Fact>
     Public Sub PSTExportJobIsStartedThenCancelled()
         Dim upn = _panel.AddMailbox("pat")
-        Dim mailboxId = EM.GetMailboxListing(_panel.Contoso, 1, upn, "").Single().MailboxId.ToString()
+        Dim mailboxId = _panel.Service().GetMailboxListing(_panel.Contoso, "", upn).Single().MailboxId.ToString()
         ExchangeHelper.SaveExportPST("5", "pat.home@example.net", mailboxId, "1", "601", "staff", "PAT", "audit", "1")
         Dim jobId As String
         Using job = RendaVik.TalriRel.DBCore.Common.GetJobByAccountIdAndActionType(mailboxId, "53")

@@ -31,7 +31,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         ''' The hosted organisations of the company's customers matching the filters, by name (each text filter
         ''' matches part of the value; blank: any; CustomerId above 0 narrows to one customer).
         ''' </summary>
-        Public Shared Function GetOrganizationalUnits(ByVal OrgName As String, ByVal CustomerId As Integer, ByVal CompanyId As Object, ByVal CustomerName As String,
+        Public Overloads Shared Function GetOrganizationalUnits(ByVal OrgName As String, ByVal CustomerId As Integer, ByVal CompanyId As Object, ByVal CustomerName As String,
                                                       ByVal CustomerCompanyName As String, ByVal DomainName As String) As List(Of OrganizationalUnitDetail)
             Dim result As New List(Of OrganizationalUnitDetail)
             For Each row As DataRow In DBCore.ActiveDirectory.SearchHostedOrgs(OrgName, CustomerId, DBCore.General.ToInt(CompanyId), CustomerName, CustomerCompanyName, DomainName).Rows
