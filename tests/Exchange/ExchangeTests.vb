@@ -9,9 +9,8 @@ Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCode
 
 ''' <summary>
 ''' Jobs A11-A17: hosted OUs and users, Exchange organisations and domains, mailboxes and their settings, mail
-''' contacts and distribution groups, through TalriRelService with the API user's MPHeader (the Send-As and
-''' archive methods of TalriRelService.19 are left out of the build, so those go to ExchangeManagement), with
-''' the remote agent stand-in as the directory and Exchange servers.
+''' contacts and distribution groups, through TalriRelService with the API user's MPHeader, with the remote
+''' agent stand-in as the directory and Exchange servers.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class ExchangeTests
@@ -111,9 +110,9 @@ Public Class ExchangeTests
         Dim owner = _panel.AddMailbox("fay")
         Dim helper = _panel.AddMailbox("gus")
         Assert.Contains(helper, _panel.Service().GetMailboxSendAsOptionsList(_panel.Contoso, owner))
-        Ok(EM.SetMailboxSendAsSettings(_panel.Contoso, 1, owner, {helper}, "audit"))
-        Assert.Equal({helper}, EM.GetMailboxSendAsSettings(_panel.Contoso, 1, owner))
-        Assert.False(EM.SetMailboxSendAsSettings(_panel.Contoso, 1, owner, {"nobody@contoso.example"}, "audit").ResponseStatus)
+        Ok(_panel.Service().SetMailboxSendAsSettings(_panel.Contoso, owner, {helper}))
+        Assert.Equal({helper}, _panel.Service().GetMailboxSendAsSettings(_panel.Contoso, owner))
+        Assert.False(_panel.Service().SetMailboxSendAsSettings(_panel.Contoso, owner, {"nobody@contoso.example"}).ResponseStatus)
 
         Ok(_panel.Service().SetMailboxForwarding(_panel.Contoso, owner, New EM.Forwarding With {.ForwardingEnabled = True, .ForwardTo = helper, .DeliverToMailboxAndForward = True}))
         Dim forwarding = _panel.Service().GetMailboxForwarding(_panel.Contoso, owner)
@@ -125,11 +124,11 @@ Public Class ExchangeTests
     <Fact>
     Public Sub ArchiveIsTurnedOnAndOff()
         Dim upn = _panel.AddMailbox("hal")
-        Ok(EM.SetMailboxArchiveSettings(_panel.Contoso, 1, upn, New EM.ArchiveSettings With {.ArchiveEnabled = True, .ArchiveQuotaGB = 50, .ArchiveWarningQuotaGB = 45}, "audit"))
-        Dim archive = EM.GetMailboxArchiveSettings(_panel.Contoso, 1, upn)
+        Ok(_panel.Service().SetMailboxArchiveSettings(_panel.Contoso, upn, New EM.ArchiveSettings With {.ArchiveEnabled = True, .ArchiveQuotaGB = 50, .ArchiveWarningQuotaGB = 45}))
+        Dim archive = _panel.Service().GetMailboxArchiveSettings(_panel.Contoso, upn)
         Assert.Equal("True|In-Place Archive - HAL|50", $"{archive.ArchiveEnabled}|{archive.ArchiveName}|{archive.ArchiveQuotaGB}")
-        Ok(EM.SetMailboxArchiveSettings(_panel.Contoso, 1, upn, New EM.ArchiveSettings With {.ArchiveEnabled = False}, "audit"))
-        Assert.False(EM.GetMailboxArchiveSettings(_panel.Contoso, 1, upn).ArchiveEnabled)
+        Ok(_panel.Service().SetMailboxArchiveSettings(_panel.Contoso, upn, New EM.ArchiveSettings With {.ArchiveEnabled = False}))
+        Assert.False(_panel.Service().GetMailboxArchiveSettings(_panel.Contoso, upn).ArchiveEnabled)
     End Sub
 
     <Fact>
