@@ -159,23 +159,18 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' The groups of an organisation for the export: DistListName, PrimaryEmailAddress,
-        ''' DistributionListType, RequireSenderAuthentication, ManagerUPN, ManagerEmails ("UPN×address"),
-        ''' GroupMembers ("address×address" of each member, comma-separated) and EmailAddresses (the other
-        ''' addresses, comma-separated).
+        ''' DistributionListType, RequireSenderAuthentication, ManagerUPN, GroupMembers ("address×address" of
+        ''' each member, comma-separated) and EmailAddresses (the other addresses, comma-separated).
         ''' </summary>
         Public Shared Function GetDistributionListForExport(ByVal OrganizationId As Integer) As DataTable
             Dim table As DataTable = General.FillTable(Nothing, "DistributionLists",
-                "SELECT d.DistListId, d.DistListName, d.EmailAddress AS PrimaryEmailAddress, d.DistributionListType, d.RequireSenderAuthentication, " &
-                "d.ManagerUPN, ISNULL(m.EmailAddress, d.ManagerUPN) AS ManagerEmail FROM HB_tblExchangeDistributionLists d " &
-                "LEFT JOIN HB_tblExchangeMailboxes m ON m.OrganizationId = d.OrganizationId AND m.UPN = d.ManagerUPN " &
-                "WHERE d.OrganizationId = @OrganizationId ORDER BY d.DistListName, d.DistListId",
+                "SELECT DistListId, DistListName, EmailAddress AS PrimaryEmailAddress, DistributionListType, RequireSenderAuthentication, ManagerUPN " &
+                "FROM HB_tblExchangeDistributionLists WHERE OrganizationId = @OrganizationId ORDER BY DistListName, DistListId",
                 General.Param("@OrganizationId", OrganizationId))
-            table.Columns.Add("ManagerEmails", GetType(String))
             table.Columns.Add("GroupMembers", GetType(String))
             table.Columns.Add("EmailAddresses", GetType(String))
             For Each row As DataRow In table.Rows
                 Dim groupId As Integer = CInt(row("DistListId"))
-                row("ManagerEmails") = If(row("ManagerUPN").ToString().Length = 0, String.Empty, row("ManagerUPN").ToString() & "×" & row("ManagerEmail").ToString())
                 Dim members As New List(Of String)
                 For Each member As DataRow In HMC40.GetDistributionListMembers(Nothing, groupId).Rows
                     members.Add(member("MemberEmail").ToString() & "×" & member("MemberEmail").ToString())
@@ -184,7 +179,6 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
                 row("EmailAddresses") = String.Join(",", HMC40.GetRecipientAddresses(Nothing, "group", groupId))
             Next
             table.Columns.Remove("DistListId")
-            table.Columns.Remove("ManagerEmail")
             Return table
         End Function
 
