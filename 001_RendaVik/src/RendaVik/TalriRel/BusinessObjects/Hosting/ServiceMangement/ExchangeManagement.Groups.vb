@@ -119,21 +119,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
         ''' <summary>
         ''' Removes a group: it leaves the groups it is a member of and the permissions and restrictions that
-        ''' name it, then goes.
+        ''' name it (RemoveRecipientReferences), then goes.
         ''' </summary>
         Public Shared Function RemoveGroup(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal EmailAddress As String, ByVal AuditAccount As Object) As ResponseArguments
             Const Title As String = "Remove group"
             Return RunOnGroup(Title, OrganizationId, CompanyId, EmailAddress, AuditAccount, EventItem.Delete,
                 Function(org, group)
                     Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(org)
-                    Dim where As New JObject(New JProperty("organization", org.OrganizationName))
-                    For Each other As JObject In agent.ListObjects("distributiongroup", where)
-                        If String.Equals(RemoteServer.RemoteServerClient.TextOf(other, "id"), group.DN, StringComparison.OrdinalIgnoreCase) Then Continue For
-                        RemoveReferences(agent, other, group.DN, {"members", "acceptMessagesOnlyFrom", "rejectMessagesFrom"})
-                    Next
-                    For Each mailbox As JObject In agent.ListObjects("mailbox", where)
-                        RemoveReferences(agent, mailbox, group.DN, {"sendAs", "acceptMessagesOnlyFrom", "rejectMessagesFrom"})
-                    Next
+                    RemoveRecipientReferences(org, agent, group.DN)
                     agent.RemoveObject("distributiongroup", group.DN)
                     DBCore.General.InTransaction(Sub(cmd) DBCore.Exchange2007.HMC40.DeleteDistributionList(cmd, group.Id))
                     Return Done(Title, "Group " & group.Address & " removed successfully.")

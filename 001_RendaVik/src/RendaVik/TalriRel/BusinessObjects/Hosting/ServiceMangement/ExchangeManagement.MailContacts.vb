@@ -130,23 +130,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
         ''' <summary>
         ''' Removes a mail contact: it leaves its groups and the delivery restrictions and forwarding of the
-        ''' organisation's mailboxes, then goes.
+        ''' organisation's recipients (RemoveRecipientReferences), then goes.
         ''' </summary>
         Public Shared Function RemoveMailContact(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal ExternalEmail As String, ByVal AuditAccount As Object) As ResponseArguments
             Const Title As String = "Remove mail contact"
             Return RunOnContact(Title, OrganizationId, CompanyId, ExternalEmail, AuditAccount, EventItem.Delete,
                 Function(org, contact)
                     Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(org)
-                    Dim where As New JObject(New JProperty("organization", org.OrganizationName))
-                    For Each group As JObject In agent.ListObjects("distributiongroup", where)
-                        RemoveReferences(agent, group, contact.DN, {"members", "acceptMessagesOnlyFrom", "rejectMessagesFrom"})
-                    Next
-                    For Each mailbox As JObject In agent.ListObjects("mailbox", where)
-                        RemoveReferences(agent, mailbox, contact.DN, {"acceptMessagesOnlyFrom", "rejectMessagesFrom"})
-                        If String.Equals(RemoteServer.RemoteServerClient.TextOf(mailbox, "forwardingAddress"), contact.DN, StringComparison.OrdinalIgnoreCase) Then
-                            agent.ChangeObject("mailbox", RemoteServer.RemoteServerClient.TextOf(mailbox, "id"), New JObject(New JProperty("forwardingAddress", JValue.CreateNull())))
-                        End If
-                    Next
+                    RemoveRecipientReferences(org, agent, contact.DN)
                     agent.RemoveObject("mailcontact", contact.DN)
                     DBCore.General.InTransaction(Sub(cmd) DBCore.Exchange2007.HMC40.DeleteMailContact(cmd, contact.MailContactId))
                     Return Done(Title, "Mail contact " & contact.ExternalEmail & " removed successfully.")

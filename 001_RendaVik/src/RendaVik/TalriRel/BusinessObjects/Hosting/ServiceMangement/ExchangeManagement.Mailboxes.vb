@@ -234,41 +234,44 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
         ''' <summary>
         ''' Removes a mailbox now: from its groups and from the permissions, forwarding and delivery
-        ''' restrictions of the organisation's other mailboxes, then the mailbox itself.
+        ''' restrictions of the organisation's other recipients, then the mailbox itself.
         ''' </summary>
         Friend Shared Function RemoveMailboxNow(ByVal Org As OrganizationContext, ByVal Mailbox As MailboxRecord) As ResponseArguments
             Dim agent As RemoteServer.RemoteServerClient = ExchangeManagement.Agent(Org)
-            Dim where As New JObject(New JProperty("organization", Org.OrganizationName))
-            For Each group As JObject In agent.ListObjects("distributiongroup", where)
-                RemoveReferences(agent, group, Mailbox.DN, {"members", "acceptMessagesOnlyFrom", "rejectMessagesFrom", "sendAs", "moderatedBy", "bypassModerationFrom"})
-            Next
-            For Each other As JObject In agent.ListObjects("mailbox", where)
-                If String.Equals(RemoteServer.RemoteServerClient.TextOf(other, "id"), Mailbox.DN, StringComparison.OrdinalIgnoreCase) Then Continue For
-                RemoveReferences(agent, other, Mailbox.DN, {"sendAs", "sendOnBehalf", "acceptMessagesOnlyFrom", "rejectMessagesFrom"})
-                Dim access As JArray = TryCast(other.GetValue("fullAccess", StringComparison.OrdinalIgnoreCase), JArray)
-                If access IsNot Nothing AndAlso access.Any(Function(a) String.Equals(RemoteServer.RemoteServerClient.TextOf(CType(a, JObject), "user"), Mailbox.DN, StringComparison.OrdinalIgnoreCase)) Then
-                    Dim kept As New JArray(access.Where(Function(a) Not String.Equals(RemoteServer.RemoteServerClient.TextOf(CType(a, JObject), "user"), Mailbox.DN, StringComparison.OrdinalIgnoreCase)))
-                    agent.ChangeObject("mailbox", RemoteServer.RemoteServerClient.TextOf(other, "id"), New JObject(New JProperty("fullAccess", kept)))
-                End If
-                If String.Equals(RemoteServer.RemoteServerClient.TextOf(other, "forwardingAddress"), Mailbox.DN, StringComparison.OrdinalIgnoreCase) Then
-                    agent.ChangeObject("mailbox", RemoteServer.RemoteServerClient.TextOf(other, "id"), New JObject(New JProperty("forwardingAddress", JValue.CreateNull())))
-                End If
-            Next
+            RemoveRecipientReferences(Org, agent, Mailbox.DN)
             agent.RemoveObject("mailbox", Mailbox.DN)
             DBCore.General.InTransaction(Sub(cmd) DBCore.Exchange2007.HMC40.DeleteMailbox(cmd, Mailbox.MailboxId))
             Return Done("Remove mailbox", "Mailbox " & Mailbox.UPN & " removed successfully.")
         End Function
 
         ''' <summary>
-        ''' Drops an LDAP path from array fields of a server object (changing it only when one holds it).
+        ''' Takes a recipient (its LDAP path) out of everything of the organisation that names it before it
+        ''' goes: group members, managers, moderators and Send-As; mailbox Send-As, Send-on-Behalf, Full-Access
+        ''' and forwarding; the delivery restrictions of mailboxes, groups and contacts.
         ''' </summary>
-        Friend Shared Sub RemoveReferences(ByVal Agent As RemoteServer.RemoteServerClient, ByVal Obj As JObject, ByVal DN As String, ByVal Fields As String())
-            Dim changes As New JObject()
-            For Each field As String In Fields
-                Dim values As List(Of String) = TextList(Obj, field)
-                If values.RemoveAll(Function(v) String.Equals(v, DN, StringComparison.OrdinalIgnoreCase)) > 0 Then changes(field) = New JArray(values.ToArray())
+        Friend Shared Sub RemoveRecipientReferences(ByVal Org As OrganizationContext, ByVal Agent As RemoteServer.RemoteServerClient, ByVal DN As String)
+            Dim where As New JObject(New JProperty("organization", Org.OrganizationName))
+            Dim lists As String() = {"members", "acceptMessagesOnlyFrom", "rejectMessagesFrom", "sendAs", "sendOnBehalf", "moderatedBy", "bypassModerationFrom"}
+            For Each kind As String In {"distributiongroup", "mailbox", "mailcontact"}
+                For Each obj As JObject In Agent.ListObjects(kind, where)
+                    Dim id As String = RemoteServer.RemoteServerClient.TextOf(obj, "id")
+                    If String.Equals(id, DN, StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim changes As New JObject()
+                    For Each field As String In lists
+                        Dim values As List(Of String) = TextList(obj, field)
+                        If values.RemoveAll(Function(v) String.Equals(v, DN, StringComparison.OrdinalIgnoreCase)) > 0 Then changes(field) = New JArray(values.ToArray())
+                    Next
+                    For Each field As String In {"forwardingAddress", "managedBy"}
+                        If String.Equals(RemoteServer.RemoteServerClient.TextOf(obj, field), DN, StringComparison.OrdinalIgnoreCase) Then changes(field) = JValue.CreateNull()
+                    Next
+                    Dim access As JArray = TryCast(obj.GetValue("fullAccess", StringComparison.OrdinalIgnoreCase), JArray)
+                    If access IsNot Nothing Then
+                        Dim kept As New JArray(access.Where(Function(a) Not String.Equals(RemoteServer.RemoteServerClient.TextOf(CType(a, JObject), "user"), DN, StringComparison.OrdinalIgnoreCase)))
+                        If kept.Count < access.Count Then changes("fullAccess") = kept
+                    End If
+                    If changes.Count > 0 Then Agent.ChangeObject(kind, id, changes)
+                Next
             Next
-            If changes.Count > 0 Then Agent.ChangeObject(RemoteServer.RemoteServerClient.TextOf(Obj, "kind"), RemoteServer.RemoteServerClient.TextOf(Obj, "id"), changes)
         End Sub
 
 #End Region
