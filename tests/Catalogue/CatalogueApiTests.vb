@@ -1,14 +1,12 @@
 Imports Newtonsoft.Json.Linq
-Imports RendaVik.TalriRel.BusinessObjects.Hosting
 Imports Xunit
 Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 ''' <summary>
 ''' Jobs A5, A6, A7 through TalriRelService with the API user's header, on the shipped catalogue: reference
-''' data and the services a company sells, plans of a service type, TLD lists and prices, domain availability at the registrar, the country of an address,
-''' countries, states and taxes, the CSP plans of a web store. The cycles, payment groups and add-ons of a
-''' plan are read through the business objects their web methods call (TalriRelService.13 and .15 are not
-''' in the build yet).
+''' data and the services a company sells; plans of a service type with their cycles, payment groups,
+''' add-ons and templates, the CSP plans of a web store; TLD lists and prices, domain availability at the
+''' registrar; the country of an address, countries, states and taxes.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class CatalogueApiTests
@@ -56,20 +54,24 @@ Public Class CatalogueApiTests
     End Sub
 
     <Fact>
-    Public Sub CyclesPaymentGroupsAndAddOnsOfAPlan()
+    Public Sub CyclesPaymentGroupsAddOnsAndTemplatesOfAPlan()
         ' The plan's prices in a group it uses, and none in a group it does not use (Web Pro has no Euro price).
-        Dim cycles = BillingCycle.GetCyclesList(2, 1, 1)
+        Dim cycles = _db.Service().GetBillingCycles(2, 1)
         Assert.Equal({"Monthly", "Yearly"}, cycles.Select(Function(c) c.CycleName))
         Assert.Equal({12.0, 120.0}, cycles.Select(Function(c) c.Price))
-        Assert.Empty(BillingCycle.GetCyclesList(2, 2, 1))
-        Assert.Equal({1, 2}, HostingPlan.GetPaymentGroupsOfPlan(1, 1).Select(Function(g) g.PaymentGroupId))
+        Assert.Empty(_db.Service().GetBillingCycles(2, 2))
+        Assert.Equal({1, 2}, _db.Service().GetPaymentGroups(1, 0).Select(Function(g) g.PaymentGroupId))
 
         ' Add-ons of a package priced in the group, their cycles and groups (for a reseller too); a TLD's add-on.
-        Assert.Equal({"Extra storage 10 GB", "PHP version choice"}, AddOnInfo.GetList(1, 1, 1, 1).Select(Function(a) a.AddOnName))
-        Assert.Empty(AddOnInfo.GetList(1, 1, 2, 1))
-        Assert.Equal({"Privacy protection"}, AddOnInfo.GetList(1, 1, 1, 10).Select(Function(a) a.AddOnName))
-        Assert.Equal({"Monthly", "Yearly"}, AddOnInfo.GetBillingCycleOfAddOn(1, 1, 1).Select(Function(c) c.CycleName))
-        Assert.Equal({1}, AddOnInfo.GetPaymentGroupsOfAddOn(1, 61).Select(Function(g) g.PaymentGroupId))
+        Assert.Equal({"Extra storage 10 GB", "PHP version choice"}, _db.Service().GetAddOns(1, 1, 1).Select(Function(a) a.AddOnName))
+        Assert.Empty(_db.Service().GetAddOns(1, 2, 1))
+        Assert.Equal({"Privacy protection"}, _db.Service().GetAddOns(1, 1, 10).Select(Function(a) a.AddOnName))
+        Assert.Equal({"Monthly", "Yearly"}, _db.Service().GetAddOnBillingCycles(1, 1, 0).Select(Function(c) c.CycleName))
+        Assert.Equal({1}, _db.Service(CatalogueFixture.ResellerLogin).GetAddOnPaymentGroups(1).Select(Function(g) g.PaymentGroupId))
+
+        ' The SharePoint plan's site templates and the Microsoft 365 plan's SaaS products.
+        Assert.Equal({"BDR#0", "STS#0"}, _db.Service().GetSharePointPackageTemplates("6").Select(Function(t) t.TemplateCode))
+        Assert.Equal({"Backup for Microsoft 365"}, _db.Service().GetPlanCSPCommercialSaaSProducts(5, 1).Select(Function(p) p.ProductName))
     End Sub
 
     <Fact>
