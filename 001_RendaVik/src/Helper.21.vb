@@ -2,6 +2,7 @@ Imports System.Web.Configuration
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Resources
+Imports Content = Resources.Content
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Extensions.CustomExtension
