@@ -66,6 +66,11 @@ GO
 -- KCCS (client secret) are stored encrypted (Utility.Encrypt); KCAR, KCSOK: the sign-in's switches (KCSOK: signing
 -- out of the panel also signs out of KeyCloak); SkipKeyCloakIPAddresses: client addresses that sign in without
 -- KeyCloak; KCAuthUsingCPAccount: KeyCloak accounts are matched to panel accounts.
+-- Menu switches (TalriRelMenu): HideCreditCardsUI hides the stored-card pages; CommisionBasedReseller and
+-- SubscriptionBasedReseller: the company sells to commission-based and to subscription-based resellers;
+-- ResellerSignupRequest: resellers may ask to sign up; DomainVerificationEnabled, MailChimpEnabled (mailing lists
+-- of the company's customers), MailChimpAllowedForReseller, VPSBillingDataImportExport, ShowInvoicesWithoutPayment
+-- (advanced billing lists unpaid invoices); SEPAEnabled: the company takes SEPA direct debits.
 CREATE TABLE HB_tblCompanySettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     BillingOn BIT NOT NULL DEFAULT 1,
@@ -102,6 +107,16 @@ CREATE TABLE HB_tblCompanySettings (
     WorkfoldersEnabled BIT NOT NULL DEFAULT 1,
     SIPHostingEnabled BIT NOT NULL DEFAULT 1,
     HostedVoiceEnabled BIT NOT NULL DEFAULT 1,
+    HideCreditCardsUI BIT NOT NULL DEFAULT 0,
+    CommisionBasedReseller BIT NOT NULL DEFAULT 0,
+    SubscriptionBasedReseller BIT NOT NULL DEFAULT 1,
+    ResellerSignupRequest BIT NOT NULL DEFAULT 0,
+    DomainVerificationEnabled BIT NOT NULL DEFAULT 0,
+    MailChimpEnabled BIT NOT NULL DEFAULT 0,
+    MailChimpAllowedForReseller BIT NOT NULL DEFAULT 0,
+    VPSBillingDataImportExport BIT NOT NULL DEFAULT 0,
+    ShowInvoicesWithoutPayment BIT NOT NULL DEFAULT 0,
+    SEPAEnabled BIT NOT NULL DEFAULT 0,
     DefaultMailboxTemplateID INT NOT NULL DEFAULT 0,
     CommissionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Commission Reseller',
     SubscriptionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Subscription Reseller',
@@ -131,7 +146,8 @@ CREATE TABLE HB_tblRoles (
     CompanyId INT NOT NULL,
     RoleName NVARCHAR(100) NOT NULL DEFAULT N'',
     IsSuperAdmin BIT NOT NULL DEFAULT 0,
-    IsReadOnly BIT NOT NULL DEFAULT 0
+    IsReadOnly BIT NOT NULL DEFAULT 0,
+    IsBuiltin BIT NOT NULL DEFAULT 0
 )
 GO
 
@@ -186,6 +202,44 @@ GO
 CREATE TABLE HB_tbl2FASettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     SMSEnabled BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- A company's help-desk settings (DBCore.HelpDesk). HideClient: the help desk is not offered to the company's
+-- customers. A company without a row shows it.
+CREATE TABLE HB_tblTicketGeneralSettings (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    HideClient BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Menu entries a company adds to the panel's menus (DBCore.SystemSettings.FindUrl), under the entry whose
+-- identifier (the TreeNode Text of the menu file) is ParentNodeUniqueText. IsClientMenu: the entry belongs to the
+-- customer panel's menu (else to the staff menu); CustomerId 0: for every customer. Entries of the provider
+-- (company 1) marked ShowOnReseller also show in the resellers' panels. NodeImageUrl and cssClass: the entry's icon.
+CREATE TABLE HB_tblCustomMenuItems (
+    NodeId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL DEFAULT 0,
+    NodeTitle NVARCHAR(200) NOT NULL DEFAULT N'',
+    NodeUniqueText NVARCHAR(400) NOT NULL,
+    NodeUrl NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ParentNodeUniqueText NVARCHAR(400) NOT NULL DEFAULT N'',
+    NodeImageUrl NVARCHAR(400) NOT NULL DEFAULT N'',
+    cssClass NVARCHAR(100) NOT NULL DEFAULT N'',
+    ShowOnReseller BIT NOT NULL DEFAULT 0,
+    OpenInNewWindow BIT NOT NULL DEFAULT 0,
+    IsClientMenu BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The title of a company's menu entry in a language (the entry's NodeTitle is used where there is none).
+CREATE TABLE HB_tblCustomMenuItemTexts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    NodeId INT NOT NULL,
+    LanguageId INT NOT NULL,
+    DisplayText NVARCHAR(200) NOT NULL DEFAULT N''
 )
 GO
 
@@ -336,6 +390,15 @@ CREATE TABLE HB_tblViewState (
     ViewStateKey NVARCHAR(200) NOT NULL,
     ViewStateData NVARCHAR(MAX) NOT NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The servers of a load-balanced (web farm) installation and the role each plays (DBCore.LoadBalancer). None in
+-- a single-server installation.
+CREATE TABLE HB_tblServerRoles (
+    ServerRoleId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerName NVARCHAR(200) NOT NULL,
+    RoleName NVARCHAR(100) NOT NULL DEFAULT N''
 )
 GO
 
@@ -644,6 +707,16 @@ CREATE TABLE HB_tblSoldAddOns (
     Status INT NOT NULL DEFAULT 1,
     IsCancelled BIT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The Power BI report views of a Microsoft CSP partner profile (CSPProfileId) the panel links to
+-- (BusinessObjects.O365.CSP.CSPOperations.GetO365CSPPowerBIViews).
+CREATE TABLE HB_tblCSPPowerBIViews (
+    ViewId INT IDENTITY(1,1) PRIMARY KEY,
+    CSPProfileId INT NOT NULL DEFAULT 0,
+    ViewName NVARCHAR(200) NOT NULL,
+    ViewLink NVARCHAR(1000) NOT NULL DEFAULT N''
 )
 GO
 
@@ -1156,6 +1229,18 @@ CREATE TABLE HB_tblVPSServers (
     ServerName NVARCHAR(200) NOT NULL DEFAULT N'',
     ProviderId INT NOT NULL DEFAULT 1,
     AgentURL NVARCHAR(400) NOT NULL DEFAULT N''
+)
+GO
+
+-- A software-defined network (SDN) a company, or one of its customers (CustomerId; 0 for the company's own), has
+-- subscribed to for its virtual machines (DBCore.SDN); SubscriptionId is the subscription that bills it.
+CREATE TABLE HB_tblSDNSubscriptions (
+    SDNSubscriptionId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL DEFAULT 0,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    NetworkName NVARCHAR(200) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
 )
 GO
 

@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' OwnerId is not 0 stands for the company OwnerId (a reseller's account with its parent company,
     ''' or the provider's own account).
     ''' </summary>
-    Public Class Clients
+    Partial Public Class Clients
 
         ''' <summary>
         ''' The customer row: FirstName, LastName, CompanyName, PrimaryEmail, CompanyId, OwnerId,

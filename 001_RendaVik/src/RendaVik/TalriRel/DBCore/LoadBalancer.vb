@@ -6,7 +6,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' What the nodes of a web farm share through the database: temporary data (session values handed
     ''' from one node to another, shopping carts) and the registry changes each node must apply.
     ''' </summary>
-    Public Class LoadBalancer
+    Partial Public Class LoadBalancer
 
 #Region "Temporary data"
 

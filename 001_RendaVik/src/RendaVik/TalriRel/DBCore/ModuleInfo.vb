@@ -362,6 +362,17 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' True when the installation has every hosted-service module (HB_tblModules) switched off, so no
+        ''' hosted service can be sold or managed whatever the companies' switches say.
+        ''' </summary>
+        Public Shared Function AreAllModulesDisabled() As Boolean
+            For Each row As DataRow In SystemSettings.GetModules().Rows
+                If Not IsDBNull(row("IsEnable")) AndAlso CBool(row("IsEnable")) Then Return False
+            Next
+            Return True
+        End Function
+
+        ''' <summary>
         ''' Whether the installation has the module switched on; a module without a row is off.
         ''' </summary>
         Private Shared Function ModuleOn(ByVal Modules As DataTable, ByVal ModuleId As Integer) As Boolean

@@ -8,7 +8,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' branding, staff and roles, payment groups, grid settings, languages, locales, modules, themes
     ''' and skins, the audit log and the log of messages shown to users.
     ''' </summary>
-    Public Class SystemSettings
+    Partial Public Class SystemSettings
 
 #Region "Companies"
 

@@ -33,6 +33,17 @@ Namespace RendaVik.TalriRel.DBCore.TaxCalculators
 #Region "Settings"
 
         ''' <summary>
+        ''' True when the company has switched AvaTax on (an enabled HB_tblAvalaraSettings row). Runs on
+        ''' the caller's command when Cmd is given.
+        ''' </summary>
+        Public Shared Function IsCompanyAvalaraEnabled(ByVal Cmd As SqlCommand, ByVal CompanyId As Object) As Boolean
+            Dim count As Object = General.ExecuteScalar(Cmd,
+                "SELECT COUNT(*) FROM HB_tblAvalaraSettings WHERE CompanyId = @CompanyId AND IsEnabled = 1",
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            Return General.ToInt(count) > 0
+        End Function
+
+        ''' <summary>
         ''' The company's AvaTax settings for a customer (serviceUrl, accountId, licenseKey, companyCode,
         ''' defaultTaxCode, customerCode and the shipFrom / shipTo addresses), or Nothing when the company
         ''' has not switched AvaTax on or the customer is tax exempt.

@@ -3,7 +3,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
     ''' <summary>
     ''' Microsoft 365 packages sold through the Cloud Solution Provider (CSP) programme.
     ''' </summary>
-    Public Class CSPOperations
+    Partial Public Class CSPOperations
 
         ''' <summary>
         ''' A Microsoft 365 package with its prices and offers, as three tables: 0 "Package" (the
