@@ -213,6 +213,19 @@ CREATE TABLE HB_tblTicketGeneralSettings (
 )
 GO
 
+-- A help-desk ticket of a company's customer, assigned to a member of the company's staff (AssignedEmployeeId
+-- 0: to nobody yet). IsClosed: the ticket is answered and closed.
+CREATE TABLE HB_tblTickets (
+    TicketId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    AssignedEmployeeId INT NOT NULL DEFAULT 0,
+    Subject NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsClosed BIT NOT NULL DEFAULT 0,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- Menu entries a company adds to the panel's menus (DBCore.SystemSettings.FindUrl), under the entry whose
 -- identifier (the TreeNode Text of the menu file) is ParentNodeUniqueText. IsClientMenu: the entry belongs to the
 -- customer panel's menu (else to the staff menu); CustomerId 0: for every customer. Entries of the provider
@@ -1127,6 +1140,56 @@ CREATE TABLE HB_tblVPSAccountsNICSettings (
     VMBackupId NVARCHAR(64) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
     UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- ============================================================================================
+-- Collected usage (usage reports and the dashboard)
+-- ============================================================================================
+
+-- The usage of a hosted organisation (the service account of a subscription) as the panel last collected it
+-- from its servers, one row per organisation: PackageTypeId is the service (Utility.Constants.PackageTypes:
+-- 16 Exchange, 18 Skype for Business, 17 SharePoint, 14 CRM, 1 web hosting); OrganizationName its name there,
+-- DisplayName the name it shows (CRM), SiteUrl its site (SharePoint); the users, mailboxes, databases, database
+-- users and domains it has; the storage it uses and may use (StorageQuotaMB 0: no limit).
+CREATE TABLE HB_tblOrganizationUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    PackageTypeId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL DEFAULT N'',
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    SiteUrl NVARCHAR(400) NOT NULL DEFAULT N'',
+    Users INT NOT NULL DEFAULT 0,
+    Mailboxes INT NOT NULL DEFAULT 0,
+    Databases INT NOT NULL DEFAULT 0,
+    DatabaseUsers INT NOT NULL DEFAULT 0,
+    Domains INT NOT NULL DEFAULT 0,
+    StorageUsedMB FLOAT NOT NULL DEFAULT 0,
+    StorageQuotaMB FLOAT NOT NULL DEFAULT 0,
+    CollectedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The usage of one user of a hosted organisation as last collected: a mailbox (PackageTypeId 16; UserName its
+-- address, ItemCount its items) or a Skype for Business user (18; UserName its SIP address, EnterpriseVoice: it
+-- may call phones). StorageUsedMB and StorageQuotaMB as for the organisation; LastLogonDate NULL: never signed in.
+CREATE TABLE HB_tblUserUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    PackageTypeId INT NOT NULL,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL DEFAULT N'',
+    UserName NVARCHAR(400) NOT NULL,
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N'',
+    StorageUsedMB FLOAT NOT NULL DEFAULT 0,
+    StorageQuotaMB FLOAT NOT NULL DEFAULT 0,
+    ItemCount INT NOT NULL DEFAULT 0,
+    EnterpriseVoice BIT NOT NULL DEFAULT 0,
+    LastLogonDate DATETIME NULL,
+    CollectedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 

@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' the reseller subscriptions that enable modules for a product-based reseller, the comments on an
     ''' account and the reseller's commission ledger.
     ''' </summary>
-    Public Class ResellerHosting
+    Partial Public Class ResellerHosting
 
         ''' <summary>
         ''' The general information of a reseller-hosting account: Id, CustomerId, CompanyId,

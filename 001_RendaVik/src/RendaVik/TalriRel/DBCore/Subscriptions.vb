@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' package type (the Utility.Constants.PackageTypes value is stored in PackageTypeId), tied to the
     ''' sold package (HB_tblSoldPackages) that bills it. Also the database version.
     ''' </summary>
-    Public Class Subscriptions
+    Partial Public Class Subscriptions
 
 #Region "Database version"
 
