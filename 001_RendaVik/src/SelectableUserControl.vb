@@ -1,111 +1,97 @@
-Imports System.Collections.Generic
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 ''' <summary>
-''' A multi-select list the panel's editors share (permissions, plan upgrades and downgrades, add-ons,
-''' billing cycles, payment groups, list members…): the page fills it with items, pre-selects values,
-''' and reads back what the user ticked. The items and their ticks are a check-box list inside the
-''' control, so both live in view state and survive postbacks.
+''' The pages' multi-select picker (payment groups, billing cycles, add-ons, upgrade and downgrade
+''' plans, mailbox permissions…): a list of items the user ticks any number of. The items and their
+''' ticks live in a multi-select list box, so they survive post-backs in its view state; the product
+''' and Exchange helpers fill it and read or set what is selected.
 ''' </summary>
 Public Class SelectableUserControl
     Inherits UserControl
 
-#Region "Members"
-    Private _list As CheckBoxList
+#Region "Variables"
+    Private ReadOnly _list As New ListBox With {.ID = "lstSelectable", .SelectionMode = ListSelectionMode.Multiple}
 #End Region
 
-#Region "Properties"
-    ''' <summary>
-    ''' The check-box list holding the items; created with the control's children.
-    ''' </summary>
-    Protected ReadOnly Property List As CheckBoxList
-        Get
-            EnsureChildControls()
-            Return _list
-        End Get
-    End Property
+    Public Sub New()
+        Controls.Add(_list)
+    End Sub
 
+#Region "Filling"
     ''' <summary>
-    ''' How many items are selected.
+    ''' Replaces the items with the given ones (ListItems, or any sequence of them).
+    ''' </summary>
+    ''' <param name="Items">The new items, in order.</param>
+    ''' <param name="SelectedValues">Values, comma separated, to tick besides; "" ticks none.</param>
+    ''' <param name="KeepSelection">Keep the ticks of the values that were ticked before and are still listed
+    ''' (a refill after a post-back keeps the user's choice).</param>
+    ''' <param name="SelectAll">Tick every item.</param>
+    Public Sub FillSelectable(ByVal Items As IEnumerable, ByVal SelectedValues As String, ByVal KeepSelection As Boolean, ByVal SelectAll As Boolean)
+        Dim keep As New HashSet(Of String)
+        If KeepSelection Then keep.UnionWith(GetSelectedListItemValues())
+        If Not String.IsNullOrEmpty(SelectedValues) Then
+            keep.UnionWith(SelectedValues.Split(","c).Select(Function(v) v.Trim()))
+        End If
+
+        _list.Items.Clear()
+        If Items Is Nothing Then Return
+        For Each source As ListItem In Items
+            Dim item As New ListItem(source.Text, source.Value, source.Enabled)
+            item.Selected = SelectAll OrElse keep.Contains(item.Value)
+            _list.Items.Add(item)
+        Next
+    End Sub
+#End Region
+
+#Region "Selection"
+    ''' <summary>
+    ''' The number of ticked items.
     ''' </summary>
     Public ReadOnly Property SelectedCount As Integer
         Get
             Return GetSelectedListItems().Count
         End Get
     End Property
-#End Region
-
-#Region "Public Methods"
-    ''' <summary>
-    ''' Puts Items in the list. SelectedValues is a comma-separated list of values to select (empty for
-    ''' none); ClearExisting first removes the items already there; SelectAll selects every item.
-    ''' </summary>
-    Public Sub FillSelectable(ByVal Items As List(Of ListItem), ByVal SelectedValues As String, ByVal ClearExisting As Boolean, ByVal SelectAll As Boolean)
-        If ClearExisting Then List.Items.Clear()
-        Dim toSelect As New HashSet(Of String)(If(SelectedValues, String.Empty).Split(","c).Select(Function(v) v.Trim()).Where(Function(v) v.Length > 0), StringComparer.OrdinalIgnoreCase)
-        If Items IsNot Nothing Then
-            For Each source As ListItem In Items
-                Dim item As New ListItem(source.Text, source.Value, source.Enabled)
-                item.Selected = SelectAll OrElse source.Selected OrElse toSelect.Contains(source.Value)
-                List.Items.Add(item)
-            Next
-        End If
-    End Sub
 
     ''' <summary>
-    ''' Selects the items whose value is in Values; with ClearOthers every other item is deselected.
-    ''' </summary>
-    Public Sub SetSelectedItemsByValue(ByVal Values As List(Of String), ByVal ClearOthers As Boolean)
-        Dim wanted As New HashSet(Of String)(If(Values, New List(Of String)), StringComparer.OrdinalIgnoreCase)
-        For Each item As ListItem In List.Items
-            If wanted.Contains(item.Value) Then
-                item.Selected = True
-            ElseIf ClearOthers Then
-                item.Selected = False
-            End If
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' The selected items, in list order.
+    ''' The ticked items, in list order.
     ''' </summary>
     Public Function GetSelectedListItems() As ListItemCollection
         Dim selected As New ListItemCollection()
-        For Each item As ListItem In List.Items
+        For Each item As ListItem In _list.Items
             If item.Selected Then selected.Add(item)
         Next
         Return selected
     End Function
 
     ''' <summary>
-    ''' The values of the selected items, in list order.
+    ''' The values of the ticked items, in list order.
     ''' </summary>
     Public Function GetSelectedListItemValues() As List(Of String)
-        Dim values As New List(Of String)
-        For Each item As ListItem In GetSelectedListItems()
-            values.Add(item.Value)
-        Next
-        Return values
+        Return GetSelectedListItems().Cast(Of ListItem)().Select(Function(i) i.Value).ToList()
     End Function
 
     ''' <summary>
-    ''' The texts of the selected items joined by ", " (what the audit log shows for the control).
+    ''' The texts of the ticked items joined with ",", as the audit log records a picker's value.
     ''' </summary>
     Public Function GetSelectedListItemTextCommaSeparated() As String
-        Dim texts As New List(Of String)
-        For Each item As ListItem In GetSelectedListItems()
-            texts.Add(item.Text)
-        Next
-        Return String.Join(", ", texts)
+        Return String.Join(",", GetSelectedListItems().Cast(Of ListItem)().Select(Function(i) i.Text))
     End Function
-#End Region
 
-#Region "Protected Methods"
-    Protected Overrides Sub CreateChildControls()
-        MyBase.CreateChildControls()
-        _list = New CheckBoxList() With {.ID = "lstSelectable", .RepeatLayout = RepeatLayout.Flow}
-        Controls.Add(_list)
+    ''' <summary>
+    ''' Ticks the items whose value is in Values; with ClearOthers the other items are unticked, else
+    ''' their ticks stay. Values that no item has are ignored.
+    ''' </summary>
+    Public Sub SetSelectedItemsByValue(ByVal Values As List(Of String), ByVal ClearOthers As Boolean)
+        Dim wanted As New HashSet(Of String)(If(Values, New List(Of String)).Select(Function(v) Convert.ToString(v)))
+        For Each item As ListItem In _list.Items
+            If wanted.Contains(item.Value) Then
+                item.Selected = True
+            ElseIf ClearOthers Then
+                item.Selected = False
+            End If
+        Next
     End Sub
 #End Region
 

@@ -88,15 +88,16 @@ Namespace RendaVik.TalriRel.DBCore
 
         ''' <summary>
         ''' The invoice line that currently bills a subscription or sold add-on: the regular (not
-        ''' prorated) line of the package type and account that runs latest, on an invoice that is not
-        ''' cancelled. Columns: Id, InvoiceId, CycleId, InvoicedFromDate, InvoicedToDate,
-        ''' OInvoicedItemPrice, OInvoicedItemPercentageDiscount, Quantity… and the invoice's PGID.
+        ''' prorated), not cancelled line of the package type and account that runs latest, on an invoice
+        ''' that is not cancelled. Columns: Id, InvoiceId, CycleId, InvoicedFromDate, InvoicedToDate,
+        ''' OInvoicedItemPrice, OInvoicedItemPercentageDiscount, Quantity, CycleQuantity (the cycles the
+        ''' line bills), CurrentTotal (one unit for one cycle: the line's TotalAmount)… and the invoice's PGID.
         ''' </summary>
         Public Shared Function GetCurrentInvoiceDetail(ByVal PackageTypeId As Object, ByVal AccountId As Object) As SqlDataReader
             Return General.ExecuteReader(Nothing,
-                "SELECT TOP 1 d.*, i.PGID FROM HB_tblInvoiceDetails d " &
+                "SELECT TOP 1 d.*, d.TotalAmount AS CurrentTotal, i.PGID FROM HB_tblInvoiceDetails d " &
                 "INNER JOIN HB_tblInvoices i ON i.InvoiceId = d.InvoiceId " &
-                "WHERE d.PackageTypeId = @PackageTypeId AND d.AccountId = @AccountId AND d.IsProrated = 0 AND i.Status <> @Cancelled " &
+                "WHERE d.PackageTypeId = @PackageTypeId AND d.AccountId = @AccountId AND d.IsProrated = 0 AND d.IsCancelled = 0 AND i.Status <> @Cancelled " &
                 "ORDER BY d.InvoicedToDate DESC, d.Id DESC",
                 General.Param("@PackageTypeId", General.ToInt(PackageTypeId)),
                 General.Param("@AccountId", General.ToInt(AccountId)),
@@ -257,6 +258,46 @@ Namespace RendaVik.TalriRel.DBCore
             If copied = 0 Then
                 Throw New DataException("No record found: invoice line " & id & " of company " & company & ".")
             End If
+        End Sub
+
+#End Region
+
+#Region "Stored cards"
+
+        ''' <summary>
+        ''' A stored payment card of one of the company's customers (HB_tblCreditCards: CardId,
+        ''' CustomerId, CardType, CardHolderName, CardNumber — the last four digits —, ExpiryMonth,
+        ''' ExpiryYear, IsDefault, IsEnabled). No row when the card is not of the company's customers.
+        ''' </summary>
+        Public Shared Function GetCreditCardDetail(ByVal CardId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT CardId, CustomerId, CompanyId, CardType, CardHolderName, CardNumber, ExpiryMonth, ExpiryYear, IsDefault, IsEnabled " &
+                "FROM HB_tblCreditCards WHERE CardId = @CardId AND CompanyId = @CompanyId",
+                General.Param("@CardId", General.ToInt(CardId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+        End Function
+
+        ''' <summary>
+        ''' Deletes a stored card. A card that paid invoices is kept for the records of those payments:
+        ''' deleting it throws InvalidOperationException (disable it instead).
+        ''' </summary>
+        Public Shared Sub DelteCreditCards(ByVal CardId As Object)
+            Dim id As Integer = General.ToInt(CardId)
+            If General.ToInt(General.ExecuteScalar(Nothing, "SELECT COUNT(*) FROM HB_tblInvoicePayments WHERE CardId = @CardId",
+                                                   General.Param("@CardId", id))) > 0 Then
+                Throw New InvalidOperationException("Card " & id & " paid invoices and is kept for their records.")
+            End If
+            General.ExecuteNonQuery(Nothing, "DELETE FROM HB_tblCreditCards WHERE CardId = @CardId", General.Param("@CardId", id))
+        End Sub
+
+        ''' <summary>
+        ''' Offers a stored card for payments again (Enabled True) or no longer; a disabled card is no
+        ''' longer the customer's default.
+        ''' </summary>
+        Public Shared Sub DisableCreditCard(ByVal CardId As Object, ByVal Enabled As Boolean)
+            General.ExecuteNonQuery(Nothing,
+                "UPDATE HB_tblCreditCards SET IsEnabled = @Enabled, IsDefault = CASE WHEN @Enabled = 1 THEN IsDefault ELSE 0 END WHERE CardId = @CardId",
+                General.Param("@Enabled", Enabled), General.Param("@CardId", General.ToInt(CardId)))
         End Sub
 
 #End Region
