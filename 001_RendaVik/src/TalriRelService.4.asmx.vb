@@ -317,7 +317,7 @@ Partial Public Class TalriRelService
     ScriptMethod(UseHttpGet:=True)>
     Public Function GetSubResellers(ByVal CompanyId As String)
         Return InPageScriptMethodExecutor.Execute(Function()
-                                                      Return Helper.FillSubResellerJson(CompanyId)
+                                                      Return Helper.GetSubResellersJSON(CompanyId)
                                                   End Function)
 
     End Function
@@ -338,21 +338,21 @@ Partial Public Class TalriRelService
         CompanyId = Utility.Sanitize(CompanyId)
         CustomerId = Utility.Sanitize(CustomerId)
         Return InPageScriptMethodExecutor.Execute(Function()
-                                                      Return Helper.FillProductTypeJson(ShowActiveDirectoryType, ShowMiscProductType, ShowDedicatedHostingType, ShowSSLProductType, ShowDomainNameProductType, CompanyId, CustomerId)
+                                                      Return Helper.FillProductTypesJSON(ShowActiveDirectoryType, ShowMiscProductType, ShowDedicatedHostingType, ShowSSLProductType, ShowDomainNameProductType, CompanyId, CustomerId)
                                                   End Function)
     End Function
 
     <WebMethod(EnableSession:=True), ScriptMethod(UseHttpGet:=False)>
     Public Function GetActionTypes(ByVal packageType As String)
         Return InPageScriptMethodExecutor.Execute(Function()
-                                                      Return Helper.FillActionTypeJson(packageType)
+                                                      Return Helper.FillActionTypesJSON(packageType)
                                                   End Function)
     End Function
 
     <WebMethod(EnableSession:=True), ScriptMethod(UseHttpGet:=False)>
     Public Function GetExchServerGroups(ByVal AdvanceManagement As Boolean)
         Return InPageScriptMethodExecutor.Execute(Function()
-                                                      Return Helper.FillExchServerGroupJson(AdvanceManagement)
+                                                      Return Helper.FillExchServerGroupsJSON(AdvanceManagement)
                                                   End Function)
     End Function
 

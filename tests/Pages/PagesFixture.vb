@@ -1,0 +1,45 @@
+''' <summary>
+''' The panel's database with what the page tests read: reseller company 2 (its account 20 with company 1),
+''' end customers 21 (Acme) and 22 (Bolt) of company 1, each with an Exchange subscription and organisation
+''' (acme: a user and a shared mailbox; bolt: one user mailbox), and a billing-only role 3 of company 1 held by
+''' employee 11.
+''' </summary>
+Public Class PagesFixture
+    Inherits PanelFixture
+
+    Public Sub New()
+        Execute("SET IDENTITY_INSERT HB_tblCompanies ON; " &
+                "INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, CompanyName, FirstName, LastName, ResellerType) VALUES (2, 1, N'Beta', N'Beta Hosting', N'Bea', N'Ta', 1); " &
+                "SET IDENTITY_INSERT HB_tblCompanies OFF")
+        Execute("SET IDENTITY_INSERT HB_tblRoles ON; INSERT INTO HB_tblRoles (RoleId, CompanyId, RoleName) VALUES (3, 1, N'Billing'); SET IDENTITY_INSERT HB_tblRoles OFF")
+        Execute("INSERT INTO HB_tblRolePermissions (RoleId, PermissionId) VALUES (3, 202)")
+        Execute("SET IDENTITY_INSERT HB_tblEmployees ON; " &
+                "INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName, IsDefault) VALUES (10, 2, 0, N'Bea', N'Ta', 1); " &
+                "INSERT INTO HB_tblEmployees (EmployeeId, CompanyId, RoleId, FirstName, LastName) VALUES (11, 1, 3, N'Bill', N'Ing'); " &
+                "SET IDENTITY_INSERT HB_tblEmployees OFF")
+        Execute("SET IDENTITY_INSERT HB_tblCustomers ON; " &
+                "INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName, CompanyName) VALUES (20, 1, 2, N'Bea', N'Ta', N'Beta Hosting'); " &
+                "INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName, CompanyName) VALUES (21, 1, 0, N'Ann', N'Acme', N'Acme'); " &
+                "INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName, CompanyName) VALUES (22, 1, 0, N'Bob', N'Bolt', N'Bolt'); " &
+                "SET IDENTITY_INSERT HB_tblCustomers OFF")
+        Execute("SET IDENTITY_INSERT HB_tblSubscriptions ON; " &
+                "INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (31, 16, 21, 1, N'Acme mail'); " &
+                "INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (32, 16, 22, 1, N'Bolt mail'); " &
+                "SET IDENTITY_INSERT HB_tblSubscriptions OFF")
+        Execute("SET IDENTITY_INSERT HB_tblExchangeOrganizations ON; " &
+                "INSERT INTO HB_tblExchangeOrganizations (OrganizationId, ExchHostingId, OrganizationName) VALUES (41, 31, N'acme'); " &
+                "INSERT INTO HB_tblExchangeOrganizations (OrganizationId, ExchHostingId, OrganizationName) VALUES (42, 32, N'bolt'); " &
+                "SET IDENTITY_INSERT HB_tblExchangeOrganizations OFF")
+        Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (41, N'Ann', N'ann@acme.test', N'ann@acme.test', N'User Mailbox')")
+        Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (41, N'Info', N'info@acme.test', N'info@acme.test', N'Shared Mailbox')")
+        Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (42, N'Bob', N'bob@bolt.test', N'bob@bolt.test', N'User Mailbox')")
+    End Sub
+
+    ''' <summary>The first column of the first row a query of the test reads, or Nothing.</summary>
+    Public Function Scalar(sql As String) As Object
+        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
+            connection.Open()
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+End Class
