@@ -2,10 +2,11 @@
 ''' The panel's database with what the page tests read: reseller company 2 (its account 20 with company 1),
 ''' end customers 21 (Acme) and 22 (Bolt) of company 1, each with an Exchange subscription and organisation
 ''' (acme: a user and a shared mailbox; bolt: one user mailbox), and a billing-only role 3 of company 1 held by
-''' employee 11.
+''' employee 11; reseller company 2's customer 23 (Gamma) with Exchange organisation gamma (one mailbox), and its API
+''' user "beta-api" / "Beta-Pass1"; and a CRM organisation for each of customers 21 and 22.
 ''' </summary>
 Public Class PagesFixture
-    Inherits PanelFixture
+    Inherits ApiFixture
 
     Public Sub New()
         Execute("SET IDENTITY_INSERT HB_tblCompanies ON; " &
@@ -33,6 +34,17 @@ Public Class PagesFixture
         Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (41, N'Ann', N'ann@acme.test', N'ann@acme.test', N'User Mailbox')")
         Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (41, N'Info', N'info@acme.test', N'info@acme.test', N'Shared Mailbox')")
         Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (42, N'Bob', N'bob@bolt.test', N'bob@bolt.test', N'User Mailbox')")
+        Execute("SET IDENTITY_INSERT HB_tblCustomers ON; INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName, CompanyName) VALUES (23, 2, 0, N'Gil', N'Gamma', N'Gamma'); SET IDENTITY_INSERT HB_tblCustomers OFF")
+        Execute("SET IDENTITY_INSERT HB_tblSubscriptions ON; INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (33, 16, 23, 2, N'Gamma mail'); " &
+                "INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (34, 14, 21, 1, N'Acme CRM'); " &
+                "INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (35, 14, 22, 1, N'Bolt CRM'); SET IDENTITY_INSERT HB_tblSubscriptions OFF")
+        Execute("SET IDENTITY_INSERT HB_tblExchangeOrganizations ON; INSERT INTO HB_tblExchangeOrganizations (OrganizationId, ExchHostingId, OrganizationName) VALUES (43, 33, N'gamma'); SET IDENTITY_INSERT HB_tblExchangeOrganizations OFF")
+        Execute("INSERT INTO HB_tblExchangeMailboxes (OrganizationId, MailboxDisplayName, UPN, EmailAddress, MailboxType) VALUES (43, N'Gil', N'gil@gamma.test', N'gil@gamma.test', N'User Mailbox')")
+        Execute("INSERT INTO HB_tblCRMOrganizations (SubscriptionId, OrganizationName, DisplayName) VALUES (34, N'acmecrm', N'Acme Sales'); " &
+                "INSERT INTO HB_tblCRMOrganizations (SubscriptionId, OrganizationName, DisplayName) VALUES (35, N'boltcrm', N'Bolt Service')")
+        Execute("INSERT INTO HB_tblSubscriptionResourceUsage (SubscriptionId, ResourceKind, Used) VALUES (34, N'CRMUser', 7)")
+        Execute("INSERT INTO HB_tblEmployees (CompanyId, RoleId, FirstName, LastName, PassportLogin, PassportPassword, IsAPIUser) VALUES (2, 0, N'API', N'Beta', @p0, @p1, 1)",
+                RendaVik.TalriRel.DBCore.SystemSettings.EncryptLogin("beta-api"), RendaVik.TalriRel.Utility.Utility.Encrypt("Beta-Pass1"))
     End Sub
 
     ''' <summary>The first column of the first row a query of the test reads, or Nothing.</summary>

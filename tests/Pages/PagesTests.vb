@@ -71,7 +71,7 @@ Public Class PagesTests
         Assert.Equal({"-1", "1", "2"}, owners("items").Select(Function(i) CStr(i("value"))))
         Assert.Equal("Beta Hosting [Bea Ta]", CStr(owners("items")(2)("text")))
         Dim customers = JArray.Parse(CStr(New TalriRelService().GetCustomers()))
-        Assert.Equal({"-1", "21", "22"}, customers.Select(Function(i) CStr(i("value"))))
+        Assert.Equal({"-1", "21", "22", "23"}, customers.Select(Function(i) CStr(i("value"))))
         Assert.Equal("Ann Acme - Acme - 21", CStr(customers(1)("text")))
 
         SignIn("-1")
@@ -101,7 +101,7 @@ Public Class PagesTests
         Dim customers = Cards(stats, "Customers")
         Assert.Equal("1", customers("Resellers"))
         Assert.Equal("2", customers("End Customers"))
-        Assert.Equal("2", customers("Active Subscriptions"))
+        Assert.Equal("4", customers("Active Subscriptions"))
         Assert.Equal("2", Cards(stats, "Hosted Exchange")("Organizations"))
         Assert.Equal("3", Cards(stats, "Hosted Exchange")("Mailboxes"))
 

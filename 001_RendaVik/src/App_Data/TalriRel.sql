@@ -845,6 +845,24 @@ CREATE TABLE HB_tblPackageSharePointTemplates (
 )
 GO
 
+-- The site collection of a SharePoint subscription (SubscriptionId), by its address (DBCore.Reports).
+CREATE TABLE HB_tblSharePointSites (
+    SiteId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SiteUrl NVARCHAR(400) NOT NULL
+)
+GO
+
+-- The organisation a CRM (Dynamics CRM hosting) subscription (SubscriptionId) has on the CRM server: the unique
+-- name the server knows it by and the name it shows its users (DBCore.Reports).
+CREATE TABLE HB_tblCRMOrganizations (
+    CRMOrgId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL,
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- A domain-name extension. CategoryId: its HB_tblTLDCategories row (0: none). MinimumTerm: the shortest
 -- registration in years. RegistrarId: the registrar (HB_tblDomainRegistrars) it is registered and checked at.
 CREATE TABLE HB_tblDomainTLDs (

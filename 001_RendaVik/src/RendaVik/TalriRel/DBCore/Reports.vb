@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' The usage reports of hosted services as tables for display and export, with headers in the
     ''' report's language.
     ''' </summary>
-    Public Class Reports
+    Partial Public Class Reports
 
         Private ReadOnly _culture As CultureInfo
         Private ReadOnly _companyId As Integer
@@ -20,7 +20,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' and theirs), of one customer when CustomerId is given, in the language LanguageCode (e.g.
         ''' "en-us"). IncludeCancelled also reports the cancelled customers' services.
         ''' </summary>
-        Public Sub New(ByVal LanguageCode As Object, ByVal CompanyId As Object, ByVal CustomerId As Object, ByVal OwnCustomersOnly As Boolean, ByVal IncludeCancelled As Boolean)
+        Public Sub New(ByVal LanguageCode As Object, ByVal CompanyId As Object, ByVal CustomerId As Object, ByVal OwnCustomersOnly As Boolean, Optional ByVal IncludeCancelled As Boolean = False)
             Try
                 _culture = CultureInfo.GetCultureInfo(If(General.ToText(LanguageCode).Trim(), "en-us"))
             Catch ex As CultureNotFoundException

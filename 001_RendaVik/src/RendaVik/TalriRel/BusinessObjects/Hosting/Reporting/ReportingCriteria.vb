@@ -40,6 +40,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.Reporting
         Public Property CustomerName As String = String.Empty
         Public Property CompanyName As String = String.Empty
 
+        ''' <summary>
+        ''' Part of the name a CRM organisation shows its users, of a SharePoint site collection's
+        ''' address.
+        ''' </summary>
+        Public Property CRMOrgDisplayName As String = String.Empty
+        Public Property SharePointSiteUrl As String = String.Empty
+
     End Class
 
 End Namespace

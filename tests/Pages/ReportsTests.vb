@@ -1,0 +1,54 @@
+Imports Newtonsoft.Json.Linq
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.Reporting
+Imports Xunit
+
+''' <summary>
+''' Job A21: usage reports through the API, typed and as JSON, for the provider (every company) and for a
+''' reseller (its own customers only, without the reseller column).
+''' </summary>
+<Collection(PanelFixture.Collection)>
+Public Class ReportsTests
+    Implements IClassFixture(Of PagesFixture)
+
+    Private ReadOnly _db As PagesFixture
+
+    Public Sub New(db As PagesFixture)
+        _db = db
+    End Sub
+
+    <Fact>
+    Public Sub MailboxReportCoversTheOrganisationsOfTheCaller()
+        Dim mailboxes = _db.Service().GetExchangeMailboxUsageReport(New ReportingCriteria With {.CompanyId = 1})
+        Assert.Equal({"acme|Ann", "acme|Info", "bolt|Bob", "gamma|Gil"}, mailboxes.Select(Function(m) m.OrganizationName & "|" & m.DisplayName))
+        Assert.Equal("Beta", mailboxes(3).CompanyName)
+
+        Dim narrowed = _db.Service().GetExchangeMailboxUsageReportJSON(New ReportingCriteria With {.CompanyId = 1, .OrganizationName = "ac"})
+        Dim rows = JArray.Parse(narrowed)
+        Assert.Equal(2, rows.Count)
+        Assert.Equal("Shared Mailbox", CStr(rows(1)("Mailbox Type")))
+        Assert.Equal("RendaVik, Inc.", CStr(rows(0)("Reseller Name")))
+
+        ' A reseller's criteria are forced to its own company, and its JSON has no reseller column.
+        Dim reseller = JArray.Parse(_db.Service("beta-api", "Beta-Pass1").GetExchangeMailboxUsageReportJSON(New ReportingCriteria With {.CompanyId = 1}))
+        Assert.Equal({"gamma"}, reseller.Select(Function(r) CStr(r("Organization"))))
+        Assert.Null(reseller(0)("Reseller Name"))
+        Dim none = Assert.Throws(Of Exception)(Function() _db.Service("beta-api", "Beta-Pass1").GetExchangeMailboxUsageReportJSON(New ReportingCriteria With {.OrganizationName = "acme"}))
+        Assert.Equal(Resources.Content.NoDataToExport, none.Message)
+        Assert.Throws(Of RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException)(Function() _db.Service(password:="wrong").GetCRMOrganizationUsageReport(New ReportingCriteria()))
+    End Sub
+
+    <Fact>
+    Public Sub OrganisationReportsCountUsersAndPage()
+        Dim crm = _db.Service().GetCRMOrganizationUsageReport(New ReportingCriteria With {.CompanyId = 1})
+        Assert.Equal({"acmecrm:7", "boltcrm:0"}, crm.Select(Function(o) o.OrganizationName & ":" & o.Users))
+        Assert.Equal({"Bolt Service"}, _db.Service().GetCRMOrganizationUsageReport(New ReportingCriteria With {.CompanyId = 1, .CRMOrgDisplayName = "Serv"}).Select(Function(o) o.DisplayName))
+
+        Dim total As Integer
+        Dim second = Organization.CRMUsageReport.GetReport(New ReportingCriteria With {.CompanyId = 1}, 2, 1, total)
+        Assert.Equal(2, total)
+        Assert.Equal("boltcrm", second.Single().OrganizationName)
+
+        Dim organisations = Organization.ExchangeUsageReport.GetReport(New ReportingCriteria With {.CompanyId = 1, .CustomerName = "Ann"})
+        Assert.Equal("acme:2:1:1", String.Join(",", organisations.Select(Function(o) o.OrganizationName & ":" & o.Mailboxes & ":" & o.UserMailboxes & ":" & o.SharedMailboxes)))
+    End Sub
+End Class
