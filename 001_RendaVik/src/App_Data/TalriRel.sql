@@ -595,13 +595,28 @@ CREATE TABLE HB_tblCustomers (
 GO
 
 -- A customer's contacts. PrimaryEmail is stored encrypted in lower case (DBCore.SystemSettings.EncryptLogin):
--- a contact signs in with it.
+-- a contact signs in with it (if IsLoginAllowed) and PassportPassword (Utility.Encrypt). WHMCSId: the billing
+-- system's (WHMCS) contact id (0: none).
 CREATE TABLE HB_tblCustomerContacts (
     ContactId INT IDENTITY(1,1) PRIMARY KEY,
     CustomerId INT NOT NULL,
+    CompanyId INT NOT NULL DEFAULT 0,
     FirstName NVARCHAR(100) NOT NULL DEFAULT N'',
     LastName NVARCHAR(100) NOT NULL DEFAULT N'',
     PrimaryEmail NVARCHAR(400) NOT NULL DEFAULT N'',
+    PassportPassword NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsLoginAllowed BIT NOT NULL DEFAULT 0,
+    Address1 NVARCHAR(400) NOT NULL DEFAULT N'',
+    Address2 NVARCHAR(400) NOT NULL DEFAULT N'',
+    City NVARCHAR(100) NOT NULL DEFAULT N'',
+    State NVARCHAR(100) NOT NULL DEFAULT N'',
+    Province NVARCHAR(100) NOT NULL DEFAULT N'',
+    Zip NVARCHAR(20) NOT NULL DEFAULT N'',
+    CountryId INT NOT NULL DEFAULT 0,
+    Phone NVARCHAR(50) NOT NULL DEFAULT N'',
+    Mobile NVARCHAR(50) NOT NULL DEFAULT N'',
+    Fax NVARCHAR(50) NOT NULL DEFAULT N'',
+    WHMCSId INT NOT NULL DEFAULT 0,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -657,6 +672,7 @@ CREATE TABLE HB_tblPackages (
     CountryID INT NOT NULL DEFAULT 0,
     LocaleID INT NOT NULL DEFAULT 0,
     PartnerProfileID INT NOT NULL DEFAULT 0,
+    WHMCS_ProdId INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
@@ -1007,9 +1023,22 @@ CREATE TABLE HB_tblSubscriptions (
 )
 GO
 
+-- The billing system's (WHMCS) services and the panel accounts they stand for: WHMCSHostingId the WHMCS service
+-- (or add-on) id, MPHostingId the subscription (HB_tblSubscriptions.Id) or, for MPHostingTypeId 15, the sold add-on.
+CREATE TABLE HB_tblWHMCSToMPHostings (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    WHMCSHostingId INT NOT NULL,
+    MPHostingId INT NOT NULL,
+    MPHostingTypeId INT NOT NULL,
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- Work on a subscription (AccountId) queued for the provisioning service: Action (e.g. "SwitchPackage", with the
 -- new PackageId and CycleId), who asked (EmployeeId) and why (Comments). Status 0 waiting, 1 done, 2 failed.
--- Priority: the order waiting entries are taken in, lower first.
+-- Priority: the order waiting entries are taken in, lower first. Parameters: what the provisioning service needs
+-- besides the account (a new subscription's order as placed, XML), or empty.
 CREATE TABLE HB_tblServiceQueue (
     QueueId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -1021,6 +1050,7 @@ CREATE TABLE HB_tblServiceQueue (
     CycleId INT NOT NULL DEFAULT 0,
     EmployeeId INT NOT NULL DEFAULT 0,
     Comments NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    Parameters NVARCHAR(MAX) NOT NULL DEFAULT N'',
     Status INT NOT NULL DEFAULT 0,
     Priority INT NOT NULL DEFAULT 1,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
@@ -1104,8 +1134,22 @@ CREATE TABLE HB_tblSoldAddOnResources (
 )
 GO
 
+-- A company's Microsoft CSP partner profile, which Microsoft 365 plans are sold through (HB_tblPackages.PartnerProfileID):
+-- the partner's tenant and the application the panel calls Microsoft's partner services as (ApplicationSecret encrypted).
+CREATE TABLE HB_tblCSPPartnerProfiles (
+    PartnerProfileId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    ProfileName NVARCHAR(200) NOT NULL DEFAULT N'',
+    PartnerTenantId NVARCHAR(200) NOT NULL DEFAULT N'',
+    ApplicationId NVARCHAR(200) NOT NULL DEFAULT N'',
+    ApplicationSecret NVARCHAR(1000) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
 -- A Microsoft 365 subscription's tenant (SubscriptionId: the subscription): the CSP partner profile it is sold
 -- through, the country and the culture (e.g. en-us) of its offers, and whether its billing is deferred.
+-- MSAgreementTemplateId: the Microsoft Customer Agreement the customer accepted when ordering.
 CREATE TABLE HB_tblO365Hosting (
     O365HostingId INT IDENTITY(1,1) PRIMARY KEY,
     SubscriptionId INT NOT NULL,
@@ -1113,6 +1157,7 @@ CREATE TABLE HB_tblO365Hosting (
     CountryId INT NOT NULL DEFAULT 0,
     LocaleId NVARCHAR(20) NOT NULL DEFAULT N'',
     DeferBilling BIT NOT NULL DEFAULT 0,
+    MSAgreementTemplateId NVARCHAR(100) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
@@ -1362,7 +1407,9 @@ GO
 
 -- A customer's stored payment card (CardId is what payments made with it keep). CardNumber holds the card's
 -- last four digits only; GatewayToken (encrypted) is the payment gateway's reference for charging it.
--- IsEnabled 0: kept for the records of past payments but no longer offered.
+-- IsEnabled 0: kept for the records of past payments but no longer offered. EncryptedCardNumber: the whole
+-- number, encrypted (Utility.Encrypt); CreatedByEmployeeId/CreatedFromIP: who stored the card, from where.
+-- CardType is a card type's name (HB_tblCreditCardTypes).
 CREATE TABLE HB_tblCreditCards (
     CardId INT IDENTITY(1,1) PRIMARY KEY,
     CustomerId INT NOT NULL,
@@ -1373,9 +1420,24 @@ CREATE TABLE HB_tblCreditCards (
     ExpiryMonth INT NOT NULL DEFAULT 0,
     ExpiryYear INT NOT NULL DEFAULT 0,
     GatewayToken NVARCHAR(1000) NOT NULL DEFAULT N'',
+    EncryptedCardNumber NVARCHAR(400) NOT NULL DEFAULT N'',
     IsDefault BIT NOT NULL DEFAULT 0,
     IsEnabled BIT NOT NULL DEFAULT 1,
-    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+    CreatedByEmployeeId INT NOT NULL DEFAULT 0,
+    CreatedFromIP NVARCHAR(50) NOT NULL DEFAULT N'',
+    CreatedDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The card types customers may store cards of: everyone's (CompanyId 0) or one company's. NumberPattern is the
+-- regular expression the card numbers of the type start with.
+CREATE TABLE HB_tblCreditCardTypes (
+    CardTypeId INT NOT NULL PRIMARY KEY,
+    CompanyId INT NOT NULL DEFAULT 0,
+    CardTypeName NVARCHAR(50) NOT NULL,
+    NumberPattern NVARCHAR(100) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
 )
 GO
 
@@ -2341,6 +2403,13 @@ SET IDENTITY_INSERT HB_tblPaymentGroups ON
 INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (1, 1, N'US Dollar', N'$', N'USD', 1, 1)
 INSERT INTO HB_tblPaymentGroups (PGID, CompanyId, PGName, CurrencySymbol, CurrencyCode, CurrencyID, IsDefault) VALUES (2, 1, N'Euro', N'€', N'EUR', 2, 0)
 SET IDENTITY_INSERT HB_tblPaymentGroups OFF
+GO
+
+-- The card types of the payment cards customers store.
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (1, 0, N'Visa', N'^4')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (2, 0, N'MasterCard', N'^(5[1-5]|2[2-7])')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (3, 0, N'American Express', N'^3[47]')
+INSERT INTO HB_tblCreditCardTypes (CardTypeId, CompanyId, CardTypeName, NumberPattern) VALUES (4, 0, N'Discover', N'^6(011|5)')
 GO
 
 SET IDENTITY_INSERT HB_tblRoles ON
