@@ -3,7 +3,8 @@
 ''' end customers 21 (Acme) and 22 (Bolt) of company 1, each with an Exchange subscription and organisation
 ''' (acme: a user and a shared mailbox; bolt: one user mailbox), and a billing-only role 3 of company 1 held by
 ''' employee 11; reseller company 2's customer 23 (Gamma) with Exchange organisation gamma (one mailbox), and its API
-''' user "beta-api" / "Beta-Pass1"; and a CRM organisation for each of customers 21 and 22.
+''' user "beta-api" / "Beta-Pass1"; a CRM organisation for each of customers 21 and 22; and Skype4B organisation boltchat of customer 22 (an Enterprise
+''' Voice user and a disabled one).
 ''' </summary>
 Public Class PagesFixture
     Inherits ApiFixture
@@ -43,6 +44,10 @@ Public Class PagesFixture
         Execute("INSERT INTO HB_tblCRMOrganizations (SubscriptionId, OrganizationName, DisplayName) VALUES (34, N'acmecrm', N'Acme Sales'); " &
                 "INSERT INTO HB_tblCRMOrganizations (SubscriptionId, OrganizationName, DisplayName) VALUES (35, N'boltcrm', N'Bolt Service')")
         Execute("INSERT INTO HB_tblSubscriptionResourceUsage (SubscriptionId, ResourceKind, Used) VALUES (34, N'CRMUser', 7)")
+        Execute("SET IDENTITY_INSERT HB_tblSubscriptions ON; INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (36, 18, 22, 1, N'Bolt chat'); SET IDENTITY_INSERT HB_tblSubscriptions OFF")
+        Execute("INSERT INTO HB_tblLyncHosting (SubscriptionId, OrgName) VALUES (36, N'boltchat')")
+        Execute("INSERT INTO HB_tblLyncUsers (SubscriptionId, SIPAddress, DisplayName, EnterpriseVoiceEnabled, IsEnabled) VALUES (36, N'bob@bolt.test', N'Bob', 1, 1); " &
+                "INSERT INTO HB_tblLyncUsers (SubscriptionId, SIPAddress, DisplayName, EnterpriseVoiceEnabled, IsEnabled) VALUES (36, N'old@bolt.test', N'Old', 0, 0)")
         Execute("INSERT INTO HB_tblEmployees (CompanyId, RoleId, FirstName, LastName, PassportLogin, PassportPassword, IsAPIUser) VALUES (2, 0, N'API', N'Beta', @p0, @p1, 1)",
                 RendaVik.TalriRel.DBCore.SystemSettings.EncryptLogin("beta-api"), RendaVik.TalriRel.Utility.Utility.Encrypt("Beta-Pass1"))
     End Sub

@@ -48,7 +48,10 @@ Public Class ReportsTests
         Assert.Equal(2, total)
         Assert.Equal("boltcrm", second.Single().OrganizationName)
 
-        Dim organisations = Organization.ExchangeUsageReport.GetReport(New ReportingCriteria With {.CompanyId = 1, .CustomerName = "Ann"})
-        Assert.Equal("acme:2:1:1", String.Join(",", organisations.Select(Function(o) o.OrganizationName & ":" & o.Mailboxes & ":" & o.UserMailboxes & ":" & o.SharedMailboxes)))
+        Dim organisations = _db.Service().GetExchangeOrganizationUsageReport(New ReportingCriteria With {.CompanyId = 1})
+        Assert.Equal("acme:2:1:1,bolt:1:1:0,gamma:1:1:0", String.Join(",", organisations.Select(Function(o) o.OrganizationName & ":" & o.Mailboxes & ":" & o.UserMailboxes & ":" & o.SharedMailboxes)))
+        Dim chat = JArray.Parse(_db.Service().GetLyncOrganizationUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()
+        Assert.Equal("boltchat|1|1|Bob Bolt", String.Join("|", chat("Organization"), chat("Users"), chat("EnterpriseVoiceUsers"), chat("Client Name")))
+        Assert.Equal({"bob@bolt.test"}, User.LyncUserUsageReport.GetReport(New ReportingCriteria With {.CompanyId = 1}).Select(Function(u) u.SIPAddress))
     End Sub
 End Class

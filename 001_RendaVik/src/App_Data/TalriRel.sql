@@ -2070,6 +2070,18 @@ CREATE TABLE HB_tblVPSSealedImages (
 )
 GO
 
+-- What the WHMCS client area shows of a VPS (VPSId: the subscription): Details, the text of the machine (empty:
+-- its operating system), and, when ShowVMCredsInWHMCS, its administrator's user name and password (both stored
+-- encrypted, Utility.Encrypt) (DBCore.VPSHosting.GetVPSHostingDetailForWHMCS).
+CREATE TABLE HB_tblVPSWHMCSDetails (
+    VPSId INT NOT NULL PRIMARY KEY,
+    Details NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ShowVMCredsInWHMCS BIT NOT NULL DEFAULT 0,
+    AdministratorUserName NVARCHAR(400) NOT NULL DEFAULT N'',
+    AdministratorPassword NVARCHAR(400) NOT NULL DEFAULT N''
+)
+GO
+
 -- A VPS: the virtual machine VMID/VMName on server VPSServerId, its folder on that server (floppy image and
 -- configuration files are written there), the image it was made from and the state the panel shows:
 -- VPSState 1 = on (as last asked), 2 = error (VPSStateDescription says why); CurrentJobInstanceId is the job of

@@ -5,7 +5,7 @@ Namespace RendaVik.TalriRel.DBCore
     ''' <summary>
     ''' VPS (Hyper-V / VMware guest) subscriptions and the network adapters of their virtual machines.
     ''' </summary>
-    Public Class VPSHosting
+    Partial Public Class VPSHosting
 
         ''' <summary>
         ''' The state of a VPS (Hyper-V / VMware guest) subscription: Id, PackageTypeId, SoldPackageId, CustomerId, CompanyId,
