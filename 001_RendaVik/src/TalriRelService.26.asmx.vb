@@ -34,6 +34,7 @@ Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.Reporting
 Imports RendaVik.TalriRel.DataModels.VMWareCloud
 Imports RendaVik.TalriRel.DataModels.VMWareCloud.Reports
+Imports Content = Resources.Content
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -4,7 +4,8 @@
 ''' (acme: a user and a shared mailbox; bolt: one user mailbox), and a billing-only role 3 of company 1 held by
 ''' employee 11; reseller company 2's customer 23 (Gamma) with Exchange organisation gamma (one mailbox), and its API
 ''' user "beta-api" / "Beta-Pass1"; a CRM organisation for each of customers 21 and 22; and Skype4B organisation boltchat of customer 22 (an Enterprise
-''' Voice user and a disabled one).
+''' Voice user and a disabled one); Microsoft 365 tenant acme.onmicrosoft.com of customer 21 with its licences, two days of Azure
+''' consumption (2 and 40 days ago) and a day of Direct Routing calls.
 ''' </summary>
 Public Class PagesFixture
     Inherits ApiFixture
@@ -45,6 +46,13 @@ Public Class PagesFixture
                 "INSERT INTO HB_tblCRMOrganizations (SubscriptionId, OrganizationName, DisplayName) VALUES (35, N'boltcrm', N'Bolt Service')")
         Execute("INSERT INTO HB_tblSubscriptionResourceUsage (SubscriptionId, ResourceKind, Used) VALUES (34, N'CRMUser', 7)")
         Execute("SET IDENTITY_INSERT HB_tblSubscriptions ON; INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (36, 18, 22, 1, N'Bolt chat'); SET IDENTITY_INSERT HB_tblSubscriptions OFF")
+        Execute("SET IDENTITY_INSERT HB_tblSubscriptions ON; INSERT INTO HB_tblSubscriptions (Id, PackageTypeId, CustomerId, CompanyId, SubscriptionName) VALUES (37, 21, 21, 1, N'Acme 365'); SET IDENTITY_INSERT HB_tblSubscriptions OFF")
+        Execute("SET IDENTITY_INSERT HB_tblO365Hosting ON; INSERT INTO HB_tblO365Hosting (O365HostingId, SubscriptionId) VALUES (51, 37); SET IDENTITY_INSERT HB_tblO365Hosting OFF")
+        Execute("INSERT INTO HB_tblO365Tenants (O365HostingId, TenantName) VALUES (51, N'acme.onmicrosoft.com')")
+        Execute("INSERT INTO HB_tblCSPSubscriptionUsage (O365HostingId, OfferId, OfferName, Quantity, AssignedLicenses) VALUES (51, N'O-1', N'Business Standard', 10, 7)")
+        Execute("INSERT INTO HB_tblAzureUsage (O365HostingId, UsageDate, MeterCategory, Quantity, Cost) VALUES (51, @p0, N'Storage', 2, 2.5); " &
+                "INSERT INTO HB_tblAzureUsage (O365HostingId, UsageDate, MeterCategory, Quantity, Cost) VALUES (51, @p1, N'Storage', 3, 1.5)", Date.Today.AddDays(-2), Date.Today.AddDays(-40))
+        Execute("INSERT INTO HB_tblTeamsDirectRoutingUsage (O365HostingId, CallDate, Calls, Minutes) VALUES (51, @p0, 3, 12.5)", Date.Today)
         Execute("INSERT INTO HB_tblLyncHosting (SubscriptionId, OrgName) VALUES (36, N'boltchat')")
         Execute("INSERT INTO HB_tblLyncUsers (SubscriptionId, SIPAddress, DisplayName, EnterpriseVoiceEnabled, IsEnabled) VALUES (36, N'bob@bolt.test', N'Bob', 1, 1); " &
                 "INSERT INTO HB_tblLyncUsers (SubscriptionId, SIPAddress, DisplayName, EnterpriseVoiceEnabled, IsEnabled) VALUES (36, N'old@bolt.test', N'Old', 0, 0)")

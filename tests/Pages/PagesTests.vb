@@ -101,7 +101,7 @@ Public Class PagesTests
         Dim customers = Cards(stats, "Customers")
         Assert.Equal("1", customers("Resellers"))
         Assert.Equal("2", customers("End Customers"))
-        Assert.Equal("5", customers("Active Subscriptions"))
+        Assert.Equal("6", customers("Active Subscriptions"))
         Assert.Equal("2", Cards(stats, "Hosted Exchange")("Organizations"))
         Assert.Equal("3", Cards(stats, "Hosted Exchange")("Mailboxes"))
 

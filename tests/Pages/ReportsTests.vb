@@ -54,4 +54,15 @@ Public Class ReportsTests
         Assert.Equal("boltchat|1|1|Bob Bolt", String.Join("|", chat("Organization"), chat("Users"), chat("EnterpriseVoiceUsers"), chat("Client Name")))
         Assert.Equal({"bob@bolt.test"}, User.LyncUserUsageReport.GetReport(New ReportingCriteria With {.CompanyId = 1}).Select(Function(u) u.SIPAddress))
     End Sub
+
+    <Fact>
+    Public Sub MicrosoftCspReportsReadTheTenantsUsage()
+        Dim tenant = JArray.Parse(_db.Service().GetCSPTenantUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()
+        Assert.Equal("acme.onmicrosoft.com|Acme|10|7", String.Join("|", tenant("TenantName"), tenant("CustCompanyName"), tenant("Licenses"), tenant("AssignedLicenses")))
+        Dim azure = JArray.Parse(_db.Service().GetCSPAzureUsageReportJSON(New ReportingCriteria With {.CompanyId = 1, .AzureReportFromDate = Date.Today.AddDays(-7)})).Single()
+        Assert.Equal("Storage|2|2.5", String.Join("|", azure("MeterCategory"), azure("Quantity"), azure("Cost")))
+        Assert.Equal(3, CInt(JArray.Parse(_db.Service().GetCSPDirectRoutingUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()("Calls")))
+        Assert.Equal("Business Standard", CStr(JArray.Parse(_db.Service().GetCSPSubscriptionUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()("CustomOfferName")))
+        Assert.Throws(Of Exception)(Function() _db.Service("beta-api", "Beta-Pass1").GetCSPDetailedUsageReportJSON(New ReportingCriteria()))
+    End Sub
 End Class

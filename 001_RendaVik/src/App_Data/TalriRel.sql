@@ -1162,6 +1162,54 @@ CREATE TABLE HB_tblO365Hosting (
 )
 GO
 
+-- The Microsoft tenant of a Microsoft 365 subscription's tenant record (O365HostingId): its name (the tenant's
+-- domain, e.g. acme.onmicrosoft.com) and Microsoft's id of it.
+CREATE TABLE HB_tblO365Tenants (
+    O365HostingId INT NOT NULL PRIMARY KEY,
+    TenantName NVARCHAR(256) NOT NULL,
+    MicrosoftTenantId NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+-- The CSP subscriptions (offers) of a tenant with the licences bought (Quantity) and assigned to users, as last
+-- read from Microsoft's partner services (DBCore.Reports, CSP usage reports).
+CREATE TABLE HB_tblCSPSubscriptionUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    OfferId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 0,
+    AssignedLicenses INT NOT NULL DEFAULT 0,
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A tenant's Azure consumption of one day and meter, as last read from Microsoft: the meter's category, the
+-- resource, its resource group, Azure subscription and region, the quantity used and its cost.
+CREATE TABLE HB_tblAzureUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    UsageDate DATETIME NOT NULL,
+    MeterCategory NVARCHAR(200) NOT NULL DEFAULT N'',
+    ResourceName NVARCHAR(400) NOT NULL DEFAULT N'',
+    ResourceGroup NVARCHAR(200) NOT NULL DEFAULT N'',
+    AzureSubscription NVARCHAR(200) NOT NULL DEFAULT N'',
+    Region NVARCHAR(100) NOT NULL DEFAULT N'',
+    Quantity FLOAT NOT NULL DEFAULT 0,
+    Cost FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+-- A tenant's Teams Direct Routing calls of one day (their number and minutes), as last read from Microsoft.
+CREATE TABLE HB_tblTeamsDirectRoutingUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    CallDate DATETIME NOT NULL,
+    Calls INT NOT NULL DEFAULT 0,
+    Minutes FLOAT NOT NULL DEFAULT 0
+)
+GO
+
 -- A SIP hosting subscription (SubscriptionId: the subscription) and the country of its numbers.
 CREATE TABLE HB_tblSIPHosting (
     SIPHostingId INT IDENTITY(1,1) PRIMARY KEY,

@@ -47,6 +47,14 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.Reporting
         Public Property CRMOrgDisplayName As String = String.Empty
         Public Property SharePointSiteUrl As String = String.Empty
 
+        ''' <summary>
+        ''' Part of a Microsoft 365 tenant's name (CSP reports); the first and last day of an Azure
+        ''' consumption report.
+        ''' </summary>
+        Public Property CSPTenantName As String = String.Empty
+        Public Property AzureReportFromDate As Date = Date.Today.AddMonths(-1)
+        Public Property AzureReportToDate As Date = Date.Today
+
     End Class
 
 End Namespace

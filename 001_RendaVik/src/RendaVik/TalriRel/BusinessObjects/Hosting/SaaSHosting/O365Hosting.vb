@@ -12,7 +12,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
     ''' the offers go to the provisioning service with the order.
     ''' </summary>
     <Serializable()>
-    Public Class O365Hosting
+    Partial Public Class O365Hosting
         Inherits ServiceHostingBase
 
         ''' <summary>
