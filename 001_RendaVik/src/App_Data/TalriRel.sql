@@ -80,6 +80,11 @@ GO
 -- KCCS (client secret) are stored encrypted (Utility.Encrypt); KCAR, KCSOK: the sign-in's switches (KCSOK: signing
 -- out of the panel also signs out of KeyCloak); SkipKeyCloakIPAddresses: client addresses that sign in without
 -- KeyCloak; KCAuthUsingCPAccount: KeyCloak accounts are matched to panel accounts.
+-- Menu switches (TalriRelMenu): HideCreditCardsUI hides the stored-card pages; CommisionBasedReseller and
+-- SubscriptionBasedReseller: the company sells to commission-based and to subscription-based resellers;
+-- ResellerSignupRequest: resellers may ask to sign up; DomainVerificationEnabled, MailChimpEnabled (mailing lists
+-- of the company's customers), MailChimpAllowedForReseller, VPSBillingDataImportExport, ShowInvoicesWithoutPayment
+-- (advanced billing lists unpaid invoices); SEPAEnabled: the company takes SEPA direct debits.
 CREATE TABLE HB_tblCompanySettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     BillingOn BIT NOT NULL DEFAULT 1,
@@ -116,6 +121,16 @@ CREATE TABLE HB_tblCompanySettings (
     WorkfoldersEnabled BIT NOT NULL DEFAULT 1,
     SIPHostingEnabled BIT NOT NULL DEFAULT 1,
     HostedVoiceEnabled BIT NOT NULL DEFAULT 1,
+    HideCreditCardsUI BIT NOT NULL DEFAULT 0,
+    CommisionBasedReseller BIT NOT NULL DEFAULT 0,
+    SubscriptionBasedReseller BIT NOT NULL DEFAULT 1,
+    ResellerSignupRequest BIT NOT NULL DEFAULT 0,
+    DomainVerificationEnabled BIT NOT NULL DEFAULT 0,
+    MailChimpEnabled BIT NOT NULL DEFAULT 0,
+    MailChimpAllowedForReseller BIT NOT NULL DEFAULT 0,
+    VPSBillingDataImportExport BIT NOT NULL DEFAULT 0,
+    ShowInvoicesWithoutPayment BIT NOT NULL DEFAULT 0,
+    SEPAEnabled BIT NOT NULL DEFAULT 0,
     DefaultMailboxTemplateID INT NOT NULL DEFAULT 0,
     CommissionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Commission Reseller',
     SubscriptionResellerLabel NVARCHAR(100) NOT NULL DEFAULT N'Subscription Reseller',
@@ -145,7 +160,8 @@ CREATE TABLE HB_tblRoles (
     CompanyId INT NOT NULL,
     RoleName NVARCHAR(100) NOT NULL DEFAULT N'',
     IsSuperAdmin BIT NOT NULL DEFAULT 0,
-    IsReadOnly BIT NOT NULL DEFAULT 0
+    IsReadOnly BIT NOT NULL DEFAULT 0,
+    IsBuiltin BIT NOT NULL DEFAULT 0
 )
 GO
 
@@ -203,6 +219,44 @@ GO
 CREATE TABLE HB_tbl2FASettings (
     CompanyId INT NOT NULL PRIMARY KEY,
     SMSEnabled BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- A company's help-desk settings (DBCore.HelpDesk). HideClient: the help desk is not offered to the company's
+-- customers. A company without a row shows it.
+CREATE TABLE HB_tblTicketGeneralSettings (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    HideClient BIT NOT NULL DEFAULT 0
+)
+GO
+
+-- Menu entries a company adds to the panel's menus (DBCore.SystemSettings.FindUrl), under the entry whose
+-- identifier (the TreeNode Text of the menu file) is ParentNodeUniqueText. IsClientMenu: the entry belongs to the
+-- customer panel's menu (else to the staff menu); CustomerId 0: for every customer. Entries of the provider
+-- (company 1) marked ShowOnReseller also show in the resellers' panels. NodeImageUrl and cssClass: the entry's icon.
+CREATE TABLE HB_tblCustomMenuItems (
+    NodeId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL DEFAULT 0,
+    NodeTitle NVARCHAR(200) NOT NULL DEFAULT N'',
+    NodeUniqueText NVARCHAR(400) NOT NULL,
+    NodeUrl NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ParentNodeUniqueText NVARCHAR(400) NOT NULL DEFAULT N'',
+    NodeImageUrl NVARCHAR(400) NOT NULL DEFAULT N'',
+    cssClass NVARCHAR(100) NOT NULL DEFAULT N'',
+    ShowOnReseller BIT NOT NULL DEFAULT 0,
+    OpenInNewWindow BIT NOT NULL DEFAULT 0,
+    IsClientMenu BIT NOT NULL DEFAULT 0,
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
+-- The title of a company's menu entry in a language (the entry's NodeTitle is used where there is none).
+CREATE TABLE HB_tblCustomMenuItemTexts (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    NodeId INT NOT NULL,
+    LanguageId INT NOT NULL,
+    DisplayText NVARCHAR(200) NOT NULL DEFAULT N''
 )
 GO
 
@@ -424,6 +478,15 @@ CREATE TABLE HB_tblViewState (
     ViewStateKey NVARCHAR(200) NOT NULL,
     ViewStateData NVARCHAR(MAX) NOT NULL,
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The servers of a load-balanced (web farm) installation and the role each plays (DBCore.LoadBalancer). None in
+-- a single-server installation.
+CREATE TABLE HB_tblServerRoles (
+    ServerRoleId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerName NVARCHAR(200) NOT NULL,
+    RoleName NVARCHAR(100) NOT NULL DEFAULT N''
 )
 GO
 
@@ -798,6 +861,24 @@ CREATE TABLE HB_tblPackageSharePointTemplates (
 )
 GO
 
+-- The site collection of a SharePoint subscription (SubscriptionId), by its address (DBCore.Reports).
+CREATE TABLE HB_tblSharePointSites (
+    SiteId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    SiteUrl NVARCHAR(400) NOT NULL
+)
+GO
+
+-- The organisation a CRM (Dynamics CRM hosting) subscription (SubscriptionId) has on the CRM server: the unique
+-- name the server knows it by and the name it shows its users (DBCore.Reports).
+CREATE TABLE HB_tblCRMOrganizations (
+    CRMOrgId INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    OrganizationName NVARCHAR(200) NOT NULL,
+    DisplayName NVARCHAR(200) NOT NULL DEFAULT N''
+)
+GO
+
 -- A domain-name extension. CategoryId: its HB_tblTLDCategories row (0: none). MinimumTerm: the shortest
 -- registration in years. RegistrarId: the registrar (HB_tblDomainRegistrars) it is registered and checked at.
 CREATE TABLE HB_tblDomainTLDs (
@@ -1014,6 +1095,16 @@ CREATE TABLE HB_tblSoldAddOns (
 )
 GO
 
+-- The Power BI report views of a Microsoft CSP partner profile (CSPProfileId) the panel links to
+-- (BusinessObjects.O365.CSP.CSPOperations.GetO365CSPPowerBIViews).
+CREATE TABLE HB_tblCSPPowerBIViews (
+    ViewId INT IDENTITY(1,1) PRIMARY KEY,
+    CSPProfileId INT NOT NULL DEFAULT 0,
+    ViewName NVARCHAR(200) NOT NULL,
+    ViewLink NVARCHAR(1000) NOT NULL DEFAULT N''
+)
+GO
+
 -- A subscription's own quantity of a resource, in place of its package's (Quantity; -1 is unlimited).
 CREATE TABLE HB_tblSubscriptionResources (
     Id INT IDENTITY(1,1) PRIMARY KEY,
@@ -1068,6 +1159,54 @@ CREATE TABLE HB_tblO365Hosting (
     DeferBilling BIT NOT NULL DEFAULT 0,
     MSAgreementTemplateId NVARCHAR(100) NOT NULL DEFAULT N'',
     CreatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The Microsoft tenant of a Microsoft 365 subscription's tenant record (O365HostingId): its name (the tenant's
+-- domain, e.g. acme.onmicrosoft.com) and Microsoft's id of it.
+CREATE TABLE HB_tblO365Tenants (
+    O365HostingId INT NOT NULL PRIMARY KEY,
+    TenantName NVARCHAR(256) NOT NULL,
+    MicrosoftTenantId NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+-- The CSP subscriptions (offers) of a tenant with the licences bought (Quantity) and assigned to users, as last
+-- read from Microsoft's partner services (DBCore.Reports, CSP usage reports).
+CREATE TABLE HB_tblCSPSubscriptionUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    OfferId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 0,
+    AssignedLicenses INT NOT NULL DEFAULT 0,
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- A tenant's Azure consumption of one day and meter, as last read from Microsoft: the meter's category, the
+-- resource, its resource group, Azure subscription and region, the quantity used and its cost.
+CREATE TABLE HB_tblAzureUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    UsageDate DATETIME NOT NULL,
+    MeterCategory NVARCHAR(200) NOT NULL DEFAULT N'',
+    ResourceName NVARCHAR(400) NOT NULL DEFAULT N'',
+    ResourceGroup NVARCHAR(200) NOT NULL DEFAULT N'',
+    AzureSubscription NVARCHAR(200) NOT NULL DEFAULT N'',
+    Region NVARCHAR(100) NOT NULL DEFAULT N'',
+    Quantity FLOAT NOT NULL DEFAULT 0,
+    Cost FLOAT NOT NULL DEFAULT 0
+)
+GO
+
+-- A tenant's Teams Direct Routing calls of one day (their number and minutes), as last read from Microsoft.
+CREATE TABLE HB_tblTeamsDirectRoutingUsage (
+    UsageId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    CallDate DATETIME NOT NULL,
+    Calls INT NOT NULL DEFAULT 0,
+    Minutes FLOAT NOT NULL DEFAULT 0
 )
 GO
 
@@ -1957,6 +2096,18 @@ CREATE TABLE HB_tblVPSServers (
 )
 GO
 
+-- A software-defined network (SDN) a company, or one of its customers (CustomerId; 0 for the company's own), has
+-- subscribed to for its virtual machines (DBCore.SDN); SubscriptionId is the subscription that bills it.
+CREATE TABLE HB_tblSDNSubscriptions (
+    SDNSubscriptionId INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL DEFAULT 0,
+    SubscriptionId INT NOT NULL DEFAULT 0,
+    NetworkName NVARCHAR(200) NOT NULL DEFAULT N'',
+    IsActive BIT NOT NULL DEFAULT 1
+)
+GO
+
 -- A sealed (generalised) guest image VPSs are made from. SealedImageTypeId 2 = a Linux guest, 1 = Windows.
 -- CopyFileType is passed to the host with every file copied into a guest made from the image.
 CREATE TABLE HB_tblVPSSealedImages (
@@ -1964,6 +2115,18 @@ CREATE TABLE HB_tblVPSSealedImages (
     ImageName NVARCHAR(200) NOT NULL DEFAULT N'',
     SealedImageTypeId INT NOT NULL DEFAULT 1,
     CopyFileType NVARCHAR(50) NOT NULL DEFAULT N''
+)
+GO
+
+-- What the WHMCS client area shows of a VPS (VPSId: the subscription): Details, the text of the machine (empty:
+-- its operating system), and, when ShowVMCredsInWHMCS, its administrator's user name and password (both stored
+-- encrypted, Utility.Encrypt) (DBCore.VPSHosting.GetVPSHostingDetailForWHMCS).
+CREATE TABLE HB_tblVPSWHMCSDetails (
+    VPSId INT NOT NULL PRIMARY KEY,
+    Details NVARCHAR(1000) NOT NULL DEFAULT N'',
+    ShowVMCredsInWHMCS BIT NOT NULL DEFAULT 0,
+    AdministratorUserName NVARCHAR(400) NOT NULL DEFAULT N'',
+    AdministratorPassword NVARCHAR(400) NOT NULL DEFAULT N''
 )
 GO
 
