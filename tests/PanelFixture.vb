@@ -19,6 +19,16 @@ Public Class PanelFixture
         settings.ConnectionString = ConnectionString
     End Sub
 
+    ''' <summary>Points one of the panel's appSettings at a value for this test run.</summary>
+    Public Shared Sub SetAppSetting(name As String, value As String)
+        ' Mono makes ConfigurationManager.AppSettings anew from the elements of its Configuration at each read.
+        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
+        Dim setting = configuration.AppSettings.Settings(name)
+        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(setting, False)
+        setting.Value = value
+    End Sub
+
     ''' <summary>Runs a statement against the panel's database.</summary>
     Public Sub Execute(sql As String, ParamArray values As Object())
         Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)

@@ -28,17 +28,12 @@ Public Class CatalogueFixture
     End Sub
 
     ''' <summary>
-    ''' Starts a stand-in of stubs/ and points the panel's appSetting at it (Mono makes
-    ''' ConfigurationManager.AppSettings anew from the elements of its Configuration at each read).
+    ''' Starts a stand-in of stubs/ and points the panel's appSetting at it.
     ''' </summary>
     Private Sub StartStandIn(name As String, setting As String)
         Dim standIn As New StandInProcess(name & " stand-in", StandInProcess.BuiltDll(name), "")
         _standIns.Add(standIn)
-        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
-        Dim element = configuration.AppSettings.Settings(setting)
-        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(element, False)
-        element.Value = $"http://127.0.0.1:{standIn.Port}/"
+        PanelFixture.SetAppSetting(setting, $"http://127.0.0.1:{standIn.Port}/")
     End Sub
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose

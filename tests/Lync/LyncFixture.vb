@@ -21,12 +21,7 @@ Public Class LyncFixture
     Public Sub New()
         _agentProcess = New StandInProcess("remote agent stand-in", StandInProcess.BuiltDll("RemoteAgent", "TALRIREL_REMOTEAGENT_DLL"), $"--store ""{_store}""")
         Dim url = $"http://127.0.0.1:{_agentProcess.Port}/"
-        ' Mono makes ConfigurationManager.AppSettings anew from the elements of its Configuration at each read.
-        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
-        Dim setting = configuration.AppSettings.Settings("RemoteAgentURL")
-        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(setting, False)
-        setting.Value = url
+        PanelFixture.SetAppSetting("RemoteAgentURL", url)
         Agent = New RemoteServerClient(url)
     End Sub
 

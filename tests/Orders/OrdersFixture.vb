@@ -33,12 +33,7 @@ Public Class OrdersFixture
     Public Sub New()
         _gateways = New StandInProcess("payment gateways stand-in", StandInProcess.BuiltDll("PaymentGateways"), "--allow-test-payments")
         GatewaysUrl = $"http://127.0.0.1:{_gateways.Port}/"
-        ' Mono makes ConfigurationManager.AppSettings anew from the elements of its Configuration at each read.
-        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
-        Dim setting = configuration.AppSettings.Settings("SEPA2019ServiceURL")
-        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(setting, False)
-        setting.Value = GatewaysUrl & "sepa/"
+        PanelFixture.SetAppSetting("SEPA2019ServiceURL", GatewaysUrl & "sepa/")
 
         Execute("SET IDENTITY_INSERT HB_tblCustomers ON; INSERT INTO HB_tblCustomers (CustomerId, CompanyId, FirstName, LastName, CompanyName, PrimaryEmail) " &
                 "VALUES (@p0, 1, N'Ann', N'Buyer', N'Buyer Ltd', N'ann@buyer.example'); SET IDENTITY_INSERT HB_tblCustomers OFF", CustomerId)

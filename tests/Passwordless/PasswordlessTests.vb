@@ -24,12 +24,7 @@ Public Class PasswordlessFixture
 
     ''' <summary>Points the panel's PasswordlessAuthAppUrl at an address.</summary>
     Public Shared Sub SetServiceUrl(url As String)
-        ' Mono makes ConfigurationManager.AppSettings anew from the elements of its Configuration at each read.
-        Dim configSystem = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim configuration = CType(configSystem.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(configSystem), Configuration)
-        Dim setting = configuration.AppSettings.Settings("PasswordlessAuthAppUrl")
-        GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(setting, False)
-        setting.Value = url
+        PanelFixture.SetAppSetting("PasswordlessAuthAppUrl", url)
     End Sub
 
     Public ReadOnly Property Url As String
