@@ -360,6 +360,20 @@ CREATE TABLE HB_tblStates (
 )
 GO
 
+-- What an address in a country must carry where the Microsoft partner services check it (a tenant's address,
+-- DBCore.Common.GetCountryStatePostalCodeRulesByCountryID): a state (StateCodes: the codes allowed, comma separated,
+-- empty any) and a postal code matching PostalCodeRegex (PostalCodeMask shows the pattern to people). A country
+-- without a row requires neither.
+CREATE TABLE HB_tblCountryAddressRules (
+    Country_ISO_2 NVARCHAR(2) NOT NULL PRIMARY KEY,
+    IsStateRequired BIT NOT NULL DEFAULT 0,
+    StateCodes NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    IsPostalCodeRequired BIT NOT NULL DEFAULT 0,
+    PostalCodeRegex NVARCHAR(400) NOT NULL DEFAULT N'',
+    PostalCodeMask NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
 -- The ISO 4217 currencies a payment group may bill in (BusinessObjects.Hosting.SaaSHosting.CurrencyInfo):
 -- ISOSymbol is the three-letter code, CurrencySymbol the sign shown with amounts.
 CREATE TABLE HB_tblCurrencies (
@@ -858,6 +872,38 @@ CREATE TABLE HB_tblPackageSharePointTemplates (
     Id INT IDENTITY(1,1) PRIMARY KEY,
     PackageId INT NOT NULL,
     TemplateId INT NOT NULL
+)
+GO
+
+-- The languages a CRM or SharePoint package offers (HostPlatform: BusinessObjects.ResellerHostPlatform, the
+-- platform's package type), by the name orders give (LocaleName, e.g. "English"), with the locale id (LCID) the
+-- platform's servers know the language by (SPLocaleId, e.g. 1033).
+CREATE TABLE HB_tblPackageLocales (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    HostPlatform INT NOT NULL,
+    LocaleName NVARCHAR(100) NOT NULL,
+    SPLocaleId INT NOT NULL
+)
+GO
+
+-- The server groups a package's services are set up on (a CRM package: the CRM server groups of
+-- HB_tblCRMServerGroupMembers).
+CREATE TABLE HB_tblPackageServerGroups (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    PackageId INT NOT NULL,
+    ServerGroupId INT NOT NULL
+)
+GO
+
+-- The CRM servers of a server group and the address the organisations made on each are reached at
+-- (IFDSiteUrl, the internet-facing deployment's site).
+CREATE TABLE HB_tblCRMServerGroupMembers (
+    SGMemberId INT IDENTITY(1,1) PRIMARY KEY,
+    ServerGroupId INT NOT NULL,
+    ServerName NVARCHAR(250) NOT NULL DEFAULT N'',
+    IFDSiteUrl NVARCHAR(400) NOT NULL,
+    IsActive BIT NOT NULL DEFAULT 1
 )
 GO
 
@@ -2314,6 +2360,14 @@ INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (7, 2
 INSERT INTO HB_tblStates (StateId, CountryId, StateName, StateCode) VALUES (8, 2, N'Quebec', N'QC')
 GO
 
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'US', 1, N'', 1, N'^\d{5}(-\d{4})?$', N'99999 or 99999-9999')
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'CA', 1, N'AB,BC,MB,NB,NL,NS,NT,NU,ON,PE,QC,SK,YT', 1, N'^[A-Za-z]\d[A-Za-z] ?\d[A-Za-z]\d$', N'A9A 9A9')
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'AU', 1, N'ACT,NSW,NT,QLD,SA,TAS,VIC,WA', 1, N'^\d{4}$', N'9999')
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'NL', 0, N'', 1, N'^\d{4} ?[A-Za-z]{2}$', N'9999 AA')
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'DE', 0, N'', 1, N'^\d{5}$', N'99999')
+INSERT INTO HB_tblCountryAddressRules (Country_ISO_2, IsStateRequired, StateCodes, IsPostalCodeRequired, PostalCodeRegex, PostalCodeMask) VALUES (N'GB', 0, N'', 1, N'^[A-Za-z]{1,2}\d[A-Za-z\d]? ?\d[A-Za-z]{2}$', N'A9 9AA, A99 9AA, AA9 9AA or AA99 9AA')
+GO
+
 INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (1, N'US Dollar', N'$', N'USD')
 INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (2, N'Euro', N'€', N'EUR')
 INSERT INTO HB_tblCurrencies (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) VALUES (3, N'Pound Sterling', N'£', N'GBP')
@@ -2416,6 +2470,9 @@ INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (80
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (801, 18, N'Skype for Business users per add-on unit')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (802, 18, N'Enterprise Voice users')
 INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (803, 18, N'SIP domains')
+GO
+
+INSERT INTO HB_tblResources (ResourceId, PackageTypeId, ResourceName) VALUES (2100, 21, N'Hosted server organisation linked with the tenant')
 GO
 
 INSERT INTO HB_tblADUserAccountTypes (AccountTypeId, AccountTypeName, PasswordLength, PasswordMustMeetComplexity) VALUES (1, N'Standard user', 10, 0)

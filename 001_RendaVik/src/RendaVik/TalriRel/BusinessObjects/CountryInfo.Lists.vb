@@ -27,6 +27,29 @@ Namespace RendaVik.TalriRel.BusinessObjects
         End Function
 
         ''' <summary>
+        ''' The country of the panel's list with that id; with ActiveOnly only an active one. Nothing when
+        ''' there is none.
+        ''' </summary>
+        Public Shared Function GetCountry(ByVal CountryId As Object, ByVal ActiveOnly As Boolean) As CountryInfo
+            Return Filtered(Find(New CountryInfo With {.CountryId = DBCore.General.ToInt(CountryId)}), ActiveOnly)
+        End Function
+
+        ''' <summary>
+        ''' The country of the panel's list with that name (compared as the database compares text); with
+        ''' ActiveOnly only an active one. Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetCountryByName(ByVal CountryName As Object, ByVal ActiveOnly As Boolean) As CountryInfo
+            Return Filtered(Find(New CountryInfo With {.CountryName = DBCore.General.ToText(CountryName)}), ActiveOnly)
+        End Function
+
+        Private Shared Function Filtered(ByVal Country As CountryInfo, ByVal ActiveOnly As Boolean) As CountryInfo
+            If Country Is Nothing OrElse Not ActiveOnly Then Return Country
+            Dim active As Object = DBCore.General.ExecuteScalar(Nothing, "SELECT IsActive FROM HB_tblCountries WHERE CountryId = @CountryId",
+                                                                DBCore.General.Param("@CountryId", Country.CountryId))
+            Return If(active IsNot Nothing AndAlso CBool(active), Country, Nothing)
+        End Function
+
+        ''' <summary>
         ''' The country of the panel's list an IP address (IPv4 or IPv6) is in, as the IP-to-country
         ''' look-up places it; Nothing when the look-up knows no country for it or the country is not in
         ''' the panel's list. Throws when the look-up cannot be asked or refuses the address.

@@ -38,6 +38,18 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' The number format (HB_tblLocales) of the customer's pages and documents.
         ''' </summary>
         Public Property LocaleId As Integer = 1
+
+        ''' <summary>
+        ''' The locale LocaleId names (Nothing when HB_tblLocales has no such row); read from the database,
+        ''' not sent or returned by the web methods.
+        ''' </summary>
+        <System.Xml.Serialization.XmlIgnore(), System.Web.Script.Serialization.ScriptIgnore(), Newtonsoft.Json.JsonIgnore()>
+        Public ReadOnly Property CustomerLocale As Hosting.LocaleInfo
+            Get
+                Return Hosting.LocaleInfo.GetLocale(LocaleId)
+            End Get
+        End Property
+
         Public Property Phone As String = String.Empty
         Public Property PhoneCountryCode As String = String.Empty
         Public Property Mobile As String = String.Empty

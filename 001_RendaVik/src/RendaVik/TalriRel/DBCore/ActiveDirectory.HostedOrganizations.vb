@@ -36,6 +36,16 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The customer's hosted organisation of that name (compared without regard to case; see
+        ''' HostedOrgSelect for the columns). No row when the customer has none of that name.
+        ''' </summary>
+        Public Shared Function GetHostedOrg(ByVal OrganizationName As String, ByVal CustomerId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing, HostedOrgSelect & "WHERE o.CustomerId = @CustomerId AND LOWER(o.OrganizationName) = LOWER(@OrganizationName)",
+                General.Param("@CustomerId", General.ToInt(CustomerId)),
+                General.Param("@OrganizationName", If(OrganizationName, String.Empty).Trim()))
+        End Function
+
+        ''' <summary>
         ''' The hosted organisations of a customer, by name. PlanId and ServiceTypeId narrow the list when
         ''' above 0.
         ''' </summary>

@@ -15,6 +15,19 @@ Namespace RendaVik.TalriRel.DBCore
             Return Subscriptions.GetStatusReader(Nothing, Id)
         End Function
 
+        ''' <summary>
+        ''' The active CRM servers of the server groups a CRM package is set up on (HB_tblPackageServerGroups,
+        ''' HB_tblCRMServerGroupMembers): SGMemberId, ServerGroupId, ServerName and IFDSiteUrl (the address the
+        ''' server's organisations are reached at), by server. No row for a package with none.
+        ''' </summary>
+        Public Shared Function GetSGMembersByPackageId(ByVal PackageId As Object) As SqlDataReader
+            Return General.ExecuteReader(Nothing,
+                "SELECT m.SGMemberId, m.ServerGroupId, m.ServerName, m.IFDSiteUrl FROM HB_tblCRMServerGroupMembers m " &
+                "INNER JOIN HB_tblPackageServerGroups g ON g.ServerGroupId = m.ServerGroupId " &
+                "WHERE g.PackageId = @PackageId AND m.IsActive = 1 ORDER BY m.SGMemberId",
+                General.Param("@PackageId", General.ToInt(PackageId)))
+        End Function
+
     End Class
 
 End Namespace

@@ -148,6 +148,47 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The active prices of a package the company sells, as the cycle pickers offer them: CycleID (the price
+        ''' row, HB_tblPackagePrices.PackagePriceId, which an order names as its CycleId), BillingCycleId (the
+        ''' billing cycle it is charged per), PGID, SetupPrice and Price; the company's default payment group
+        ''' first (as GetPackagePaymentGroups orders them), then by billing cycle. Throws "No records found"
+        ''' when there is none.
+        ''' </summary>
+        Public Shared Function GetBillingCyclesByPackageId(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+                "SELECT pp.PackagePriceId AS CycleID, pp.CycleId AS BillingCycleId, pp.PGID, pp.SetupPrice, pp.Price FROM HB_tblPackagePrices pp " &
+                "INNER JOIN HB_tblPackages p ON p.PackageId = pp.PackageId LEFT JOIN HB_tblPaymentGroups pg ON pg.PGID = pp.PGID " &
+                "WHERE pp.PackageId = @PackageId AND pp.IsActive = 1 AND " & SoldByCompany & " " &
+                "ORDER BY ISNULL(pg.IsDefault, 0) DESC, pp.PGID, pp.CycleId, pp.PackagePriceId",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            If Not reader.HasRows Then
+                reader.Close()
+                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no active price the company sells.")
+            End If
+            Return reader
+        End Function
+
+        ''' <summary>
+        ''' The billing cycles (CycleID, HB_tblBillingCycles) a Microsoft 365 package the company sells has
+        ''' active offers priced in the payment group (HB_tblO365PackageOffers), each once, shortest first.
+        ''' Throws "No records found" when there is none (a package that sells only commercial SaaS products).
+        ''' </summary>
+        Public Shared Function GetPackageCyclesWithPriceForO365Offers(ByVal PackageId As Object, ByVal PaymentGroupId As Object, ByVal CompanyId As Object) As SqlDataReader
+            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+                "SELECT DISTINCT o.CycleId AS CycleID FROM HB_tblO365PackageOffers o INNER JOIN HB_tblPackages p ON p.PackageId = o.PackageId " &
+                "WHERE o.PackageId = @PackageId AND o.PGId = @PGId AND o.IsActive = 1 AND " & SoldByCompany & " ORDER BY o.CycleId",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@PGId", General.ToInt(PaymentGroupId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            If Not reader.HasRows Then
+                reader.Close()
+                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no Microsoft 365 offer priced in payment group " & General.ToText(PaymentGroupId) & ".")
+            End If
+            Return reader
+        End Function
+
+        ''' <summary>
         ''' The payment groups the package's per-resource prices are in (PGID of its
         ''' HB_tblPackageResourcePrices rows), each once.
         ''' </summary>

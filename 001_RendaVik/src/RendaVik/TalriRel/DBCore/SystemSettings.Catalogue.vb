@@ -128,6 +128,31 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The currency row (CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol) of an ISO 4217 code such as
+        ''' "EUR" (compared without regard to case). Throws "No record found" when there is none.
+        ''' </summary>
+        Public Shared Function GetCurrencyByCurrencyCode(ByVal CurrencyCode As String) As SqlDataReader
+            Return General.ExecuteRequiredReader(Nothing, "currency " & CurrencyCode,
+                "SELECT CurrencyId, CurrencyName, CurrencySymbol, ISOSymbol FROM HB_tblCurrencies WHERE UPPER(ISOSymbol) = UPPER(@ISOSymbol)",
+                General.Param("@ISOSymbol", If(CurrencyCode, String.Empty).Trim()))
+        End Function
+
+        ''' <summary>
+        ''' The language a CRM or SharePoint package offers under a name such as "English" (compared without
+        ''' regard to case), on the package's platform (HB_tblPackageLocales): Id, PackageId, HostPlatform,
+        ''' LocaleName and SPLocaleId, the locale id (LCID, e.g. 1033) the platform's servers know it by.
+        ''' Throws "No record found" when the package does not offer it.
+        ''' </summary>
+        Public Shared Function GetPackageLocaleByLocaleName(ByVal PackageId As Object, ByVal Platform As BusinessObjects.ResellerHostPlatform, ByVal LocaleName As String) As SqlDataReader
+            Return General.ExecuteRequiredReader(Nothing, "locale " & LocaleName & " of package " & CStr(PackageId),
+                "SELECT Id, PackageId, HostPlatform, LocaleName, SPLocaleId FROM HB_tblPackageLocales " &
+                "WHERE PackageId = @PackageId AND HostPlatform = @HostPlatform AND LOWER(LocaleName) = LOWER(@LocaleName)",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@HostPlatform", CInt(Platform)),
+                General.Param("@LocaleName", If(LocaleName, String.Empty).Trim()))
+        End Function
+
+        ''' <summary>
         ''' The company's payment group of a currency, named by its sign or its ISO code ("$", "USD"): the
         ''' payment group row (PGID, PGName, CurrencySymbol, CurrencyCode, CurrencyID…), the company's
         ''' default group first when several bill in it. Throws "No record found" when none does.

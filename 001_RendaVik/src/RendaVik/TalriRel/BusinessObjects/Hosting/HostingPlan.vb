@@ -100,6 +100,25 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 Function(offer) wanted.Contains(O365.CSP.CSPOperations.GETCSPOffer(offer.OfferId, Nothing).MSOfferId.ToLowerInvariant()))).ToList()
         End Function
 
+        ''' <summary>
+        ''' What a plan gives of a grouping resource (ResourceGrouping, HB_tblPackageResources): a plan without
+        ''' a row for it gives 0.
+        ''' </summary>
+        Public Shared Function GetPlanResource(ByVal PlanId As Integer, ByVal Grouping As ResourceGrouping) As PlanResource
+            Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
+                "SELECT r.ResourceId, r.ResourceName, ISNULL(pr.Quantity, 0) AS Quantity FROM HB_tblResources r " &
+                "LEFT JOIN HB_tblPackageResources pr ON pr.ResourceId = r.ResourceId AND pr.PackageId = @PackageId WHERE r.ResourceId = @ResourceId",
+                DBCore.General.Param("@PackageId", PlanId),
+                DBCore.General.Param("@ResourceId", CInt(Grouping)))
+                Dim resource As New PlanResource With {.PlanId = PlanId, .ResourceId = CInt(Grouping)}
+                If reader.Read() Then
+                    resource.ResourceName = DBCore.General.ToText(reader("ResourceName"))
+                    resource.ResourceQuantity = CInt(reader("Quantity"))
+                End If
+                Return resource
+            End Using
+        End Function
+
         Private Shared Function ReadAll(ByVal Reader As SqlDataReader) As List(Of HostingPlan)
             Return DBCore.General.ReadList(Reader, Function(row) New HostingPlan With {
                 .PlanId = CInt(row("PackageId")),
@@ -110,6 +129,17 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         End Function
 #End Region
 
+    End Class
+
+    ''' <summary>
+    ''' How much of a resource (HB_tblResources) a plan gives; -1 is unlimited.
+    ''' </summary>
+    <Serializable()>
+    Public Class PlanResource
+        Public Property PlanId As Integer
+        Public Property ResourceId As Integer
+        Public Property ResourceName As String = String.Empty
+        Public Property ResourceQuantity As Integer
     End Class
 
 End Namespace

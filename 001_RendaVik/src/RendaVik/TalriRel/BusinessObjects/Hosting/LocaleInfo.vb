@@ -34,14 +34,27 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' </summary>
         Public Shared Function GetLocales() As List(Of LocaleInfo)
             Using reader As SqlDataReader = DBCore.SystemSettings.GetLocales()
-                Return DBCore.General.ReadList(reader, Function(row) New LocaleInfo With {
-                    .LocaleId = CInt(row("LocaleId")),
-                    .Culture = DBCore.General.ToText(row("Culture")),
-                    .Name = DBCore.General.ToText(row("Name")),
-                    .DecimalSeparator = DBCore.General.ToText(row("Separater")),
-                    .GroupSeparator = DBCore.General.ToText(row("GroupSeparater")),
-                    .FormatString = DBCore.General.ToText(row("FormatString"))})
+                Return DBCore.General.ReadList(reader, AddressOf FromRow)
             End Using
+        End Function
+
+        ''' <summary>
+        ''' The locale with that id, active or not; Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetLocale(ByVal LocaleId As Integer) As LocaleInfo
+            Using reader As SqlDataReader = DBCore.SystemSettings.GetLocale(LocaleId)
+                Return DBCore.General.ReadList(reader, AddressOf FromRow).FirstOrDefault()
+            End Using
+        End Function
+
+        Private Shared Function FromRow(ByVal Row As SqlDataReader) As LocaleInfo
+            Return New LocaleInfo With {
+                .LocaleId = CInt(Row("LocaleId")),
+                .Culture = DBCore.General.ToText(Row("Culture")),
+                .Name = DBCore.General.ToText(Row("Name")),
+                .DecimalSeparator = DBCore.General.ToText(Row("Separater")),
+                .GroupSeparator = DBCore.General.ToText(Row("GroupSeparater")),
+                .FormatString = DBCore.General.ToText(Row("FormatString"))}
         End Function
 #End Region
 

@@ -21,7 +21,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
     <XmlInclude(GetType(AddOnHosting)), XmlInclude(GetType(MiscHosting)), XmlInclude(GetType(VPSHosting)), XmlInclude(GetType(WebHosting)),
      XmlInclude(GetType(SSLService)), XmlInclude(GetType(DomainNameService)), XmlInclude(GetType(SaaSHosting.CRMHosting)),
      XmlInclude(GetType(SaaSHosting.SharePointHosting)), XmlInclude(GetType(SaaSHosting.ExchangeHosting)), XmlInclude(GetType(SaaSHosting.LyncHosting)),
-     XmlInclude(GetType(SaaSHosting.ADHosting)), XmlInclude(GetType(SaaSHosting.O365Hosting))>
+     XmlInclude(GetType(SaaSHosting.ADHosting)), XmlInclude(GetType(SaaSHosting.O365Hosting)), XmlInclude(GetType(SaaSHosting.RDSHosting)),
+     XmlInclude(GetType(SaaSHosting.WorkfolderHosting)), XmlInclude(GetType(DedicatedHosting))>
     Partial Public Class ServiceHostingBase
 
         ''' <summary>
