@@ -1,6 +1,7 @@
-' The HTTP front the small JSON stand-ins share (DomainRegistrar, IPToCountry, CSPCatalogue): each of them
-' compiles this file in. It parses the common arguments, listens on 127.0.0.1, hands every request to the
-' stand-in's own handler and writes its JSON answer.
+' The HTTP front the stand-ins share: each of them compiles this file in. For the small JSON stand-ins
+' (DomainRegistrar, IPToCountry, CSPCatalogue, Fido2) it parses the common arguments, listens on 127.0.0.1, hands
+' every request to the stand-in's own handler and writes its JSON answer; the others (RemoteAgent, KeyCloak,
+' PaymentGateways) take its listening loop and its way of answering.
 
 Imports System.IO
 Imports System.Net
@@ -61,8 +62,18 @@ Public Module HttpStandIn
             Return 2
         End Try
 
+        Return ServeRequests(name, port.Value, parentPid, Sub(context) Serve(context, handle))
+    End Function
+
+    ''' <summary>
+    ''' Listens on 127.0.0.1:port (0: a free port), writes "&lt;name&gt; listening on 127.0.0.1:PORT" as the first
+    ''' line on standard output, ends the program when the process parentPid ends, and hands every request to serve
+    ''' on a thread of its own until the process is stopped. Returns the exit code. The stand-ins with their own
+    ''' arguments and answers (RemoteAgent, KeyCloak, PaymentGateways) call it from their Main.
+    ''' </summary>
+    Public Function ServeRequests(name As String, port As Integer, parentPid As Integer?, serve As Action(Of HttpListenerContext)) As Integer
         Dim chosenPort As Integer
-        Dim listener = Listen(port.Value, chosenPort)
+        Dim listener = Listen(port, chosenPort)
         Console.WriteLine($"{name} listening on 127.0.0.1:{chosenPort}")
         Console.Out.Flush()
         If parentPid IsNot Nothing Then WatchParent(parentPid.Value)
@@ -73,7 +84,7 @@ Public Module HttpStandIn
             Catch ex As HttpListenerException
                 Return 0
             End Try
-            ThreadPool.QueueUserWorkItem(Sub(state) Serve(context, handle))
+            ThreadPool.QueueUserWorkItem(Sub(state) serve(context))
         Loop
     End Function
 
@@ -113,11 +124,18 @@ Public Module HttpStandIn
             status = 500
             answer = New JsonObject From {{"code", "InternalError"}, {"description", ex.Message}}
         End Try
+        Reply(context, status, "application/json; charset=utf-8", answer.ToJsonString())
+    End Sub
+
+    ''' <summary>
+    ''' Logs the request with its status and sends the answer text; a client that went away is let go.
+    ''' </summary>
+    Public Sub Reply(context As HttpListenerContext, status As Integer, contentType As String, text As String)
         Console.WriteLine($"{DateTime.Now:s} {context.Request.HttpMethod} {context.Request.Url.PathAndQuery} -> {status}")
         Try
-            Dim bytes = Encoding.UTF8.GetBytes(answer.ToJsonString())
+            Dim bytes = Encoding.UTF8.GetBytes(text)
             context.Response.StatusCode = status
-            context.Response.ContentType = "application/json; charset=utf-8"
+            context.Response.ContentType = contentType
             context.Response.ContentLength64 = bytes.Length
             context.Response.OutputStream.Write(bytes, 0, bytes.Length)
             context.Response.Close()

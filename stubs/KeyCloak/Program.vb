@@ -11,11 +11,9 @@
 Imports System.Collections.Concurrent
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Text.Json.Nodes
-Imports System.Threading
 
 ''' <summary>
 ''' The stand-in's entry point and HTTP front.
@@ -24,7 +22,7 @@ Imports System.Threading
 ''' Usage: KeyCloak --port N --client ID:SECRET --user LOGIN:PASSWORD [--user …] [--realm NAME] [--idle SECONDS]
 ''' [--parent-pid N]. --port 0 takes any free port. The realm (default "talrirel") makes the issuer
 ''' http://127.0.0.1:PORT/realms/NAME. --parent-pid ends the program when that process ends. The first line on
-''' standard output is "listening on 127.0.0.1:PORT, issuer URL".
+''' standard output is "KeyCloak listening on 127.0.0.1:PORT" (the listening loop is stubs/HttpStandIn's).
 ''' </remarks>
 Public Module Program
 
@@ -69,34 +67,7 @@ Public Module Program
             Return 2
         End Try
 
-        Dim listener = Listen(port.Value)
-        Dim actual = New Uri(listener.Prefixes.First()).Port
-        Console.WriteLine($"listening on 127.0.0.1:{actual}, issuer http://127.0.0.1:{actual}/realms/{_realm}")
-        Console.Out.Flush()
-        If parentPid IsNot Nothing Then WatchParent(parentPid.Value)
-        Do
-            Dim context As HttpListenerContext
-            Try
-                context = listener.GetContext()
-            Catch ex As HttpListenerException
-                Return 0
-            End Try
-            ThreadPool.QueueUserWorkItem(Sub(state) Serve(context))
-        Loop
-    End Function
-
-    ''' <summary>Starts listening on 127.0.0.1; port 0 takes a free port.</summary>
-    Private Function Listen(port As Integer) As HttpListener
-        If port = 0 Then
-            Dim probe As New TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            port = CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-        End If
-        Dim listener As New HttpListener()
-        listener.Prefixes.Add($"http://127.0.0.1:{port}/")
-        listener.Start()
-        Return listener
+        Return HttpStandIn.ServeRequests("KeyCloak", port.Value, parentPid, AddressOf Serve)
     End Function
 
     ''' <summary>Answers one request.</summary>
@@ -129,17 +100,7 @@ Public Module Program
             status = ex.Status
             body = New JsonObject From {{"error", ex.Code}, {"error_description", ex.Message}}.ToJsonString()
         End Try
-        Console.WriteLine($"{DateTime.Now:s} {request.HttpMethod} {request.Url.AbsolutePath} -> {status}")
-        Try
-            Dim bytes = Encoding.UTF8.GetBytes(body)
-            context.Response.StatusCode = status
-            context.Response.ContentType = contentType & "; charset=utf-8"
-            context.Response.ContentLength64 = bytes.Length
-            context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-            context.Response.Close()
-        Catch ex As Exception When TypeOf ex Is HttpListenerException OrElse TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException
-            ' The client went away.
-        End Try
+        HttpStandIn.Reply(context, status, contentType & "; charset=utf-8", body)
     End Sub
 
     ''' <summary>The token endpoint: a sign-in with a password, or a refresh.</summary>
@@ -191,23 +152,6 @@ Public Module Program
     Private Function NewToken() As String
         Return Convert.ToBase64String(RandomNumberGenerator.GetBytes(32)).TrimEnd("="c).Replace("+"c, "-"c).Replace("/"c, "_"c)
     End Function
-
-    ''' <summary>Ends the program when the process that started it has ended.</summary>
-    Private Sub WatchParent(pid As Integer)
-        Dim watcher As New Thread(
-            Sub()
-                Do
-                    Thread.Sleep(1000)
-                    Try
-                        If Process.GetProcessById(pid).HasExited Then Exit Do
-                    Catch ex As ArgumentException
-                        Exit Do
-                    End Try
-                Loop
-                Environment.Exit(0)
-            End Sub) With {.IsBackground = True}
-        watcher.Start()
-    End Sub
 
     ''' <summary>An OpenID Connect error answer: HTTP status, error code and description.</summary>
     Private Class OidcException

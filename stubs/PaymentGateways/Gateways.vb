@@ -48,7 +48,7 @@ Public Class Gateways
         Dim gateway = path.Trim("/"c).Split("/"c)(0).ToLowerInvariant()
         Dim file = IO.Path.Combine(_scripts, gateway & ".js")
         If Not {"paypal", "stripe", "razorpay"}.Contains(gateway) OrElse Not IO.File.Exists(file) Then
-            Throw New GatewayException(404, "not_found", $"No checkout script at {path}.")
+            Throw New StandInError(404, "not_found", $"No checkout script at {path}.")
         End If
         Return IO.File.ReadAllText(file).Replace("%GATEWAY%", baseUrl & "/" & gateway)
     End Function
@@ -74,7 +74,7 @@ Public Class Gateways
             Case method = "POST" AndAlso route.StartsWith("razorpay/v1/orders/") AndAlso parts.Last() = "pay"
                 Return Settle(Find(parts(3), "razorpay"), 400, "BAD_REQUEST_ERROR", "Payment failed: the bank declined it.")
             Case method = "POST" AndAlso route = "epg/payments"
-                If String.IsNullOrWhiteSpace(Text(body("callbackUrl"))) Then Throw New GatewayException(400, "invalid_request", "callbackUrl is needed.")
+                If String.IsNullOrWhiteSpace(Text(body("callbackUrl"))) Then Throw New StandInError(400, "invalid_request", "callbackUrl is needed.")
                 Return Create("epg", "EPG", "status", "DECLINED", Number(body("amount")), Text(body("currency")), body)
             Case method = "POST" AndAlso route = "sepa/mandates"
                 Return CreateMandate(body)
@@ -85,7 +85,7 @@ Public Class Gateways
             Case method = "POST" AndAlso route = "test/pay"
                 Return Pay(body)
             Case Else
-                Throw New GatewayException(404, "not_found", $"No gateway operation {method} {path}.")
+                Throw New StandInError(404, "not_found", $"No gateway operation {method} {path}.")
         End Select
     End Function
 
@@ -101,7 +101,7 @@ Public Class Gateways
     ''' Records a payment the gateway is asked to take, in its unpaid state.
     ''' </summary>
     Private Function Create(gateway As String, prefix As String, stateField As String, unpaid As String, amount As Double, currency As String, request As JsonObject) As JsonNode
-        If amount <= 0 Then Throw New GatewayException(400, "invalid_amount", "The amount must be more than 0.")
+        If amount <= 0 Then Throw New StandInError(400, "invalid_amount", "The amount must be more than 0.")
         Dim number = CInt(_store("next"))
         _store("next") = number + 1
         Dim id = prefix & number.ToString("D6")
@@ -117,7 +117,7 @@ Public Class Gateways
     Private Function Find(id As String, gateway As String) As JsonObject
         Dim payment = TryCast(Payments(id), JsonObject)
         If payment Is Nothing OrElse Text(payment("gateway")) <> gateway Then
-            Throw New GatewayException(404, "not_found", $"No {gateway} payment {id}.")
+            Throw New StandInError(404, "not_found", $"No {gateway} payment {id}.")
         End If
         Return payment
     End Function
@@ -126,7 +126,7 @@ Public Class Gateways
     ''' The buyer's attempt to pay: declined, unless a test set the payment paid.
     ''' </summary>
     Private Shared Function Settle(payment As JsonObject, status As Integer, code As String, description As String) As JsonNode
-        If Not CBool(payment("paid")) Then Throw New GatewayException(status, code, description)
+        If Not CBool(payment("paid")) Then Throw New StandInError(status, code, description)
         Return payment.DeepClone()
     End Function
 
@@ -135,7 +135,7 @@ Public Class Gateways
     ''' </summary>
     Private Function Pay(body As JsonObject) As JsonNode
         If Not _allowTestPayments Then
-            Throw New GatewayException(403, "forbidden", "Payments are set paid only by tests (start the stand-in with --allow-test-payments).")
+            Throw New StandInError(403, "forbidden", "Payments are set paid only by tests (start the stand-in with --allow-test-payments).")
         End If
         Dim id = Text(body("id"))
         Dim mandate = TryCast(Mandates(id), JsonObject)
@@ -152,7 +152,7 @@ Public Class Gateways
             Return mandate.DeepClone()
         End If
         Dim payment = TryCast(Payments(id), JsonObject)
-        If payment Is Nothing Then Throw New GatewayException(404, "not_found", $"No payment {id}.")
+        If payment Is Nothing Then Throw New StandInError(404, "not_found", $"No payment {id}.")
         payment("paid") = True
         Select Case Text(payment("gateway"))
             Case "paypal" : payment("state") = "approved"
@@ -190,7 +190,7 @@ Public Class Gateways
     ''' A mandate the debtor is sent to sign at the bank: its ids and the bank's address.
     ''' </summary>
     Private Function CreateMandate(body As JsonObject) As JsonNode
-        If String.IsNullOrWhiteSpace(Text(body("publicKey"))) Then Throw New GatewayException(400, "invalid_request", "publicKey is needed.")
+        If String.IsNullOrWhiteSpace(Text(body("publicKey"))) Then Throw New StandInError(400, "invalid_request", "publicKey is needed.")
         Dim number = CInt(_store("next"))
         _store("next") = number + 1
         Dim transaction = "TRX" & number.ToString("D10")
@@ -209,7 +209,7 @@ Public Class Gateways
     Private Function MandateStatus(body As JsonObject) As JsonNode
         Dim mandate = TryCast(Mandates(Text(body("transactionId"))), JsonObject)
         If mandate Is Nothing OrElse Text(mandate("eMandateId")) <> Text(body("eMandateId")) OrElse Text(mandate("publicKey")) <> Text(body("publicKey")) Then
-            Throw New GatewayException(404, "not_found", "No mandate with this transaction, eMandateId and public key.")
+            Throw New StandInError(404, "not_found", "No mandate with this transaction, eMandateId and public key.")
         End If
         If Text(mandate("status")) = "Open" Then
             mandate("status") = "Cancelled"
@@ -236,7 +236,7 @@ Public Class Gateways
     Private Shared Function Number(node As JsonNode) As Double
         Dim value As Double
         If node Is Nothing OrElse Not Double.TryParse(node.ToString(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then
-            Throw New GatewayException(400, "invalid_amount", "The amount is missing or not a number.")
+            Throw New StandInError(400, "invalid_amount", "The amount is missing or not a number.")
         End If
         Return value
     End Function

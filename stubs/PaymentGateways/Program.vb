@@ -8,11 +8,9 @@
 
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text
 Imports System.Text.Json
 Imports System.Text.Json.Nodes
-Imports System.Threading
 
 ''' <summary>
 ''' The stand-in's entry point and HTTP front.
@@ -53,42 +51,7 @@ Public Module Program
         End Try
 
         _gateways = New Gateways(storePath, allowTestPayments, Path.Combine(AppContext.BaseDirectory, "scripts"))
-        Dim chosen As Integer
-        Dim listener = Listen(port.Value, chosen)
-        Console.WriteLine($"PaymentGateways listening on 127.0.0.1:{chosen}")
-        Console.Out.Flush()
-        If parentPid IsNot Nothing Then WatchParent(parentPid.Value)
-        Do
-            Dim context As HttpListenerContext
-            Try
-                context = listener.GetContext()
-            Catch ex As HttpListenerException
-                Return 0
-            End Try
-            ThreadPool.QueueUserWorkItem(Sub(state) Serve(context))
-        Loop
-    End Function
-
-    Private Function Listen(port As Integer, ByRef chosen As Integer) As HttpListener
-        Dim attempts = If(port = 0, 20, 1)
-        For attempt = 1 To attempts
-            chosen = port
-            If chosen = 0 Then
-                Dim probe As New TcpListener(IPAddress.Loopback, 0)
-                probe.Start()
-                chosen = CType(probe.LocalEndpoint, IPEndPoint).Port
-                probe.Stop()
-            End If
-            Dim listener As New HttpListener()
-            listener.Prefixes.Add($"http://127.0.0.1:{chosen}/")
-            Try
-                listener.Start()
-                Return listener
-            Catch ex As HttpListenerException When attempt < attempts
-                listener.Close()
-            End Try
-        Next
-        Throw New InvalidOperationException("no free port")
+        Return HttpStandIn.ServeRequests("PaymentGateways", port.Value, parentPid, AddressOf Serve)
     End Function
 
     ''' <summary>
@@ -113,64 +76,21 @@ Public Module Program
                     End Using
                     If raw.Trim().Length > 0 Then
                         body = TryCast(JsonNode.Parse(raw), JsonObject)
-                        If body Is Nothing Then Throw New GatewayException(400, "invalid_request", "The request body must be a JSON object.")
+                        If body Is Nothing Then Throw New StandInError(400, "invalid_request", "The request body must be a JSON object.")
                     End If
                 End If
                 SyncLock Lock
                     text = _gateways.Handle(request.HttpMethod, path, body).ToJsonString()
                 End SyncLock
             End If
-        Catch ex As GatewayException
+        Catch ex As StandInError
             status = ex.Status
             text = New JsonObject From {{"code", ex.Code}, {"description", ex.Message}}.ToJsonString()
         Catch ex As Exception When TypeOf ex Is JsonException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException
             status = 400
             text = New JsonObject From {{"code", "invalid_request"}, {"description", ex.Message}}.ToJsonString()
         End Try
-        Console.WriteLine($"{DateTime.Now:s} {request.HttpMethod} {request.Url.PathAndQuery} -> {status}")
-        Try
-            Dim bytes = Encoding.UTF8.GetBytes(text)
-            context.Response.StatusCode = status
-            context.Response.ContentType = contentType
-            context.Response.ContentLength64 = bytes.Length
-            context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-            context.Response.Close()
-        Catch ex As Exception When TypeOf ex Is HttpListenerException OrElse TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException
-            ' The client went away.
-        End Try
-    End Sub
-
-    ''' <summary>Ends the program when the process that started it has ended.</summary>
-    Private Sub WatchParent(pid As Integer)
-        Dim watcher As New Thread(
-            Sub()
-                Do
-                    Thread.Sleep(1000)
-                    Try
-                        If Process.GetProcessById(pid).HasExited Then Exit Do
-                    Catch ex As ArgumentException
-                        Exit Do
-                    End Try
-                Loop
-                Environment.Exit(0)
-            End Sub) With {.IsBackground = True}
-        watcher.Start()
+        HttpStandIn.Reply(context, status, contentType, text)
     End Sub
 
 End Module
-
-''' <summary>
-''' A refused request: its HTTP status, an error code and a description.
-''' </summary>
-Public Class GatewayException
-    Inherits Exception
-
-    Public ReadOnly Property Status As Integer
-    Public ReadOnly Property Code As String
-
-    Public Sub New(status As Integer, code As String, description As String)
-        MyBase.New(description)
-        Me.Status = status
-        Me.Code = code
-    End Sub
-End Class

@@ -7,11 +7,9 @@
 
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text
 Imports System.Text.Json
 Imports System.Text.Json.Nodes
-Imports System.Threading
 
 ''' <summary>
 ''' The agent's entry point and HTTP front.
@@ -23,7 +21,7 @@ Imports System.Threading
 ''' --files is the folder that holds the servers' files (default: FILE.files beside the store).
 ''' --version sets the version of the server software the agent reports (kept in the store).
 ''' --parent-pid ends the agent when that process ends. The first line on standard output is
-''' "listening on 127.0.0.1:PORT, store FILE".
+''' "RemoteAgent listening on 127.0.0.1:PORT" (the listening loop is stubs/HttpStandIn's).
 ''' Protocol: POST http://127.0.0.1:PORT/OPERATION with a JSON object; the answer is a JSON object, or on
 ''' failure an HTTP error status with {"error": "message"}. Operations: see Agent.
 ''' </remarks>
@@ -67,48 +65,7 @@ Public Module Program
         _agent = New Agent(store, filesRoot)
         If version IsNot Nothing Then SetVersion(version)
 
-        Dim listener = Listen(port.Value)
-        Console.WriteLine($"listening on 127.0.0.1:{CurrentPort}, store {storePath}")
-        Console.Out.Flush()
-        If parentPid IsNot Nothing Then WatchParent(parentPid.Value)
-
-        Do
-            Dim context As HttpListenerContext
-            Try
-                context = listener.GetContext()
-            Catch ex As HttpListenerException
-                Return 0
-            End Try
-            ThreadPool.QueueUserWorkItem(Sub(state) Serve(context))
-        Loop
-    End Function
-
-    Private CurrentPort As Integer
-
-    ''' <summary>
-    ''' Starts listening on 127.0.0.1; port 0 takes a free port.
-    ''' </summary>
-    Private Function Listen(port As Integer) As HttpListener
-        Dim attempts = If(port = 0, 20, 1)
-        For attempt = 1 To attempts
-            Dim chosen = port
-            If chosen = 0 Then
-                Dim probe As New TcpListener(IPAddress.Loopback, 0)
-                probe.Start()
-                chosen = CType(probe.LocalEndpoint, IPEndPoint).Port
-                probe.Stop()
-            End If
-            Dim listener As New HttpListener()
-            listener.Prefixes.Add($"http://127.0.0.1:{chosen}/")
-            Try
-                listener.Start()
-                CurrentPort = chosen
-                Return listener
-            Catch ex As HttpListenerException When attempt < attempts
-                listener.Close()
-            End Try
-        Next
-        Throw New InvalidOperationException("no free port")
+        Return HttpStandIn.ServeRequests("RemoteAgent", port.Value, parentPid, AddressOf Serve)
     End Function
 
     ''' <summary>
@@ -161,34 +118,7 @@ Public Module Program
             answer = New JsonObject From {{"error", ex.Message}}
         End Try
         If status >= 400 Then Console.Error.WriteLine($"{operation}: {status} {answer("error")}")
-        Try
-            Dim bytes = Encoding.UTF8.GetBytes(answer.ToJsonString())
-            context.Response.StatusCode = status
-            context.Response.ContentType = "application/json; charset=utf-8"
-            context.Response.ContentLength64 = bytes.Length
-            context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-            context.Response.Close()
-        Catch ex As Exception When TypeOf ex Is HttpListenerException OrElse TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException
-            ' The client went away.
-        End Try
-    End Sub
-
-    ''' <summary>Ends the program when the process that started it has ended (no stand-in is left behind).</summary>
-    Private Sub WatchParent(pid As Integer)
-        Dim watcher As New Thread(
-            Sub()
-                Do
-                    Thread.Sleep(1000)
-                    Try
-                        If Process.GetProcessById(pid).HasExited Then Exit Do
-                    Catch ex As ArgumentException
-                        Exit Do
-                    End Try
-                Loop
-                Console.Error.WriteLine($"parent process {pid} has ended; stopping")
-                Environment.Exit(0)
-            End Sub) With {.IsBackground = True}
-        watcher.Start()
+        HttpStandIn.Reply(context, status, "application/json; charset=utf-8", answer.ToJsonString())
     End Sub
 
 End Module
