@@ -189,6 +189,32 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' The active prices of the commercial SaaS products of a Microsoft 365 package the company sells, in the
+        ''' payment group (HB_tblO365PackageSaaSProducts), shortest billing cycle first: PackageSaaSProductId,
+        ''' ProductId, SkuId, ProductName, SkuTitle, CycleId and PackagePriceDetails, the row's price as JSON (a
+        ''' list of one RendaVik.O365.DataModels.Entities.CSP.Products.SkuPriceInfo: CommitmentTerm,
+        ''' BillingCycleType, SalePrice, IsSelectedInPackage). Throws "No records found" when there is none.
+        ''' </summary>
+        Public Shared Function GetPackageCommercialSaaSProdsPriceDetailsWithPGId(ByVal CompanyId As Object, ByVal PackageId As Object, ByVal PaymentGroupId As Object) As SqlDataReader
+            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+                "SELECT s.PackageSaaSProductId, s.ProductId, s.SkuId, s.ProductName, s.SkuTitle, s.CycleId, " &
+                "N'[{""CommitmentTerm"":""' + s.CommitmentTerm + N'"",""BillingCycleType"":""' + " &
+                "CASE s.CycleId WHEN 4 THEN N'Monthly' WHEN 8 THEN N'Annual' WHEN 18 THEN N'OneTime' ELSE N'None' END + " &
+                "N'"",""SalePrice"":' + CAST(s.Price AS NVARCHAR(50)) + N',""IsSelectedInPackage"":true}]' AS PackagePriceDetails " &
+                "FROM HB_tblO365PackageSaaSProducts s INNER JOIN HB_tblPackages p ON p.PackageId = s.PackageId " &
+                "WHERE s.PackageId = @PackageId AND s.PGId = @PGId AND s.IsActive = 1 AND " & SoldByCompany & " " &
+                "ORDER BY s.CycleId, s.PackageSaaSProductId",
+                General.Param("@PackageId", General.ToInt(PackageId)),
+                General.Param("@PGId", General.ToInt(PaymentGroupId)),
+                General.Param("@CompanyId", General.ToInt(CompanyId)))
+            If Not reader.HasRows Then
+                reader.Close()
+                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no commercial SaaS product priced in payment group " & General.ToText(PaymentGroupId) & ".")
+            End If
+            Return reader
+        End Function
+
+        ''' <summary>
         ''' The payment groups the package's per-resource prices are in (PGID of its
         ''' HB_tblPackageResourcePrices rows), each once.
         ''' </summary>
