@@ -44,13 +44,21 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' The payment groups the package is priced in (those of its HB_tblPackagePrices rows), each once:
-        ''' PGID, PGName, CurrencySymbol, CurrencyCode and IsDefault, the company's default group first.
-        ''' No row when the package has no price.
+        ''' The payment groups the package is priced in (those of its HB_tblPackagePrices rows and, for a
+        ''' Microsoft 365 package, of its offers' and commercial SaaS products' prices), each once: PGID,
+        ''' PGName, CurrencySymbol, CurrencyCode and IsDefault, the company's default group first. No row
+        ''' when the package has no price.
         ''' </summary>
         Public Shared Function GetPackagePaymentGroups(ByVal PackageId As Object) As SqlDataReader
-            Return Billing.GetPricedPaymentGroups("HB_tblPackagePrices", "PackageId", PackageId)
+            Return Billing.GetPricedPaymentGroups(PackagePriceRows, "PackageId", PackageId)
         End Function
+
+        ''' <summary>
+        ''' Every price row of the packages (PackageId, PGID): package prices, Microsoft 365 offer prices and
+        ''' commercial SaaS product prices.
+        ''' </summary>
+        Private Const PackagePriceRows As String = "(SELECT PackageId, PGID FROM HB_tblPackagePrices UNION SELECT PackageId, PGId AS PGID FROM HB_tblO365PackageOffers " &
+            "UNION SELECT PackageId, PGId AS PGID FROM HB_tblO365PackageSaaSProducts) prices"
 
         ''' <summary>
         ''' The package types (HB_tblPackageTypes), by id: PackageTypeId (Utility.Constants.PackageTypes),

@@ -77,11 +77,11 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' The states of a country (StateId, CountryId, StateName, StateCode), by name.
+        ''' The states of a country (StateId, CountryId, StateName, StateCode; the last two also as Name and Code), by name.
         ''' </summary>
         Public Shared Function GetStates(ByVal CountryId As Object) As SqlDataReader
             Return General.ExecuteReader(Nothing,
-                "SELECT StateId, CountryId, StateName, StateCode FROM HB_tblStates WHERE CountryId = @CountryId ORDER BY StateName",
+                "SELECT StateId, CountryId, StateName, StateCode, StateName AS Name, StateCode AS Code FROM HB_tblStates WHERE CountryId = @CountryId ORDER BY StateName",
                 General.Param("@CountryId", General.ToInt(CountryId)))
         End Function
 
