@@ -237,6 +237,15 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 price.Price = DBCore.Billing.ToDouble(reader("Price"))
                 price.Discount = DBCore.Billing.ToDouble(reader("PercentageDiscount"))
             End Using
+            ReadPackage(price)
+            Return price
+        End Function
+
+        ''' <summary>
+        ''' What the price takes from the ordered package, which must be sold still and be of the order's service
+        ''' type: its type, name, whether it is a reseller plan, and the company's markup and commission on it.
+        ''' </summary>
+        Protected Sub ReadPackage(ByVal Price As OrderPrice)
             Using reader As SqlDataReader = DBCore.Products.GetProduct(PackageId, CompanyId)
                 reader.Read()
                 If Not CBool(reader("IsActive")) Then Throw New OrderRefusedException(ResponseCodes.InvalidPackage, "Package " & PackageId & " is not sold any more.")
@@ -249,8 +258,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             If price.PackageTypeId <> HostingTypeId Then
                 Throw New OrderRefusedException(ResponseCodes.InvalidPackage, "Package " & PackageId & " is not a " & ServiceName & " package.")
             End If
-            Return price
-        End Function
+        End Sub
 
         ''' <summary>
         ''' Records the account the order makes and sets HostingId; returns the item its invoice line bills (the
