@@ -2185,6 +2185,61 @@ CREATE TABLE HB_tblSpamFilterServers (
 )
 GO
 
+-- A company's MimeCast (e-mail security) API settings (DBCore.MimeCast): the API's address (empty: appSetting
+-- MimeCastAPIURL), the access key and the secret key (encrypted, Utility.Encrypt).
+CREATE TABLE HB_tblMimeCastAPISettings (
+    CompanyId INT NOT NULL PRIMARY KEY,
+    APIUrl NVARCHAR(400) NOT NULL DEFAULT N'',
+    AccessKey NVARCHAR(200) NOT NULL DEFAULT N'',
+    SecretKey NVARCHAR(400) NOT NULL DEFAULT N''
+)
+GO
+
+-- A customer's MimeCast account (DBCore.MimeCastAccount): AccountCode its code at MimeCast (empty until created
+-- there); the organisation, its primary domain, technical contact, administrator password (encrypted), number of
+-- users, products (PackagesIds the ids, Packages "Name[id]"), mail platform and retention days. IsDeleted once
+-- deleted at MimeCast; UpdatedBy the (encrypted) audit account of the last change.
+CREATE TABLE HB_tblMimeCastAccounts (
+    AccountId INT IDENTITY(1,1) PRIMARY KEY,
+    AccountCode NVARCHAR(100) NOT NULL DEFAULT N'',
+    CompanyId INT NOT NULL,
+    CustomerId INT NOT NULL DEFAULT 0,
+    UserName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CompanyName NVARCHAR(200) NOT NULL DEFAULT N'',
+    CompanyRegistrationNumber NVARCHAR(100) NOT NULL DEFAULT N'',
+    Address NVARCHAR(400) NOT NULL DEFAULT N'',
+    City NVARCHAR(100) NOT NULL DEFAULT N'',
+    State NVARCHAR(100) NOT NULL DEFAULT N'',
+    Zip NVARCHAR(20) NOT NULL DEFAULT N'',
+    Country NVARCHAR(2) NOT NULL DEFAULT N'',
+    Phone NVARCHAR(50) NOT NULL DEFAULT N'',
+    PrimaryDomainName NVARCHAR(255) NOT NULL DEFAULT N'',
+    ContactId INT NOT NULL DEFAULT 0,
+    ContactName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ContactEmail NVARCHAR(255) NOT NULL DEFAULT N'',
+    Password NVARCHAR(400) NOT NULL DEFAULT N'',
+    NumberOfUsers INT NOT NULL DEFAULT 0,
+    PackagesIds NVARCHAR(400) NOT NULL DEFAULT N'',
+    Packages NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    SelectedMailPlatform INT NOT NULL DEFAULT 0,
+    UmbrellaAccounts NVARCHAR(400) NOT NULL DEFAULT N'',
+    MaximumRetention INT NOT NULL DEFAULT 0,
+    IsDeleted BIT NOT NULL DEFAULT 0,
+    UpdatedBy NVARCHAR(400) NOT NULL DEFAULT N'',
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
+-- The technical contacts the provider gives MimeCast for the accounts it creates; IsDefault marks the one accounts
+-- made for WHMCS orders get (DBCore.MimeCastTechnicalContacts).
+CREATE TABLE HB_tblMimeCastTechnicalContacts (
+    ContactId INT IDENTITY(1,1) PRIMARY KEY,
+    ContactName NVARCHAR(200) NOT NULL DEFAULT N'',
+    ContactEmail NVARCHAR(255) NOT NULL DEFAULT N'',
+    IsDefault BIT NOT NULL DEFAULT 0
+)
+GO
+
 -- ============================================================================================
 -- Sales
 -- ============================================================================================

@@ -158,6 +158,14 @@ Namespace RendaVik.TalriRel.DBCore
         End Sub
 
         ''' <summary>
+        ''' True for a commission-based reseller company (BusinessObjects.BusinessObjectsExtension.IsCommissionBasedReseller:
+        ''' a reseller whose ResellerType is 0); False for the provider (company 1) and product-based resellers.
+        ''' </summary>
+        Public Shared Function IsCommissionReseller(ByVal CompanyId As Object) As Boolean
+            Return BusinessObjects.BusinessObjectsExtension.IsCommissionBasedReseller(General.ToInt(CompanyId))
+        End Function
+
+        ''' <summary>
         ''' Writes one column of a customer; Column is one of this class's own constant names.
         ''' </summary>
         Private Shared Sub UpdateCustomerColumn(ByVal Cmd As SqlCommand, ByVal CustomerId As Object, ByVal Column As String, ByVal Value As Object)

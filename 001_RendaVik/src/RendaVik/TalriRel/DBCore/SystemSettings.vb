@@ -559,6 +559,17 @@ Namespace RendaVik.TalriRel.DBCore
 #Region "Audit and messages"
 
         ''' <summary>
+        ''' The (encrypted) audit account of work the panel does by itself for a customer of a company, e.g. a
+        ''' MimeCast account saved for a WHMCS order: the same "|"-separated form as a signed-in account
+        ''' (source, name, employee, host, company, kind), with source and name "System", employee 0, this
+        ''' server's name as host and "Customer &lt;id&gt;" as kind.
+        ''' </summary>
+        Public Shared Function GetSystemAuditAccount(ByVal CustomerId As Object, ByVal CompanyId As Object) As String
+            Return Utility.Utility.Encrypt("System|System|0|" & Environment.MachineName.ToLower() & "|" & General.ToInt(CompanyId) &
+                                           "|Customer " & General.ToInt(CustomerId))
+        End Function
+
+        ''' <summary>
         ''' Writes one audit entry (HB_tblAuditLog). The event group, item and response type are the
         ''' integer values of Utility.Constants.EventGroup, EventItem and ResponseType. AuditAccount is the
         ''' caller's (encrypted) audit account text, stored as given. With Cmd the entry is written on the

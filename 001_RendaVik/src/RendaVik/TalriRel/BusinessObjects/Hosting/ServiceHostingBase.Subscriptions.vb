@@ -113,7 +113,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         Public Property WHMCS_UserId As Integer
 
         ''' <summary>
-        ''' The WHMCS service the order came from (0: not from WHMCS).
+        ''' The WHMCS service the order came from (0: not from WHMCS); subscribing records that it stands for the
+        ''' new account (HB_tblWHMCSToMPHostings).
         ''' </summary>
         Public Property WHMCSHostingId As Integer
 
@@ -310,6 +311,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 cmd.Transaction = transaction
                 Dim billedItem As Integer = SaveAccount(cmd, price, employee)
                 SaveServiceDetails(cmd, price)
+                If WHMCSHostingId > 0 Then DBCore.Subscriptions.InsertWHMCSToMPHosting(cmd, CompanyId, WHMCSHostingId, HostingId, HostingTypeId)
                 invoiceId = Bill(cmd, price, billedItem, employee, billing, CBool(SendInvoiceEmail))
                 DBCore.ServiceHosting.InsertServiceJob(cmd, CompanyId, CustomerId, HostingId, HostingTypeId, ProvisionAction, price.ItemId, price.BillingCycleId,
                                                        employee, Comments, ToXml(), 1)
