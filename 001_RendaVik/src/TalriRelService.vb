@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System

@@ -11,6 +11,10 @@ Imports BusinessObjects.Constants
 Imports BOConstants = BusinessObjects.Constants
 Imports BusinessObjects.HelperClasses
 Imports BusinessObjects.Orders
+Imports ResponseArguments = RendaVik.TalriRel.BusinessObjects.ResponseArguments
+Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
+Imports Customer = RendaVik.TalriRel.BusinessObjects.Customer
+Imports MPHostingType = RendaVik.TalriRel.BusinessObjects.MPHostingType
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -746,7 +746,8 @@ GO
 
 -- An add-on type. PackageTypeId: the kind of plan it is sold with. ProductAdvancedOptions: the web-hosting
 -- options the add-on changes (such an add-on is not offered as a plain add-on of a web-hosting plan).
--- ServerGroupId: the server group a Skype for Business add-on is provisioned on (0: any).
+-- ServerGroupId: the server group a Skype for Business add-on is provisioned on (0: any). WHMCS_AddOnId: the
+-- billing system's (WHMCS) add-on id it is sold as (0: none).
 CREATE TABLE HB_tblAddOnTypes (
     AddOnTypeId INT IDENTITY(1,1) PRIMARY KEY,
     CompanyId INT NOT NULL,
@@ -756,6 +757,7 @@ CREATE TABLE HB_tblAddOnTypes (
     PlanAddOn BIT NOT NULL DEFAULT 0,
     ProductAdvancedOptions NVARCHAR(200) NOT NULL DEFAULT N'',
     ServerGroupId INT NOT NULL DEFAULT 0,
+    WHMCS_AddOnId INT NOT NULL DEFAULT 0,
     IsActive BIT NOT NULL DEFAULT 1
 )
 GO
