@@ -17,6 +17,7 @@ CSP_PORT=${CSP_PORT:-14336}
 PAYMENT_PORT=${PAYMENT_PORT:-14333}
 KEYCLOAK_PORT=${KEYCLOAK_PORT:-14337}
 FIDO2_PORT=${FIDO2_PORT:-14338}
+MIMECAST_PORT=${MIMECAST_PORT:-14339}
 
 # An incremental build: it compiles only what changed.
 dotnet build TalriRel.sln -c Release -nologo -v q
@@ -30,6 +31,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|\"DomainRegistrarURL\" value=\"[^\"]*\"|\"DomainRegistrarURL\" value=\"http://127.0.0.1:$REGISTRAR_PORT/\"|" \
        -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
        -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
+       -e "s|\"MimeCastAPIURL\" value=\"[^\"]*\"|\"MimeCastAPIURL\" value=\"http://127.0.0.1:$MIMECAST_PORT/\"|" \
        -e "s#http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/#http://127.0.0.1:$PAYMENT_PORT/\1/#" \
        -e "s|\"PasswordlessAuthAppUrl\" value=\"[^\"]*\"|\"PasswordlessAuthAppUrl\" value=\"http://127.0.0.1:$FIDO2_PORT\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
@@ -61,6 +63,10 @@ nohup dotnet stubs/IPToCountry/bin/Release/net10.0/IPToCountry.dll --port "$IP2C
 echo $! > "$RUN/iptocountry.pid"
 nohup dotnet stubs/CSPCatalogue/bin/Release/net10.0/CSPCatalogue.dll --port "$CSP_PORT" > "$RUN/logs/cspcatalogue.log" 2>&1 &
 echo $! > "$RUN/cspcatalogue.pid"
+# The MimeCast (e-mail security) API: its accounts and keys are kept in run/mimecast.json.
+[ -f "$RUN/mimecast.json" ] || cp stubs/MimeCast/mimecast.json "$RUN/mimecast.json"
+nohup dotnet stubs/MimeCast/bin/Release/net10.0/MimeCast.dll --port "$MIMECAST_PORT" --data "$RUN/mimecast.json" > "$RUN/logs/mimecast.log" 2>&1 &
+echo $! > "$RUN/mimecast.pid"
 # The payment gateways' stand-in (PayPal, Stripe, Razorpay, SEPA, EPG): it declines every payment.
 nohup dotnet stubs/PaymentGateways/bin/Release/net10.0/PaymentGateways.dll --port "$PAYMENT_PORT" --store "$RUN/payments.json" \
   > "$RUN/logs/paymentgateways.log" 2>&1 &

@@ -1,4 +1,4 @@
-' The HTTP front the small JSON stand-ins share (DomainRegistrar, IPToCountry, CSPCatalogue): each of them
+' The HTTP front the small JSON stand-ins share (DomainRegistrar, IPToCountry, CSPCatalogue, MimeCast): each of them
 ' compiles this file in. It parses the common arguments, listens on 127.0.0.1, hands every request to the
 ' stand-in's own handler and writes its JSON answer.
 
