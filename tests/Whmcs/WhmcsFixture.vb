@@ -4,7 +4,8 @@ Imports RendaVik.TalriRel.RemoteServer
 ''' <summary>
 ''' The API's database (ApiFixture) and the remote agent stand-in (stubs/RemoteAgent), reporting agent software
 ''' version 1.0.0.0, as the remote server of the update check and as OSS spam-filter server 7, whose security key is
-''' "oss-key".
+''' "oss-key"; and the MimeCast API's stand-in (stubs/MimeCast, its shipped keys), which company 1's MimeCast API
+''' settings reach through appSetting MimeCastAPIURL.
 ''' </summary>
 Public Class WhmcsFixture
     Inherits ApiFixture
@@ -15,6 +16,7 @@ Public Class WhmcsFixture
     Public ReadOnly Property Agent As StandInProcess
     Public ReadOnly Property Host As RemoteServerClient
     Public ReadOnly Property AgentUrl As String
+    Public ReadOnly Property MimeCast As StandInProcess
 
     Public Sub New()
         Agent = New StandInProcess("remote agent stand-in", StandInProcess.BuiltDll("RemoteAgent"), $"--store ""{_store}"" --version 1.0.0.0")
@@ -22,6 +24,10 @@ Public Class WhmcsFixture
         Host = New RemoteServerClient(AgentUrl)
         Execute("SET IDENTITY_INSERT HB_tblSpamFilterServers ON; INSERT INTO HB_tblSpamFilterServers (ServerId, ServerName, ServerType, AgentURL, SecurityKey) " &
                 "VALUES (7, N'OSS1', N'OSS', @p0, @p1); SET IDENTITY_INSERT HB_tblSpamFilterServers OFF", AgentUrl, RendaVik.TalriRel.Utility.Utility.Encrypt("oss-key"))
+        MimeCast = New StandInProcess("MimeCast stand-in", StandInProcess.BuiltDll("MimeCast"), "")
+        PanelFixture.SetAppSetting("MimeCastAPIURL", $"http://127.0.0.1:{MimeCast.Port}/")
+        Execute("INSERT INTO HB_tblMimeCastAPISettings (CompanyId, AccessKey, SecretKey) VALUES (1, N'talrirel-access', @p0)",
+                RendaVik.TalriRel.Utility.Utility.Encrypt("talrirel-secret"))
     End Sub
 
     ''' <summary>The first value a query gives (values as @p0, @p1 ...).</summary>
@@ -35,6 +41,7 @@ Public Class WhmcsFixture
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         Agent.Dispose()
+        MimeCast.Dispose()
         For Each leftover In {_store, _store & ".files"}
             If File.Exists(leftover) Then File.Delete(leftover)
             If Directory.Exists(leftover) Then Directory.Delete(leftover, True)

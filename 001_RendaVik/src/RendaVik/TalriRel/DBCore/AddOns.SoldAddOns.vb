@@ -26,6 +26,19 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
+        ''' Sets a sold add-on's cancelled flag and status (BusinessObjects.Hosting.Constants.ServiceStatus), on the
+        ''' caller's command. An unknown sold add-on throws.
+        ''' </summary>
+        Public Shared Sub UpdateSoldAddOnState(ByVal Cmd As SqlCommand, ByVal SoldAddOnId As Integer, ByVal IsCancelled As Boolean, ByVal Status As Integer)
+            Dim changed As Integer = General.ExecuteNonQuery(Cmd,
+                "UPDATE HB_tblSoldAddOns SET IsCancelled = @IsCancelled, Status = @Status WHERE SoldAddOnId = @SoldAddOnId",
+                General.Param("@IsCancelled", IsCancelled),
+                General.Param("@Status", Status),
+                General.Param("@SoldAddOnId", SoldAddOnId))
+            If changed = 0 Then Throw New DataException("No record found: sold add-on " & SoldAddOnId & ".")
+        End Sub
+
+        ''' <summary>
         ''' True when the subscription the add-on is sold on is a reseller subscription (a reseller's own
         ''' account with its parent company: HB_tblSubscriptions.ResellerPackage). Read on the caller's
         ''' command when Cmd is given. An unknown sold add-on throws.

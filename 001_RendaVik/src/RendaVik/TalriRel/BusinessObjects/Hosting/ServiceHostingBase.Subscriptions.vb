@@ -497,11 +497,47 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
 #Region "Status"
 
         ''' <summary>
+        ''' UpdateServiceStatus for an add-on sold by the company (service type 15, HostingId its SoldAddOnId): only the
+        ''' cancelling actions apply (CancelByProvider also sets its status); the add-on is marked cancelled, its notes
+        ''' say why and the cancellation is queued for the provisioning service. AssociatedKey is the queue entry.
+        ''' </summary>
+        Private Shared Function UpdateSoldAddOnStatus(ByVal CompanyId As Integer, ByVal SoldAddOnId As Integer, ByVal Action As Constants.ServiceActions,
+                                                      ByVal EmployeeId As Integer, ByVal Comments As String) As ResponseArguments
+            Dim title As String = Action.ToString() & " add-on"
+            Dim cancelled As Boolean, status As Integer
+            Using reader As SqlDataReader = DBCore.AddOns.GetSoldAddOn(SoldAddOnId)
+                If Not reader.Read() OrElse CInt(reader("CompanyId")) <> CompanyId Then
+                    Return New ResponseArguments(title, ResponseCodes.InvalidServiceId, "Add-on " & SoldAddOnId & " is not an add-on the company sold.", False)
+                End If
+                cancelled = CBool(reader("IsCancelled"))
+                status = CInt(reader("Status"))
+            End Using
+            If Action = Constants.ServiceActions.Suspend OrElse Action = Constants.ServiceActions.UnSuspend Then
+                Return New ResponseArguments(title, ResponseCodes.OperationNotSupported, "An add-on is not suspended on its own.", False)
+            End If
+            If cancelled Then Return New ResponseArguments(title, ResponseCodes.NoChangesToApply, "Add-on " & SoldAddOnId & " is cancelled already.", False)
+            If Action = Constants.ServiceActions.CancelByProvider Then status = CInt(Constants.ServiceStatus.CancelByProvider)
+            Dim queueId As String = String.Empty
+            Try
+                General.InTransaction(
+                    Sub(cmd)
+                        DBCore.AddOns.UpdateSoldAddOnState(cmd, SoldAddOnId, True, status)
+                        DBCore.AddOns.InsertAddOnNotes(cmd, SoldAddOnId, Action.ToString() & ": " & If(Comments, String.Empty), EmployeeId)
+                        queueId = DBCore.Billing.InsertInServiceQueue(cmd, 0, CompanyId, DBCore.Billing.AddOnPackageTypeId, SoldAddOnId, 1, EmployeeId, Comments, CInt(Action), True)
+                    End Sub)
+            Catch ex As Exception
+                Return New ResponseArguments(title, ResponseCodes.OperationFailed, "The add-on's state was not changed: " & ex.Message, False)
+            End Try
+            Return New ResponseArguments(title, ResponseCodes.Success, "Add-on " & SoldAddOnId & ": " & Action.ToString() & " queued as task " & queueId & ".", True, queueId)
+        End Function
+
+        ''' <summary>
         ''' Changes the state of one of the company's subscriptions of the service type in one transaction:
         ''' Suspend and UnSuspend suspend and resume it; Cancel, Cancelled, CancelByProvider and Terminate cancel
         ''' it (CancelByProvider also sets its status), with CreditToAccount crediting the customer the unused
         ''' days of its current billing; the action is queued for the provisioning service to carry out on the
-        ''' servers and the customer is e-mailed. AssociatedKey is the queue entry.
+        ''' servers and the customer is e-mailed. AssociatedKey is the queue entry. Service type 15 is a sold add-on
+        ''' (UpdateSoldAddOnStatus).
         ''' </summary>
         Public Shared Function UpdateServiceStatus(ByVal CompanyId As Object, ByVal HostingId As Integer, ByVal ServiceTypeId As Integer,
                                                    ByVal Action As Constants.ServiceActions, ByVal EmployeeId As Object, ByVal Comments As String,
@@ -509,6 +545,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             Dim title As String = Action.ToString() & " subscription"
             Dim company As Integer = General.ToInt(CompanyId)
             Dim employee As Integer = General.ToInt(EmployeeId)
+            If ServiceTypeId = DBCore.Billing.AddOnPackageTypeId Then Return UpdateSoldAddOnStatus(company, HostingId, Action, employee, Comments)
             Dim customer As Integer, name As String, suspended As Boolean, cancelled As Boolean, status As Integer
             Using reader As SqlDataReader = DBCore.Subscriptions.GetCompanySubscription(Nothing, company, HostingId, ServiceTypeId)
                 If Not reader.Read() Then
