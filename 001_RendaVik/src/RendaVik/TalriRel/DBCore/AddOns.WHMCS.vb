@@ -15,7 +15,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' given add-on. Throws an exception whose message contains "No records found" when there is none.
         ''' </summary>
         Public Shared Function GetAddOnTypeByWHMCS_AddOnId(ByVal WHMCSAddOnId As Object, ByVal CompanyId As Object) As SqlDataReader
-            Return ExecuteFound("company " & General.ToText(CompanyId) & " sells no add-on as WHMCS add-on " & General.ToText(WHMCSAddOnId),
+            Return General.ExecuteFoundReader("company " & General.ToText(CompanyId) & " sells no add-on as WHMCS add-on " & General.ToText(WHMCSAddOnId),
                 "SELECT TOP 1 * FROM HB_tblAddOnTypes WHERE WHMCS_AddOnId = @WHMCSAddOnId AND WHMCS_AddOnId > 0 AND CompanyId = @CompanyId " &
                 "AND IsActive = 1 ORDER BY AddOnTypeId",
                 General.Param("@WHMCSAddOnId", General.ToInt(WHMCSAddOnId)),
@@ -41,24 +41,11 @@ Namespace RendaVik.TalriRel.DBCore
         ''' exception whose message contains "No records found" when it has none.
         ''' </summary>
         Public Shared Function GetAddonCycles(ByVal AddOnTypeId As Object) As SqlDataReader
-            Return ExecuteFound("add-on type " & General.ToText(AddOnTypeId) & " has no price",
+            Return General.ExecuteFoundReader("add-on type " & General.ToText(AddOnTypeId) & " has no price",
                 "SELECT ap.AddOnPriceId AS CycleId, ap.CycleId AS BillingCycleId, ap.PGID, ap.SetupPrice, ap.Price " &
                 "FROM HB_tblAddOnPrices ap LEFT JOIN HB_tblPaymentGroups pg ON pg.PGID = ap.PGID " &
                 "WHERE ap.AddOnTypeId = @AddOnTypeId AND ap.IsActive = 1 ORDER BY ISNULL(pg.IsDefault, 0) DESC, ap.PGID, ap.CycleId",
                 General.Param("@AddOnTypeId", General.ToInt(AddOnTypeId)))
-        End Function
-
-        ''' <summary>
-        ''' Runs a query that must find a row; with none the reader is closed and an exception whose message
-        ''' contains "No records found" is thrown.
-        ''' </summary>
-        Private Shared Function ExecuteFound(ByVal What As String, ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As SqlDataReader
-            Dim reader As SqlDataReader = General.ExecuteReader(Nothing, Sql, Parameters)
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No records found: " & What & ".")
-            End If
-            Return reader
         End Function
 
 #End Region

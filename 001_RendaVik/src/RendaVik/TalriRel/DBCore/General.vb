@@ -146,12 +146,26 @@ Namespace RendaVik.TalriRel.DBCore
         ''' whose message contains "No record found" is thrown (callers test for that text).
         ''' </summary>
         Friend Shared Function ExecuteRequiredReader(ByVal Cmd As SqlCommand, ByVal What As String, ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As SqlDataReader
-            Dim reader As SqlDataReader = ExecuteReader(Cmd, Sql, Parameters)
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No record found: " & What & ".")
+            Return RequireRows(ExecuteReader(Cmd, Sql, Parameters), "No record found: " & What & ".")
+        End Function
+
+        ''' <summary>
+        ''' Runs a query on its own connection that must find rows, for callers that test for "No records found":
+        ''' with no row the reader is closed and an exception "No records found: What." is thrown.
+        ''' </summary>
+        Friend Shared Function ExecuteFoundReader(ByVal What As String, ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As SqlDataReader
+            Return RequireRows(ExecuteReader(Nothing, Sql, Parameters), "No records found: " & What & ".")
+        End Function
+
+        ''' <summary>
+        ''' The reader when it has rows; else it is closed and a DataException with the message is thrown.
+        ''' </summary>
+        Private Shared Function RequireRows(ByVal Reader As SqlDataReader, ByVal Message As String) As SqlDataReader
+            If Not Reader.HasRows Then
+                Reader.Close()
+                Throw New DataException(Message)
             End If
-            Return reader
+            Return Reader
         End Function
 
         ''' <summary>

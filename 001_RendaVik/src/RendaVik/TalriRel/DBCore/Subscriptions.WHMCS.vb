@@ -26,12 +26,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' "No records found" is thrown (callers test for that text).
         ''' </summary>
         Private Shared Function ReadMappings(ByVal Where As String, ByVal OrderBy As String, ByVal What As String, ByVal ParamArray Parameters() As SqlParameter) As SqlDataReader
-            Dim reader As SqlDataReader = General.ExecuteReader(Nothing, MappingSelect & "WHERE " & Where & " ORDER BY " & OrderBy, Parameters)
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No records found: " & What & ".")
-            End If
-            Return reader
+            Return General.ExecuteFoundReader(What, MappingSelect & "WHERE " & Where & " ORDER BY " & OrderBy, Parameters)
         End Function
 
         ''' <summary>
