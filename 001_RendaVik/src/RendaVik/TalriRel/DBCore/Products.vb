@@ -163,18 +163,13 @@ Namespace RendaVik.TalriRel.DBCore
         ''' when there is none.
         ''' </summary>
         Public Shared Function GetBillingCyclesByPackageId(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
-            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+            Return General.ExecuteFoundReader("package " & General.ToText(PackageId) & " has no active price the company sells",
                 "SELECT pp.PackagePriceId AS CycleID, pp.CycleId AS BillingCycleId, pp.PGID, pp.SetupPrice, pp.Price FROM HB_tblPackagePrices pp " &
                 "INNER JOIN HB_tblPackages p ON p.PackageId = pp.PackageId LEFT JOIN HB_tblPaymentGroups pg ON pg.PGID = pp.PGID " &
                 "WHERE pp.PackageId = @PackageId AND pp.IsActive = 1 AND " & SoldByCompany & " " &
                 "ORDER BY ISNULL(pg.IsDefault, 0) DESC, pp.PGID, pp.CycleId, pp.PackagePriceId",
                 General.Param("@PackageId", General.ToInt(PackageId)),
                 General.Param("@CompanyId", General.ToInt(CompanyId)))
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no active price the company sells.")
-            End If
-            Return reader
         End Function
 
         ''' <summary>
@@ -183,17 +178,12 @@ Namespace RendaVik.TalriRel.DBCore
         ''' Throws "No records found" when there is none (a package that sells only commercial SaaS products).
         ''' </summary>
         Public Shared Function GetPackageCyclesWithPriceForO365Offers(ByVal PackageId As Object, ByVal PaymentGroupId As Object, ByVal CompanyId As Object) As SqlDataReader
-            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+            Return General.ExecuteFoundReader("package " & General.ToText(PackageId) & " has no Microsoft 365 offer priced in payment group " & General.ToText(PaymentGroupId),
                 "SELECT DISTINCT o.CycleId AS CycleID FROM HB_tblO365PackageOffers o INNER JOIN HB_tblPackages p ON p.PackageId = o.PackageId " &
                 "WHERE o.PackageId = @PackageId AND o.PGId = @PGId AND o.IsActive = 1 AND " & SoldByCompany & " ORDER BY o.CycleId",
                 General.Param("@PackageId", General.ToInt(PackageId)),
                 General.Param("@PGId", General.ToInt(PaymentGroupId)),
                 General.Param("@CompanyId", General.ToInt(CompanyId)))
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no Microsoft 365 offer priced in payment group " & General.ToText(PaymentGroupId) & ".")
-            End If
-            Return reader
         End Function
 
         ''' <summary>
@@ -204,7 +194,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' BillingCycleType, SalePrice, IsSelectedInPackage). Throws "No records found" when there is none.
         ''' </summary>
         Public Shared Function GetPackageCommercialSaaSProdsPriceDetailsWithPGId(ByVal CompanyId As Object, ByVal PackageId As Object, ByVal PaymentGroupId As Object) As SqlDataReader
-            Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
+            Return General.ExecuteFoundReader("package " & General.ToText(PackageId) & " has no commercial SaaS product priced in payment group " & General.ToText(PaymentGroupId),
                 "SELECT s.PackageSaaSProductId, s.ProductId, s.SkuId, s.ProductName, s.SkuTitle, s.CycleId, " &
                 "N'[{""CommitmentTerm"":""' + s.CommitmentTerm + N'"",""BillingCycleType"":""' + " &
                 "CASE s.CycleId WHEN 4 THEN N'Monthly' WHEN 8 THEN N'Annual' WHEN 18 THEN N'OneTime' ELSE N'None' END + " &
@@ -215,11 +205,6 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@PackageId", General.ToInt(PackageId)),
                 General.Param("@PGId", General.ToInt(PaymentGroupId)),
                 General.Param("@CompanyId", General.ToInt(CompanyId)))
-            If Not reader.HasRows Then
-                reader.Close()
-                Throw New DataException("No records found: package " & General.ToText(PackageId) & " has no commercial SaaS product priced in payment group " & General.ToText(PaymentGroupId) & ".")
-            End If
-            Return reader
         End Function
 
         ''' <summary>
