@@ -8,8 +8,8 @@ Imports System.Xml
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Extensions
 Imports DBCore = RendaVik.TalriRel.DBCore
-Imports BusinessObjects.Constants
-Imports BusinessObjects.Hosting.Constants
+Imports RendaVik.TalriRel.BusinessObjects.Constants
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.Constants
 Imports System.Web.HttpContext
 Imports RendaVik.O365.DataModels.Enums
 Imports Newtonsoft.Json
@@ -335,7 +335,7 @@ Partial Public Class TalriRelService
                                 'to ensure proper association of addons subscription to respective new hosting,
                                 'in case hosting signup is NOT re-signup, user action buy more addons on existing hosting would not cross this condition
 
-                                Dim dt As DataTable = DBCore.AddOns.GetAccountAddOns(MPType, SubsId)
+                                Dim dt As DataTable = DBCore.AddOns.GetSoldAddOnsOfSubscription(SubsId, MPType)
                                 ' Only an uncancelled purchase of the same addon type for the same
                                 ' customer counts as existing; the first such row is used.
                                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
@@ -349,7 +349,7 @@ Partial Public Class TalriRelService
                                         Dim soldaddonId As Integer = dv2(0).Item("SoldAddOnID")
                                         Dim dbQty As Integer = dv2(0).Item("Quantity")
                                         Dim addonstatus As ServiceStatus
-                                        Using sdr As SqlDataReader = DBCore.AddOns.GetAddOn_AdvancedStatus(soldaddonId)
+                                        Using sdr As SqlDataReader = DBCore.AddOns.GetSoldAddOn(soldaddonId)
                                             sdr.Read()
                                             addonstatus = CType(sdr.Item("Status"), ServiceStatus)
                                             sdr.Close()

@@ -823,9 +823,13 @@ CREATE TABLE HB_tblO365PackageOffers (
     CycleId INT NOT NULL DEFAULT 0,
     SetupPrice FLOAT NOT NULL DEFAULT 0,
     Price FLOAT NOT NULL DEFAULT 0,
-    IsActive BIT NOT NULL DEFAULT 1
+    IsActive BIT NOT NULL DEFAULT 1,
+    MSOfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    IsAddOn BIT NOT NULL DEFAULT 0
 )
 GO
+-- (OfferName: the name the plan sells the offer as; MSOfferName: Microsoft's name of it; IsAddOn: an add-on offer,
+-- bought only with another offer of the tenant.)
 
 -- The commercial SaaS products (third-party software sold through the CSP marketplace) of a Microsoft 365
 -- package, each priced per payment group and billing cycle. ProductId and SkuId are the marketplace's ids.
@@ -840,7 +844,26 @@ CREATE TABLE HB_tblO365PackageSaaSProducts (
     CycleId INT NOT NULL DEFAULT 0,
     SetupPrice FLOAT NOT NULL DEFAULT 0,
     Price FLOAT NOT NULL DEFAULT 0,
-    IsActive BIT NOT NULL DEFAULT 1
+    IsActive BIT NOT NULL DEFAULT 1,
+    SkuTitle NVARCHAR(400) NOT NULL DEFAULT N'',
+    CommitmentTerm NVARCHAR(10) NOT NULL DEFAULT N'P1M',
+    IsTrial BIT NOT NULL DEFAULT 0
+)
+GO
+-- (One row per price: CommitmentTerm, the ISO 8601 term the price commits to, P1M or P1Y; CycleId, how it is billed
+-- within it, 4 monthly, 8 yearly, 18 one-time. SkuTitle: the SKU's name; IsTrial: a free trial SKU.)
+
+-- The prices of the commercial SaaS products a company may sell as a reseller (CompanyId) through a CSP partner
+-- profile in a market: one row per price allocated to it, BillingDetails the price as JSON (CommitmentTerm,
+-- BillingCycleType, SalePrice, IsSelectedInPackage) (DBCore.O365Hosting.GetResellerCSPAllocatedProductDetails).
+CREATE TABLE HB_tblCSPResellerProductPrices (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    CompanyId INT NOT NULL,
+    PartnerProfileId INT NOT NULL,
+    CountryId INT NOT NULL DEFAULT 0,
+    ProductId NVARCHAR(100) NOT NULL,
+    SkuId NVARCHAR(100) NOT NULL,
+    BillingDetails NVARCHAR(MAX) NOT NULL
 )
 GO
 
@@ -1125,6 +1148,19 @@ CREATE TABLE HB_tblSubscriptionResourceUsage (
 )
 GO
 
+-- The resources a subscription uses more of than it has, as DBCore.Queue.GetSubscriptionsOverUsed last found them:
+-- Allocation its own (or its package's) quantity, NetAllocation with its add-ons (-1 unlimited), Used its use.
+CREATE TABLE HB_tblSubscriptionOverUsage (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    SubscriptionId INT NOT NULL,
+    ResourceId INT NOT NULL,
+    Allocation INT NOT NULL DEFAULT 0,
+    NetAllocation INT NOT NULL DEFAULT 0,
+    Used INT NOT NULL DEFAULT 0,
+    CheckedDate DATETIME NOT NULL DEFAULT (GETDATE())
+)
+GO
+
 -- A sold add-on's own quantity of a resource per unit, in place of its add-on type's.
 CREATE TABLE HB_tblSoldAddOnResources (
     Id INT IDENTITY(1,1) PRIMARY KEY,
@@ -1168,6 +1204,41 @@ CREATE TABLE HB_tblO365Tenants (
     O365HostingId INT NOT NULL PRIMARY KEY,
     TenantName NVARCHAR(256) NOT NULL,
     MicrosoftTenantId NVARCHAR(100) NOT NULL DEFAULT N''
+)
+GO
+
+-- The CSP subscriptions (offers) a Microsoft 365 subscription's tenant (O365HostingId) has bought through the panel,
+-- one row each: the plan's offer (OfferId: HB_tblO365PackageOffers.PackageOfferId, or for a commercial SaaS product
+-- its HB_tblO365PackageSaaSProducts row) with the name it is sold as, Microsoft's offer (MSOfferId, "product:sku" for
+-- a SaaS product) and subscription (MSSubscriptionId, and for an add-on offer its parent's), the licences
+-- (Quantity) and their price, MSStatus (RendaVik.O365.DataModels.Entities.CSP.Order.SubscriptionStatus), SubsAction
+-- (BusinessObjects.Constants.O365SubscriptionActions, the action pending), BillingDetails (a SaaS product's price
+-- as JSON) and ProvVars (provisioning values as JSON).
+CREATE TABLE HB_tblO365HostingDetails (
+    O365HostingDetailId INT IDENTITY(1,1) PRIMARY KEY,
+    O365HostingId INT NOT NULL,
+    OfferId NVARCHAR(100) NOT NULL DEFAULT N'',
+    OfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    ParentOfferId NVARCHAR(100) NOT NULL DEFAULT N'0',
+    MSOfferId NVARCHAR(200) NOT NULL DEFAULT N'',
+    MSOfferName NVARCHAR(400) NOT NULL DEFAULT N'',
+    MSSubscriptionId NVARCHAR(50) NOT NULL DEFAULT N'',
+    O365ParentSubscriptionId NVARCHAR(50) NOT NULL DEFAULT N'',
+    SubscriptionName NVARCHAR(400) NOT NULL DEFAULT N'',
+    Quantity INT NOT NULL DEFAULT 0,
+    UnitPrice FLOAT NOT NULL DEFAULT 0,
+    DiscountInPercent FLOAT NOT NULL DEFAULT 0,
+    MSStatus INT NOT NULL DEFAULT 0,
+    SubsAction INT NOT NULL DEFAULT 0,
+    SubscriptionSetupDate DATETIME NOT NULL DEFAULT (GETDATE()),
+    IsProvisioned BIT NOT NULL DEFAULT 0,
+    IsUpgraded BIT NOT NULL DEFAULT 0,
+    UpgradedFrom NVARCHAR(50) NOT NULL DEFAULT N'0',
+    IsCommercialSaaSProduct BIT NOT NULL DEFAULT 0,
+    IsTrial BIT NOT NULL DEFAULT 0,
+    BillingDetails NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    ProvVars NVARCHAR(MAX) NOT NULL DEFAULT N'',
+    UpdatedDate DATETIME NOT NULL DEFAULT (GETDATE())
 )
 GO
 

@@ -240,6 +240,15 @@ Namespace RendaVik.TalriRel.BusinessObjects
         End Function
 
         ''' <summary>
+        ''' The customer (or reseller account) with that id. Throws "No record found" when there is none.
+        ''' </summary>
+        Public Shared Function GetCustomer(ByVal CustomerId As Object) As Customer
+            Dim found As List(Of Customer) = ReadList("CustomerId = @CustomerId", General.Param("@CustomerId", General.ToInt(CustomerId)))
+            If found.Count = 0 Then Throw New DataException("No record found: customer " & General.ToText(CustomerId) & ".")
+            Return found(0)
+        End Function
+
+        ''' <summary>
         ''' The company's active end customer that signs in with the login and password, or Nothing.
         ''' </summary>
         Public Shared Function GetCustomerByCredentials(ByVal Login As String, ByVal Password As String, ByVal CompanyId As Integer) As Customer

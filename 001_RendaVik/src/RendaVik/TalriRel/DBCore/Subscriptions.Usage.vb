@@ -41,6 +41,20 @@ Namespace RendaVik.TalriRel.DBCore
             End Select
         End Function
 
+        ''' <summary>
+        ''' The resources a subscription of the package type uses more of than it has, as
+        ''' Queue.GetSubscriptionsOverUsed last found them: ResourceId, ResourceName, Allocation (its own or its
+        ''' package's quantity), NetAllocation (with its add-ons), Used, CheckedDate. With Cmd it is read on the
+        ''' caller's connection and transaction.
+        ''' </summary>
+        Public Shared Function GetSubscriptionResourcesOverUsed(ByVal Cmd As SqlCommand, ByVal PackageTypeId As Object, ByVal SubscriptionId As Integer) As DataTable
+            Return General.FillTable(Cmd, "OverUsedResources",
+                "SELECT o.ResourceId, r.ResourceName, o.Allocation, o.NetAllocation, o.Used, o.CheckedDate FROM HB_tblSubscriptionOverUsage o " &
+                "INNER JOIN HB_tblSubscriptions s ON s.Id = o.SubscriptionId LEFT JOIN HB_tblResources r ON r.ResourceId = o.ResourceId " &
+                "WHERE o.SubscriptionId = @SubscriptionId AND s.PackageTypeId = @PackageTypeId ORDER BY o.ResourceId",
+                General.Param("@SubscriptionId", SubscriptionId), General.Param("@PackageTypeId", General.ToInt(PackageTypeId)))
+        End Function
+
     End Class
 
 End Namespace
