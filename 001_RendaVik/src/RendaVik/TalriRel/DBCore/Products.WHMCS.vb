@@ -10,12 +10,12 @@ Namespace RendaVik.TalriRel.DBCore
 #Region "WHMCS products"
 
         ''' <summary>
-        ''' The company's active package (PackageId, PackageTypeId…) that WHMCS sells as the given product.
+        ''' The company's active package (PackageId, PackageTypeId…, IsResellerPackage also as ResellerPackage) that WHMCS sells as the given product.
         ''' Throws an exception whose message contains "No records found" when there is none.
         ''' </summary>
         Public Shared Function GetPackageByWHMCS_ProdId(ByVal WHMCSProductId As Object, ByVal CompanyId As Object) As SqlDataReader
             Dim reader As SqlDataReader = General.ExecuteReader(Nothing,
-                "SELECT TOP 1 * FROM HB_tblPackages WHERE WHMCS_ProdId = @WHMCSProductId AND WHMCS_ProdId > 0 AND CompanyId = @CompanyId AND IsActive = 1 ORDER BY PackageId",
+                "SELECT TOP 1 *, IsResellerPackage AS ResellerPackage FROM HB_tblPackages WHERE WHMCS_ProdId = @WHMCSProductId AND WHMCS_ProdId > 0 AND CompanyId = @CompanyId AND IsActive = 1 ORDER BY PackageId",
                 General.Param("@WHMCSProductId", General.ToInt(WHMCSProductId)),
                 General.Param("@CompanyId", General.ToInt(CompanyId)))
             If Not reader.HasRows Then

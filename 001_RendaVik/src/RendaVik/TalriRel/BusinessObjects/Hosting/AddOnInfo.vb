@@ -43,7 +43,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' <summary>
         ''' The active add-ons the company offers with a plan (ServiceTypeId of any service but domain
         ''' names: PackageId is the plan) or with a TLD (ServiceTypeId 10: PackageId is the TLD id) that
-        ''' are priced in the payment group, by name.
+        ''' are priced in the payment group (0: in any), by name.
         ''' </summary>
         Public Shared Function GetList(ByVal CompanyId As Integer, ByVal PackageId As Integer, ByVal PaymentGroupId As Integer, ByVal ServiceTypeId As Integer) As List(Of AddOnInfo)
             Dim offeredWith As String
@@ -56,7 +56,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             Using reader As SqlDataReader = DBCore.General.ExecuteReader(Nothing,
                 "SELECT a.AddOnTypeId, a.AddOnTypeName, a.Description, a.PackageTypeId FROM HB_tblAddOnTypes a " &
                 "WHERE a.IsActive = 1 AND a.AddOnTypeId IN (" & offeredWith & ") AND " & SoldByCompany & " " &
-                "AND a.AddOnTypeId IN (SELECT AddOnTypeId FROM HB_tblAddOnPrices WHERE PGID = @PGID AND IsActive = 1) ORDER BY a.AddOnTypeName, a.AddOnTypeId",
+                "AND a.AddOnTypeId IN (SELECT AddOnTypeId FROM HB_tblAddOnPrices WHERE (@PGID = 0 OR PGID = @PGID) AND IsActive = 1) ORDER BY a.AddOnTypeName, a.AddOnTypeId",
                 DBCore.General.Param("@PackageId", PackageId),
                 DBCore.General.Param("@CompanyId", CompanyId),
                 DBCore.General.Param("@PGID", PaymentGroupId))
