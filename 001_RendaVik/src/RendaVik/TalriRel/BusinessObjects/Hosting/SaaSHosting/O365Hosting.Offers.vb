@@ -150,7 +150,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         ''' partner services, each offer its own subscription there, offers of their own before add-on offers:
         ''' an add-on offer is bought with the subscription of its parent offer (among the tenant's
         ''' subscriptions or the offers bought here, by OfferId), else with ParentSubscriptionId. Each bought
-        ''' offer is recorded (O365HostingDetailId, MSSubscriptionId, Active) from SignUpDate and queued
+        ''' offer is recorded (O365HostingDetailId, MSSubscriptionId, Active; a commercial SaaS product with the
+        ''' commitment term of its price in UpgradedFrom, by which later option keys find it) from SignUpDate and queued
         ''' ("O365Subscribe") for the billing (with BillingOn billed; IsResellerPackage: a reseller's own
         ''' subscription). Throws at the first offer that cannot be bought; the ones before it stay bought.
         ''' </summary>
@@ -175,6 +176,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
                 offer.MSStatus = answer.Status
                 offer.Quantity = answer.Quantity
                 offer.IsProvisioned = True
+                If offer.IsCommercialSaaSProduct AndAlso offer.BillingDetails IsNot Nothing AndAlso offer.UpgradedFrom = "0" Then offer.UpgradedFrom = offer.BillingDetails.CommitmentTerm
                 offer.SubscriptionSetupDate = SignUpDate
                 offer.InsertSubscription(Nothing)
                 offer.QueueChange(Nothing, record, "O365Subscribe", EmployeeId, offer.SubscriptionName & " bought with " & offer.Quantity & " licences.",

@@ -79,7 +79,10 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         ''' <summary>It is set up at Microsoft.</summary>
         Public Property IsProvisioned As Boolean
 
-        ''' <summary>It replaced another offer of the tenant (UpgradedFrom; "0": none).</summary>
+        ''' <summary>
+        ''' It replaced another offer of the tenant (IsUpgraded; UpgradedFrom "0": none); a bought commercial
+        ''' SaaS product keeps here the commitment term it was bought for (e.g. "p1m").
+        ''' </summary>
         Public Property IsUpgraded As Boolean
         Public Property UpgradedFrom As String = "0"
 

@@ -71,7 +71,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
                 If MaxRows >= 0 AndAlso products.Rows.Count >= MaxRows Then Exit For
                 Dim first As DataRow = sku.First()
                 Dim list As List(Of SkuPriceInfo) = sku.Select(Function(r) New SkuPriceInfo With {
-                    .CommitmentTerm = General.ToText(r("CommitmentTerm")).ToUpperInvariant(),
+                    .CommitmentTerm = General.ToText(r("CommitmentTerm")),
                     .BillingCycleType = CycleType(CInt(r("CycleId"))),
                     .SalePrice = CDbl(r("Price")),
                     .IsSelectedInPackage = CBool(r("IsActive"))}).ToList()

@@ -4,7 +4,7 @@ Namespace RendaVik.O365.DataModels.Entities.CSP.Products
 
     ''' <summary>
     ''' One price of a product SKU of the CSP catalogue (a commercial SaaS product): its commitment term
-    ''' (ISO 8601 duration, "P1M" one month, "P1Y" one year), how it is billed within the term and what it
+    ''' (ISO 8601 duration, P1M one month, P1Y one year), how it is billed within the term and what it
     ''' sells for. A plan keeps the list of its product's prices as JSON (PackagePriceDetails); a reseller's
     ''' allocation marks the prices it may sell (IsSelectedInPackage). Two prices are the same price when term
     ''' and billing cycle match.
@@ -12,11 +12,23 @@ Namespace RendaVik.O365.DataModels.Entities.CSP.Products
     <Serializable()>
     Public Class SkuPriceInfo
 
-        ''' <summary>The commitment term, e.g. "P1M" or "P1Y".</summary>
-        Public Property CommitmentTerm As String = String.Empty
+        Private _commitmentTerm As String = String.Empty
+
+        ''' <summary>
+        ''' The commitment term, kept in lower case as WHMCS option keys name it ("p1m", "p1y"; the key's
+        ''' segment is compared with it as it is).
+        ''' </summary>
+        Public Property CommitmentTerm As String
+            Get
+                Return _commitmentTerm
+            End Get
+            Set(value As String)
+                _commitmentTerm = If(value, String.Empty).Trim().ToLowerInvariant()
+            End Set
+        End Property
 
         ''' <summary>The commitment term (the same value as CommitmentTerm).</summary>
-        <JsonIgnore()>
+        <JsonIgnore(), System.Xml.Serialization.XmlIgnore()>
         Public Property Term As String
             Get
                 Return CommitmentTerm
