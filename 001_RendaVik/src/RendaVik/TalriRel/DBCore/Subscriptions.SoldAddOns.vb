@@ -24,11 +24,11 @@ Namespace RendaVik.TalriRel.DBCore
         End Sub
 
         ''' <summary>
-        ''' Sets the quantity of a sold add-on (HB_tblSoldAddOns.Quantity). A quantity below 1 or an
-        ''' unknown sold add-on throws.
+        ''' Sets the quantity of a sold add-on (HB_tblSoldAddOns.Quantity; 0 while it is being cancelled, as a
+        ''' WHMCS option set to 0 does). A negative quantity or an unknown sold add-on throws.
         ''' </summary>
         Public Shared Sub UpdateSoldAddonQuantity(ByVal Cmd As SqlCommand, ByVal SoldAddonId As Object, ByVal Quantity As Integer)
-            If Quantity < 1 Then Throw New ArgumentOutOfRangeException(NameOf(Quantity), Quantity, "A sold add-on's quantity is at least 1.")
+            If Quantity < 0 Then Throw New ArgumentOutOfRangeException(NameOf(Quantity), Quantity, "A sold add-on's quantity is not negative.")
             Dim changed As Integer = General.ExecuteNonQuery(Cmd,
                 "UPDATE HB_tblSoldAddOns SET Quantity = @Quantity WHERE SoldAddOnId = @SoldAddOnId",
                 General.Param("@Quantity", Quantity),
