@@ -29,6 +29,17 @@ Public Class PanelFixture
         setting.Value = value
     End Sub
 
+    ''' <summary>The first value a query on the panel's database gives (values as @p0, @p1 ...).</summary>
+    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
+        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            connection.Open()
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
     ''' <summary>Runs a statement against the panel's database.</summary>
     Public Sub Execute(sql As String, ParamArray values As Object())
         Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)

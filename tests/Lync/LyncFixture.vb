@@ -27,7 +27,7 @@ Public Class LyncFixture
 
     ''' <summary>Runs a statement and returns the first column of its first row (an INSERT's new id with
     ''' "; SELECT CAST(SCOPE_IDENTITY() AS INT)").</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Integer
+    Public Shadows Function Scalar(sql As String, ParamArray values As Object()) As Integer
         Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
             For i = 0 To values.Length - 1
                 command.Parameters.AddWithValue("@p" & i, values(i))

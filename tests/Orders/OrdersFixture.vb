@@ -70,17 +70,6 @@ Public Class OrdersFixture
         MyBase.Dispose()
     End Sub
 
-    ''' <summary>Runs a query against the panel's database and returns its first value.</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
-        Using connection As New SqlConnection(ConnectionString), command As New SqlCommand(sql, connection)
-            For i = 0 To values.Length - 1
-                command.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
-
     ''' <summary>
     ''' An Exchange subscription of customer 601 with the add-on sold on it, billed monthly on an unpaid invoice
     ''' of the invoice's company whose line runs from 10 days ago to 20 days ahead at the unit price given.

@@ -59,12 +59,4 @@ Public Class PagesFixture
         Execute("INSERT INTO HB_tblEmployees (CompanyId, RoleId, FirstName, LastName, PassportLogin, PassportPassword, IsAPIUser) VALUES (2, 0, N'API', N'Beta', @p0, @p1, 1)",
                 RendaVik.TalriRel.DBCore.SystemSettings.EncryptLogin("beta-api"), RendaVik.TalriRel.Utility.Utility.Encrypt("Beta-Pass1"))
     End Sub
-
-    ''' <summary>The first column of the first row a query of the test reads, or Nothing.</summary>
-    Public Function Scalar(sql As String) As Object
-        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
 End Class

@@ -28,17 +28,6 @@ Public Class SignInFixture
         End Get
     End Property
 
-    ''' <summary>The first value of a query.</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
-        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
-            For i = 0 To values.Length - 1
-                command.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
-
     ''' <summary>Sends a form to the KeyCloak stand-in and returns its answer (as a browser's sign-in would).</summary>
     Public Shared Function Post(url As String, form As Dictionary(Of String, String)) As HttpResponseMessage
         Using client As New HttpClient()

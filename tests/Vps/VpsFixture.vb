@@ -41,17 +41,6 @@ Public Class VpsFixture
         Return CInt(Scalar("SELECT MAX(VPSId) FROM HB_tblVPSAccounts"))
     End Function
 
-    ''' <summary>The first value a query gives.</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
-        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
-            For i = 0 To values.Length - 1
-                command.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
-
     ''' <summary>A file of the server (a path such as D:\VMs\web1\Config.bat), as text.</summary>
     Public Function ServerFile(serverPath As String) As String
         Return File.ReadAllText(Path.Combine(Files, serverPath.Replace(":", "").Replace("\"c, "/"c)))

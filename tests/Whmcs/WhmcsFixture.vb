@@ -24,15 +24,6 @@ Public Class WhmcsFixture
                 "VALUES (7, N'OSS1', N'OSS', @p0, @p1); SET IDENTITY_INSERT HB_tblSpamFilterServers OFF", AgentUrl, RendaVik.TalriRel.Utility.Utility.Encrypt("oss-key"))
     End Sub
 
-    ''' <summary>The first value a query gives (values as @p0, @p1 ...).</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
-        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
-            command.Parameters.AddRange(values.Select(Function(v, i) New SqlClient.SqlParameter("@p" & i, v)).ToArray())
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
-
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         Agent.Dispose()
         For Each leftover In {_store, _store & ".files"}
