@@ -1,5 +1,5 @@
 ' The HTTP front the stand-ins share: each of them compiles this file in. For the small JSON stand-ins
-' (DomainRegistrar, IPToCountry, CSPCatalogue, Fido2) it parses the common arguments, listens on 127.0.0.1, hands
+' (DomainRegistrar, IPToCountry, CSPCatalogue, Fido2, MimeCast) it parses the common arguments, listens on 127.0.0.1, hands
 ' every request to the stand-in's own handler and writes its JSON answer; the others (RemoteAgent, KeyCloak,
 ' PaymentGateways) take its listening loop and its way of answering.
 
