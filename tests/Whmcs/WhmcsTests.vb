@@ -25,7 +25,7 @@ Public Class WhmcsTests
     End Sub
 
     ''' <summary>The key/value array a WHMCS module sends (as XmlNode()).</summary>
-    Private Shared Function Params(ParamArray pairs As String()) As XmlNode()
+    Friend Shared Function Params(ParamArray pairs As String()) As XmlNode()
         Dim doc As New XmlDocument()
         Dim items As New List(Of XmlNode)
         For i = 0 To pairs.Length - 1 Step 2
