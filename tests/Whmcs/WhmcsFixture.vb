@@ -30,15 +30,6 @@ Public Class WhmcsFixture
                 RendaVik.TalriRel.Utility.Utility.Encrypt("talrirel-secret"))
     End Sub
 
-    ''' <summary>The first value a query gives (values as @p0, @p1 ...).</summary>
-    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
-        Using connection As New SqlClient.SqlConnection(ConnectionString), command As New SqlClient.SqlCommand(sql, connection)
-            command.Parameters.AddRange(values.Select(Function(v, i) New SqlClient.SqlParameter("@p" & i, v)).ToArray())
-            connection.Open()
-            Return command.ExecuteScalar()
-        End Using
-    End Function
-
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         Agent.Dispose()
         MimeCast.Dispose()
