@@ -72,6 +72,8 @@ Public Class WhmcsOrderTests
         Assert.Equal("NL", CStr(_db.Scalar("SELECT Country_ISO_2 FROM HB_tblCountries WHERE CountryId = (SELECT CountryId FROM HB_tblCustomers WHERE CustomerId = @p0)", customerId)))
         Assert.Equal("Web S for shop.example via WHMCS", CStr(_db.Scalar("SELECT SubscriptionName FROM HB_tblSubscriptions WHERE Id = @p0 AND CustomerId = @p1 AND PackageTypeId = 1", CInt(first.AssociatedKey), customerId)))
         Assert.Equal(CInt(first.AssociatedKey), CInt(_db.Scalar("SELECT MPHostingId FROM HB_tblWHMCSToMPHostings WHERE WHMCSHostingId = 9101 AND CompanyId = 1")))
+        Dim log = IO.Path.Combine(RendaVik.TalriRel.Utility.Utility.GetLogFolder(), String.Format("WHMCS Operations Log-{0:dd-MMM-yyyy}.log", Date.Today))
+        Assert.Contains("setting whmcs serviceid: 9101 for order", IO.File.ReadAllText(log))
 
         ' The same WHMCS user again (another login: creating it again would be refused) is the same customer.
         Dim second = Order(9102, 301, User(801, "other801@example.test"))
