@@ -43,11 +43,17 @@ Public Class WhmcsTests
     End Function
 
     <Fact>
-    Public Sub AContactIsAddedGivenAPasswordAndDeleted()
+    Public Sub AContactIsValidatedAddedEditedGivenAPasswordAndDeleted()
+        Assert.Null(_db.Service().ValidateWHMCSContact(Contact("501", "71", "Carl", "carl@example.test")))
         Assert.Null(_db.Service().AddWHMCSContact(Contact("501", "71", "Carl", "carl@example.test", "password", "Carl-Pass1")))
         Dim added = CustomerContact.GetByWHMCSId(1, 71)
         Assert.Equal(CInt(_customerId), added.CustomerId)
         Assert.Equal("NL", added.Country.CountryISOCode)
+
+        Dim edited = _db.Service().EditWHMCSContact(Contact("501", "71", "Carla", "carla@example.test", "password", "Carla-Pass1"))
+        Assert.True(edited.ResponseStatus, edited.ResponseMessage)
+        Assert.Equal({"Carla", "carla@example.test"}, {CustomerContact.GetByWHMCSId(1, 71).FirstName, CustomerContact.GetByWHMCSId(1, 71).PrimaryEmail})
+        Assert.Equal(added.ContactId, CustomerContact.GetByWHMCSId(1, 71).ContactId)
 
         Assert.True(_db.Service().UpdateWHMCSContactChangePassword(Params("contactid", "71", "password", "New-Pass2")).ResponseStatus)
         Assert.Equal(RendaVik.TalriRel.Utility.Utility.Encrypt("New-Pass2"), _db.Scalar("SELECT PassportPassword FROM HB_tblCustomerContacts WHERE WHMCSId = 71"))
@@ -64,6 +70,21 @@ Public Class WhmcsTests
         Assert.Equal(ResponseCodes.whmcs_error_in_contact_search,
                      _db.Service().UpdateWHMCSContactChangePassword(Params("contactid", "72", "password", "Pw-2")).ResponseCode)
         Assert.False(_db.Service(password:="wrong").AddWHMCSContact(Contact("501", "73", "Eve", "eve@example.test")).ResponseStatus)
+        Assert.NotNull(_db.Service().ValidateWHMCSContact(Contact("501", "74", "Dora", "not-an-address")))
+        Assert.Equal(ResponseCodes.InvalidAPIStatus, _db.Service().EditWHMCSContact(Contact("999", "75", "Nobody", "nobody@example.test")).ResponseCode)
+        Assert.Equal({ResponseCodes.InvalidAPIStatus.ToString()}, _db.Service(password:="wrong").ValidateWHMCSContact(Contact("501", "73", "Eve", "eve@example.test")))
+    End Sub
+
+    <Fact>
+    Public Sub AWHMCSServiceShowsItsVirtualMachinesAndTheirCredentialsWhereAllowed()
+        _db.Execute("SET IDENTITY_INSERT HB_tblVPSAccounts ON; INSERT INTO HB_tblVPSAccounts (VPSId, VMName, OperatingSystem) VALUES (9301, N'vm-a', N'Ubuntu 22.04'), (9302, N'vm-b', N'Windows Server 2022'); SET IDENTITY_INSERT HB_tblVPSAccounts OFF")
+        _db.Execute("INSERT INTO HB_tblVPSWHMCSDetails (VPSId, Details, ShowVMCredsInWHMCS, AdministratorUserName, AdministratorPassword) VALUES (9301, N'2 vCPU', 1, @p0, @p1), (9302, N'', 0, @p0, @p1)",
+                    RendaVik.TalriRel.Utility.Utility.Encrypt("root"), RendaVik.TalriRel.Utility.Utility.Encrypt("Vm-Pass1"))
+        _db.Execute("INSERT INTO HB_tblWHMCSToMPHostings (CompanyId, WHMCSHostingId, MPHostingId, MPHostingTypeId) VALUES (1, 9301, 9301, 19), (1, 9302, 9302, 19), (1, 9303, 9301, 16)")
+        Assert.Equal("{""vm-a"":""2 vCPU, admin: 'root' , password: 'Vm-Pass1' ""}", _db.Service().GetWHMCSServiceData("9301", "77", "501", ""))
+        Assert.Equal("{""vm-b"":""Windows Server 2022""}", _db.Service().GetWHMCSServiceData("9302", "77", "501", ""))
+        Assert.Equal("{}", _db.Service().GetWHMCSServiceData("9303", "78", "501", ""))
+        Assert.Equal("whmcs account was not found in talrirel", Assert.Throws(Of ArgumentException)(Function() _db.Service().GetWHMCSServiceData("9309", "77", "501", "")).Message)
     End Sub
 
     <Fact>
