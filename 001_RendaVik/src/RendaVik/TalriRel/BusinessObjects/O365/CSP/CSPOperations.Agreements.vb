@@ -1,7 +1,6 @@
 Imports System.Data.SqlClient
 Imports Newtonsoft.Json.Linq
 Imports RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements
-Imports RendaVik.O365.DataModels.Entities.CSP.Output
 Imports General = RendaVik.TalriRel.DBCore.General
 
 Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
@@ -33,20 +32,11 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
         ''' </summary>
         Public Shared Function GetMicrosoftAgreements(ByVal Profile As CSPPartnerProfile, ByVal Culture As String, ByVal CountryCode As String) As List(Of AgreementMetaData)
             If Profile Is Nothing Then Throw New ArgumentNullException(NameOf(Profile))
-            Dim baseUrl As String = ConfigurationManager.AppSettings(CatalogueURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & CatalogueURLSetting & " (the CSP partner services' address) is missing.")
-            End If
-            Dim url As String = baseUrl.TrimEnd("/"c) & "/v1/agreements?country=" & Uri.EscapeDataString(If(CountryCode, String.Empty).Trim())
-            Dim requestError As CSPRequestError = Nothing
-            Dim answer As String = RestRequestHelper.ProcessRestRequest(url, "GET", String.Empty,
+            Dim answer As JObject = CallCSPServices("GET", "v1/agreements?country=" & Uri.EscapeDataString(If(CountryCode, String.Empty).Trim()), String.Empty,
                 New Dictionary(Of String, String) From {{"Accept", "application/json"}, {"Accept-Language", If(Culture, String.Empty)},
-                                                        {"X-Partner-Tenant", Profile.PartnerTenantId}}, requestError)
-            If requestError IsNot Nothing Then
-                Throw New InvalidOperationException("CSP agreements: " & requestError.Code & " " & requestError.Description)
-            End If
+                                                        {"X-Partner-Tenant", Profile.PartnerTenantId}}, "CSP agreements")
             Dim agreements As New List(Of AgreementMetaData)
-            For Each item As JObject In CType(JObject.Parse(answer)("items"), JArray)
+            For Each item As JObject In CType(answer("items"), JArray)
                 agreements.Add(New AgreementMetaData With {
                     .TemplateId = CStr(item("templateId")),
                     .AgreementType = CType([Enum].Parse(GetType(AgreementType), CStr(item("agreementType")), True), AgreementType),

@@ -21,25 +21,32 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
         ''' catalogue's reason).
         ''' </summary>
         Public Shared Function GETCSPOffer(ByVal OfferId As String, ByVal CountryCode As String) As CSPOffer
-            Dim baseUrl As String = ConfigurationManager.AppSettings(CatalogueURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & CatalogueURLSetting & " (the CSP catalogue's address) is missing.")
-            End If
-            Dim url As String = baseUrl.TrimEnd("/"c) & "/v1/offers/" & Uri.EscapeDataString(If(OfferId, String.Empty).Trim())
-            If Not String.IsNullOrWhiteSpace(CountryCode) Then url &= "?country=" & Uri.EscapeDataString(CountryCode.Trim())
-
-            Dim requestError As CSPRequestError = Nothing
-            Dim answer As String = RestRequestHelper.ProcessRestRequest(url, "GET", String.Empty,
-                New Dictionary(Of String, String) From {{"Accept", "application/json"}}, requestError)
-            If requestError IsNot Nothing Then
-                Throw New InvalidOperationException("CSP offer " & OfferId & ": " & requestError.Code & " " & requestError.Description)
-            End If
-
-            Dim offer As JObject = JObject.Parse(answer)
+            Dim path As String = "v1/offers/" & Uri.EscapeDataString(If(OfferId, String.Empty).Trim())
+            If Not String.IsNullOrWhiteSpace(CountryCode) Then path &= "?country=" & Uri.EscapeDataString(CountryCode.Trim())
+            Dim offer As JObject = CallCSPServices("GET", path, String.Empty,
+                New Dictionary(Of String, String) From {{"Accept", "application/json"}}, "CSP offer " & OfferId)
             Return New CSPOffer With {
                 .OfferId = CStr(offer("id")),
                 .MSOfferId = CStr(offer("productId")) & ":" & CStr(offer("skuId")),
                 .OfferName = If(CStr(offer("name")), String.Empty)}
+        End Function
+
+        ''' <summary>
+        ''' One request to Microsoft's CSP services (appSetting CSPCatalogueURL + Path) with its body and headers;
+        ''' returns the JSON answer. A refusal throws with What and the service's reason.
+        ''' </summary>
+        Private Shared Function CallCSPServices(ByVal Method As String, ByVal Path As String, ByVal Body As String,
+                                                ByVal Headers As Dictionary(Of String, String), ByVal What As String) As JObject
+            Dim baseUrl As String = ConfigurationManager.AppSettings(CatalogueURLSetting)
+            If String.IsNullOrWhiteSpace(baseUrl) Then
+                Throw New ConfigurationErrorsException("The appSetting " & CatalogueURLSetting & " (the CSP services' address) is missing.")
+            End If
+            Dim requestError As CSPRequestError = Nothing
+            Dim answer As String = RestRequestHelper.ProcessRestRequest(baseUrl.TrimEnd("/"c) & "/" & Path, Method, Body, Headers, requestError)
+            If requestError IsNot Nothing Then
+                Throw New InvalidOperationException(What & ": " & requestError.Code & " " & requestError.Description)
+            End If
+            Return JObject.Parse(answer)
         End Function
 
 #End Region

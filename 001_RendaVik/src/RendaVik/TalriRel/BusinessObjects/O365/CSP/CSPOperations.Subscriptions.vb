@@ -1,6 +1,5 @@
 Imports Newtonsoft.Json.Linq
 Imports RendaVik.O365.DataModels.Entities.CSP.Order
-Imports RendaVik.O365.DataModels.Entities.CSP.Output
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
 
 Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
@@ -65,19 +64,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
         ''' tenant, with a JSON body; returns the JSON answer.
         ''' </summary>
         Private Shared Function CallPartnerService(ByVal PartnerProfileId As Integer, ByVal Method As String, ByVal Path As String, ByVal Body As JObject) As JObject
-            Dim baseUrl As String = ConfigurationManager.AppSettings(CatalogueURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & CatalogueURLSetting & " (the CSP partner services' address) is missing.")
-            End If
-            Dim profile As CSPPartnerProfile = GetCSPProfile(PartnerProfileId)
-            Dim requestError As CSPRequestError = Nothing
-            Dim answer As String = RestRequestHelper.ProcessRestRequest(baseUrl.TrimEnd("/"c) & "/" & Path, Method, Body.ToString(Newtonsoft.Json.Formatting.None),
+            Return CallCSPServices(Method, Path, Body.ToString(Newtonsoft.Json.Formatting.None),
                 New Dictionary(Of String, String) From {{"Accept", "application/json"}, {"Content-Type", "application/json"},
-                                                        {"X-Partner-Tenant", profile.PartnerTenantId}}, requestError)
-            If requestError IsNot Nothing Then
-                Throw New InvalidOperationException("CSP " & Method & " " & Path & ": " & requestError.Code & " " & requestError.Description)
-            End If
-            Return JObject.Parse(answer)
+                                                        {"X-Partner-Tenant", GetCSPProfile(PartnerProfileId).PartnerTenantId}}, "CSP " & Method & " " & Path)
         End Function
 
 #End Region
