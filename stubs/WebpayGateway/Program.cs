@@ -261,7 +261,8 @@ static class WebpayGateway
 
             byte[] serial = new byte[16];
             RandomNumberGenerator.Fill(serial);
-            serial[0] &= 0x7F;
+            // A positive serial whose first byte is not 0: DER wants no leading zero byte, and OpenSSL refuses a certificate with one.
+            serial[0] = (byte)((serial[0] & 0x7F) | 0x40);
             using (X509Certificate2 signed = request.Create(ca, notBefore, notAfter, serial))
             using (X509Certificate2 withKey = signed.CopyWithPrivateKey(serverKey))
             {

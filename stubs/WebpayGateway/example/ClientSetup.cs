@@ -38,7 +38,8 @@ public static class ClientSetup
             {
                 random.GetBytes(serial);
             }
-            serial[0] &= 0x7F;
+            // A positive serial whose first byte is not 0: DER wants no leading zero byte, and OpenSSL refuses a certificate with one.
+            serial[0] = (byte)((serial[0] & 0x7F) | 0x40);
             builder.SerialNumber = serial;
             builder.IssuerName = subject;
             builder.SubjectName = subject;
