@@ -87,15 +87,11 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@Status", If(Failed, 2, 1)), General.Param("@Priority", General.ToInt(Priority, 1)), General.Param("@Note", note),
                 General.Param("@QueueId", General.ToInt(QueueId)), General.Param("@CompanyId", CompanyId), General.Param("@PackageTypeId", PackageTypeId))
             If changed = 0 Then Throw New DataException("No record found: queue entry " & General.ToText(QueueId) & ".")
-            Dim connection As SqlConnection = General.GetConnection()
-            Try
-                connection.Open()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                AddOns.InsertAddOnNotes(cmd, SoldAddOnId, note, EmployeeId)
-                If VerifyQuota Then Subscriptions.UpdateVerifyQuotaBit(cmd, soldTo, accountId, True)
-            Finally
-                General.CloseConnection(connection)
-            End Try
+            General.InTransaction(
+                Sub(cmd)
+                    AddOns.InsertAddOnNotes(cmd, SoldAddOnId, note, EmployeeId)
+                    If VerifyQuota Then Subscriptions.UpdateVerifyQuotaBit(cmd, soldTo, accountId, True)
+                End Sub)
         End Sub
 
 #End Region
