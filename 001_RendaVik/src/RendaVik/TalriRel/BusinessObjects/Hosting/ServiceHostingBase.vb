@@ -47,13 +47,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                                      General.Param("@PackageId", NewPackageId), General.Param("@CycleId", CycleId)) Is Nothing Then
                 Throw New ArgumentOutOfRangeException(NameOf(CycleId), CycleId, "Package " & NewPackageId & " has no price for billing cycle " & CycleId & ".")
             End If
-            Dim taskId As Integer = General.ExecuteInsert(Nothing,
-                "INSERT INTO HB_tblServiceQueue (CompanyId, CustomerId, AccountId, PackageTypeId, Action, PackageId, CycleId, EmployeeId, Comments, Status, CreatedDate) " &
-                "VALUES (@CompanyId, @CustomerId, @AccountId, @PackageTypeId, @Action, @PackageId, @CycleId, @EmployeeId, @Comments, 0, GETDATE())",
-                General.Param("@CompanyId", CompanyId), General.Param("@CustomerId", CInt(subscription.Rows(0)("CustomerId"))),
-                General.Param("@AccountId", HostingId), General.Param("@PackageTypeId", CInt(HostingType)), General.Param("@Action", SwitchPackageAction),
-                General.Param("@PackageId", NewPackageId), General.Param("@CycleId", CycleId), General.Param("@EmployeeId", EmployeeId),
-                General.Param("@Comments", If(Comments, String.Empty)))
+            Dim taskId As Integer = DBCore.ServiceHosting.InsertServiceJob(Nothing, CompanyId, CInt(subscription.Rows(0)("CustomerId")), HostingId, CInt(HostingType),
+                                                                           SwitchPackageAction, NewPackageId, CycleId, EmployeeId, Comments, String.Empty, 1)
             Return taskId.ToString()
         End Function
 
