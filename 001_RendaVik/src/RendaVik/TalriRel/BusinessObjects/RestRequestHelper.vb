@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Net
 Imports Newtonsoft.Json.Linq
 Imports RendaVik.O365.DataModels.Entities.CSP.Output
@@ -23,41 +22,15 @@ Namespace RendaVik.TalriRel.BusinessObjects
         Public Shared Function ProcessRestRequest(ByVal Url As String, ByVal Method As String, ByVal Body As String,
                                                   ByVal Headers As Dictionary(Of String, String), ByRef RequestError As CSPRequestError) As String
             RequestError = Nothing
-            Dim request As HttpWebRequest = CType(WebRequest.Create(Url.Trim()), HttpWebRequest)
-            request.Method = If(String.IsNullOrWhiteSpace(Method), "GET", Method.Trim().ToUpperInvariant())
-            request.Timeout = 60000
-            If Headers IsNot Nothing Then
-                For Each header As KeyValuePair(Of String, String) In Headers
-                    Select Case header.Key.Trim().ToLowerInvariant()
-                        Case "content-type" : request.ContentType = header.Value
-                        Case "accept" : request.Accept = header.Value
-                        Case "user-agent" : request.UserAgent = header.Value
-                        Case Else : request.Headers(header.Key) = header.Value
-                    End Select
-                Next
-            End If
             Try
-                If Not String.IsNullOrEmpty(Body) OrElse request.Method = "POST" OrElse request.Method = "PUT" OrElse request.Method = "PATCH" Then
-                    Dim payload As Byte() = Encoding.UTF8.GetBytes(If(Body, String.Empty))
-                    request.ContentLength = payload.Length
-                    Using stream As Stream = request.GetRequestStream()
-                        stream.Write(payload, 0, payload.Length)
-                    End Using
-                End If
-                Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-                    Return ReadBody(response)
-                End Using
-            Catch ex As WebException
-                Dim failed As HttpWebResponse = TryCast(ex.Response, HttpWebResponse)
-                If failed Is Nothing Then
-                    RequestError = New CSPRequestError With {.Code = ex.Status.ToString(), .Description = ex.Message}
-                    Return String.Empty
-                End If
-                Using failed
-                    Dim answer As String = ReadBody(failed)
-                    RequestError = ErrorOf(CInt(failed.StatusCode), failed.StatusDescription, answer)
-                    Return answer
-                End Using
+                Return DBCore.JsonHttp.Send(Url, Method, Body, Headers)
+            Catch ex As DBCore.JsonHttp.RefusedException
+                RequestError = ErrorOf(ex.StatusCode, ex.StatusDescription, ex.Body)
+                Return ex.Body
+            Catch ex As InvalidOperationException When TypeOf ex.InnerException Is WebException
+                Dim cause As WebException = CType(ex.InnerException, WebException)
+                RequestError = New CSPRequestError With {.Code = cause.Status.ToString(), .Description = cause.Message}
+                Return String.Empty
             End Try
         End Function
 
@@ -77,12 +50,6 @@ Namespace RendaVik.TalriRel.BusinessObjects
             Catch ex As Newtonsoft.Json.JsonReaderException
             End Try
             Return result
-        End Function
-
-        Private Shared Function ReadBody(ByVal Response As HttpWebResponse) As String
-            Using reader As New StreamReader(Response.GetResponseStream(), Encoding.UTF8)
-                Return reader.ReadToEnd()
-            End Using
         End Function
 
     End Class

@@ -5,7 +5,8 @@ Imports Newtonsoft.Json.Linq
 Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
-    ''' POSTs JSON to an outside service (the licence-activation server, AvaTax) and returns its answer.
+    ''' Sends requests to outside services (the licence-activation server, AvaTax, MimeCast, the remote agents; and,
+    ''' through RestRequestHelper, KeyCloak, the FIDO2 service and Microsoft's partner services) and returns their answers.
     ''' </summary>
     Friend NotInheritable Class JsonHttp
 
@@ -16,11 +17,13 @@ Namespace RendaVik.TalriRel.DBCore
             Inherits Exception
 
             Friend ReadOnly Property StatusCode As Integer
+            Friend ReadOnly Property StatusDescription As String
             Friend ReadOnly Property Body As String
 
             Friend Sub New(ByVal StatusCode As Integer, ByVal StatusDescription As String, ByVal Body As String, ByVal Inner As Exception)
                 MyBase.New(If(String.IsNullOrWhiteSpace(Body), StatusCode & " " & StatusDescription, Body.Trim()), Inner)
                 Me.StatusCode = StatusCode
+                Me.StatusDescription = StatusDescription
                 Me.Body = If(Body, String.Empty)
             End Sub
         End Class
@@ -34,18 +37,38 @@ Namespace RendaVik.TalriRel.DBCore
         ''' </summary>
         ''' <param name="Authorization">The Authorization header, or Nothing.</param>
         Friend Shared Function Post(ByVal Url As String, ByVal Body As JObject, Optional ByVal Authorization As String = Nothing) As String
-            Dim payload As Byte() = System.Text.Encoding.UTF8.GetBytes(Body.ToString(Newtonsoft.Json.Formatting.None))
+            Dim headers As New Dictionary(Of String, String) From {{"Content-Type", "application/json; charset=utf-8"}, {"Accept", "application/json, text/plain"}}
+            If Not String.IsNullOrEmpty(Authorization) Then headers("Authorization") = Authorization
+            Return Send(Url, "POST", Body.ToString(Newtonsoft.Json.Formatting.None), headers)
+        End Function
+
+        ''' <summary>
+        ''' Sends a request (Method, default GET; the body, if any, as UTF-8; the headers, "Content-Type", "Accept"
+        ''' and "User-Agent" included) and returns the answer's text. An error status throws RefusedException; a
+        ''' service that cannot be reached throws InvalidOperationException, whose inner exception says why.
+        ''' </summary>
+        Friend Shared Function Send(ByVal Url As String, ByVal Method As String, ByVal Body As String, ByVal Headers As Dictionary(Of String, String)) As String
             Dim request As HttpWebRequest = CType(WebRequest.Create(Url.Trim()), HttpWebRequest)
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            request.Accept = "application/json, text/plain"
+            request.Method = If(String.IsNullOrWhiteSpace(Method), "GET", Method.Trim().ToUpperInvariant())
             request.Timeout = 60000
-            If Not String.IsNullOrEmpty(Authorization) Then request.Headers(HttpRequestHeader.Authorization) = Authorization
-            request.ContentLength = payload.Length
+            If Headers IsNot Nothing Then
+                For Each header As KeyValuePair(Of String, String) In Headers
+                    Select Case header.Key.Trim().ToLowerInvariant()
+                        Case "content-type" : request.ContentType = header.Value
+                        Case "accept" : request.Accept = header.Value
+                        Case "user-agent" : request.UserAgent = header.Value
+                        Case Else : request.Headers(header.Key) = header.Value
+                    End Select
+                Next
+            End If
             Try
-                Using stream As Stream = request.GetRequestStream()
-                    stream.Write(payload, 0, payload.Length)
-                End Using
+                If Not String.IsNullOrEmpty(Body) OrElse request.Method = "POST" OrElse request.Method = "PUT" OrElse request.Method = "PATCH" Then
+                    Dim payload As Byte() = System.Text.Encoding.UTF8.GetBytes(If(Body, String.Empty))
+                    request.ContentLength = payload.Length
+                    Using stream As Stream = request.GetRequestStream()
+                        stream.Write(payload, 0, payload.Length)
+                    End Using
+                End If
                 Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
                     Return ReadBody(response)
                 End Using
