@@ -55,10 +55,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' the panel's list. Throws when the look-up cannot be asked or refuses the address.
         ''' </summary>
         Public Shared Function GetByIP(ByVal IPAddress As String) As CountryInfo
-            Dim baseUrl As String = ConfigurationManager.AppSettings(IPToCountryURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & IPToCountryURLSetting & " (the IP-to-country look-up's address) is missing.")
-            End If
+            Dim baseUrl As String = DBCore.General.RequiredAppSetting(IPToCountryURLSetting, "the IP-to-country look-up's address")
             Dim requestError As CSPRequestError = Nothing
             Dim answer As String = RestRequestHelper.ProcessRestRequest(baseUrl.TrimEnd("/"c) & "/json/" & Uri.EscapeDataString(If(IPAddress, String.Empty).Trim()),
                 "GET", String.Empty, New Dictionary(Of String, String) From {{"Accept", "application/json"}}, requestError)

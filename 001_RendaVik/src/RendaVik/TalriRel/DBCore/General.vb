@@ -23,6 +23,18 @@ Namespace RendaVik.TalriRel.DBCore
         Public Const ConnectionStringName As String = "TalriRel"
 
         ''' <summary>
+        ''' The value of an appSetting the code cannot work without (What says what it is, e.g. "the SEPA gateway's
+        ''' address"); a missing or blank one throws ConfigurationErrorsException.
+        ''' </summary>
+        Public Shared Function RequiredAppSetting(ByVal Name As String, ByVal What As String) As String
+            Dim value As String = ConfigurationManager.AppSettings(Name)
+            If String.IsNullOrWhiteSpace(value) Then
+                Throw New ConfigurationErrorsException("The appSetting """ & Name & """ (" & What & ") is not set.")
+            End If
+            Return value
+        End Function
+
+        ''' <summary>
         ''' Returns a new, closed connection built from the "TalriRel" connection string.
         ''' </summary>
         Public Shared Function GetConnection() As SqlConnection

@@ -124,10 +124,7 @@ Namespace RendaVik.TalriRel.DBCore
                                                          ByVal InstallationId As String, ByVal EncLicenseKey As String,
                                                          ByVal LicenseKey As String, ByVal Product As String,
                                                          ByVal ProductData As String) As String
-            Dim url As String = ConfigurationManager.AppSettings(LicenseServerUrlSetting)
-            If String.IsNullOrWhiteSpace(url) Then
-                Throw New ConfigurationErrorsException("The licence server address (appSetting """ & LicenseServerUrlSetting & """) is not set.")
-            End If
+            Dim url As String = General.RequiredAppSetting(LicenseServerUrlSetting, "the licence server's address")
 
             Dim body As New Newtonsoft.Json.Linq.JObject()
             body("clientId") = ClientId

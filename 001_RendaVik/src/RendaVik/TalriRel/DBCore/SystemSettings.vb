@@ -846,10 +846,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' (appSetting "PasswordlessAuthAppUrl"). Throws ConfigurationErrorsException when it is not set.
         ''' </summary>
         Public Shared Function PasswordlessAuthAppUrl() As String
-            Dim url As String = ConfigurationManager.AppSettings("PasswordlessAuthAppUrl")
-            If String.IsNullOrWhiteSpace(url) Then
-                Throw New ConfigurationErrorsException("The passwordless sign-in service's address (appSetting ""PasswordlessAuthAppUrl"") is not set.")
-            End If
+            Dim url As String = General.RequiredAppSetting("PasswordlessAuthAppUrl", "the passwordless sign-in service's address")
             Return url.Trim().TrimEnd("/"c)
         End Function
 

@@ -36,10 +36,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.DomainRegistrars
             Dim registrar As DataRow = FindRegistrar(DBCore.General.ToInt(CompanyId), extension, DBCore.General.ToInt(RegistrarId))
             If CInt(registrar("RegistrarType")) <> 1 Then Throw New Exception(NotImplementedMessage)
 
-            Dim baseUrl As String = ConfigurationManager.AppSettings(RegistrarURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & RegistrarURLSetting & " (the domain registrar's address) is missing.")
-            End If
+            Dim baseUrl As String = DBCore.General.RequiredAppSetting(RegistrarURLSetting, "the domain registrar's address")
             Dim password As String = DBCore.General.ToText(registrar("APIPassword"))
             If password.Length > 0 Then password = Utility.Utility.Decrypt(password)
             Dim account As String = Convert.ToBase64String(Encoding.UTF8.GetBytes(DBCore.General.ToText(registrar("APIUserName")) & ":" & password))

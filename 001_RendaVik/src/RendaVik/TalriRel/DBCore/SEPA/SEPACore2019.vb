@@ -54,10 +54,7 @@ Namespace RendaVik.TalriRel.DBCore.SEPA
         ''' The gateway's address from web.config, ending with "/". Throws when it is not set.
         ''' </summary>
         Private Shared Function ServiceUrl() As String
-            Dim url As String = ConfigurationManager.AppSettings(ServiceUrlSetting)
-            If String.IsNullOrWhiteSpace(url) Then
-                Throw New ConfigurationErrorsException("The appSetting """ & ServiceUrlSetting & """ (the SEPA gateway's address) is missing from web.config.")
-            End If
+            Dim url As String = General.RequiredAppSetting(ServiceUrlSetting, "the SEPA gateway's address")
             url = url.Trim()
             If Not url.EndsWith("/", StringComparison.Ordinal) Then url &= "/"
             Return url

@@ -37,10 +37,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365.CSP
         ''' </summary>
         Private Shared Function CallCSPServices(ByVal Method As String, ByVal Path As String, ByVal Body As String,
                                                 ByVal Headers As Dictionary(Of String, String), ByVal What As String) As JObject
-            Dim baseUrl As String = ConfigurationManager.AppSettings(CatalogueURLSetting)
-            If String.IsNullOrWhiteSpace(baseUrl) Then
-                Throw New ConfigurationErrorsException("The appSetting " & CatalogueURLSetting & " (the CSP services' address) is missing.")
-            End If
+            Dim baseUrl As String = DBCore.General.RequiredAppSetting(CatalogueURLSetting, "the CSP services' address")
             Dim requestError As CSPRequestError = Nothing
             Dim answer As String = RestRequestHelper.ProcessRestRequest(baseUrl.TrimEnd("/"c) & "/" & Path, Method, Body, Headers, requestError)
             If requestError IsNot Nothing Then
