@@ -14,7 +14,7 @@ Partial Public Class Helper
     ''' <summary>
     ''' Copies the application-wide branding, locale and licence flags into the session. For any
     ''' company other than "1", it then replaces the branding and locale with that company's own
-    ''' values. Finally it loads module info and throws if the core licence is expired or blocked.
+    ''' values. Finally it loads module info and throws if the core licence is missing, expired or blocked.
     ''' </summary>
     Public Sub WorkCache()
 
@@ -173,6 +173,8 @@ Partial Public Class Helper
 
         LoadModulesInfo()
 
+        ' No licence was read into the application, so startup stops with "FRun" as Work does.
+        If HttpContext.Current.Session("PName") Is Nothing Then Throw New Exception("FRun")
         ' These checks read the Exp and Blocked flags copied from the application. Expiry is
         ' tested first, so a licence that is both expired and blocked reports "Exp". The outer
         ' message is a short code and the inner exception holds readable text.

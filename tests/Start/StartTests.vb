@@ -44,8 +44,11 @@ Public Class StartTests
         Assert.Null(plain.RedirectLocation)
     End Sub
 
-    <Fact>
-    Public Sub SessionWithoutLicenceEndsOnTheErrorPage()
+    <Theory>
+    <InlineData("0")>
+    <InlineData("1")>
+    Public Sub SessionWithoutLicenceEndsOnTheErrorPage(panelValueLU As String)
+        RendaVik.TalriRel.Utility.Utility.SetRegistryKeyInPanel("LU", panelValueLU)
         Dim request = StartSession()
         Assert.Equal("FRun", CType(request.Session("Ex"), Exception).Message)
         Assert.Equal("/Auth/Error.aspx", request.RedirectLocation)
