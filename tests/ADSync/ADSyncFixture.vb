@@ -33,9 +33,9 @@ Public Class ADSyncFixture
 
     ''' <summary>The header the AD Sync utility sends: its credentials encrypted with the key it shares with the panel.</summary>
     Public Shared Function Header(Optional password As String = Password, Optional version As String = Nothing,
-                                  Optional key As String = "HASH_SALT_PLACEHOLDER") As ADSync.ADSyncAuthHeader
+                                  Optional key As String = "HASH_SALT_PLACEHOLDER", Optional login As String = Login) As ADSync.ADSyncAuthHeader
         Return New ADSync.ADSyncAuthHeader With {
-            .UserName = Crypto.Encrypt(Login, key),
+            .UserName = Crypto.Encrypt(login, key),
             .UserPassword = Crypto.Encrypt(password, key),
             .ClientVersion = If(version, Utility.CoreBuild())}
     End Function

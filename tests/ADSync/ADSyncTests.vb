@@ -45,6 +45,20 @@ Public Class ADSyncTests
         Assert.Equal(RendaVik.TalriRel.Utility.Utility.CoreBuild(), New ADSync.ADSyncSvc().GetControlPanelVersion())
     End Sub
 
+    <Fact>
+    Public Sub CompanyAdminSignsInAsTheCompanysAdminCustomer()
+        _panel.Execute("INSERT INTO HB_tblHostedOrganizations (ADDomainId, CustomerId, CompanyId, OrganizationName, OUInternalName, OULDAPURL, UPNSuffix) " &
+                       "VALUES (7, 1, 1, N'Provider', N'provider1', N'LDAP://hosted.example/OU=provider1,OU=Hosting,DC=hosted,DC=example', N'provider.example')")
+        _panel.Execute("INSERT INTO HB_tblEmployees (CompanyId, RoleId, FirstName, LastName, PassportLogin, PassportPassword, IsStillEmployee, IsDefault) " &
+                       "VALUES (1, 1, N'Pat', N'Admin', @p0, @p1, 1, 1)", RendaVik.TalriRel.Utility.Utility.Encrypt("pat@talrirel.example"), RendaVik.TalriRel.Utility.Utility.Encrypt(ADSyncFixture.Password))
+        Try
+            Dim header = ADSyncFixture.Header(login:="pat@talrirel.example")
+            Assert.Equal("provider1", Service(header).GetHostedOrganizations().Single().OUInternalName)
+        Finally
+            _panel.Execute("DELETE FROM HB_tblHostedOrganizations WHERE OUInternalName = N'provider1'; DELETE FROM HB_tblEmployees WHERE FirstName = N'Pat'")
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("HASH_SALT_PLACEHOLDER", "Wrong-Pass-1", Nothing, "Client authentication failed.")>
     <InlineData("HASH_SALT_PLACEHOLDER", ADSyncFixture.Password, "7.0.1", "Sync utility version 7.0.1 is not compatible with Control Panel version")>

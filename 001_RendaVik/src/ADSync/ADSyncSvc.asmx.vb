@@ -226,7 +226,7 @@ Public Class ADSyncSvc
                             Dim cId As String = DBCore.SystemSettings.GetCompanyAdminCustomerId(CStr(sdr("CompanyId")))
                             sdr.Close()
                             'Loading Employee Admin Customer Account
-                            sdr = DBCore.Clients.GetCustomerByCustomerId((CInt(cId) - 1).ToString)
+                            sdr = DBCore.Clients.GetCustomerByCustomerId(cId)
                             sdr.Read()
                             AuthHeader.SetCustomerInfo(CInt(sdr("CustomerId")), sdr("FirstName") & " " & sdr("LastName"))
                             AuthHeader.SetCompanyInfo(CInt(sdr("CompanyId")))
