@@ -21,7 +21,7 @@ Namespace RendaVik.TalriRel.DBCore
         Friend Const SoldByCompany As String = "(p.CompanyId = @CompanyId OR p.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))"
 
         ''' <summary>
-        ''' The package, with the company's Markup and ComissioninPercentage on it (0 when the company
+        ''' The package (IsResellerPackage also as ResellerPackage), with the company's Markup and ComissioninPercentage on it (0 when the company
         ''' has none).
         ''' </summary>
         Public Shared Function GetProduct(ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
@@ -34,7 +34,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' </summary>
         Public Shared Function GetProduct(ByVal Cmd As SqlCommand, ByVal PackageId As Object, ByVal CompanyId As Object) As SqlDataReader
             Return General.ExecuteReader(Cmd,
-                "SELECT p.*, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
+                "SELECT p.*, p.IsResellerPackage AS ResellerPackage, ISNULL(m.Markup, 0) AS Markup, ISNULL(m.ComissioninPercentage, 0) AS ComissioninPercentage " &
                 "FROM HB_tblPackages p " &
                 "LEFT JOIN HB_tblResellerMarkups m ON m.ItemType = @ItemType AND m.ItemId = p.PackageId AND m.CompanyId = @CompanyId " &
                 "WHERE p.PackageId = @PackageId",

@@ -1,0 +1,37 @@
+Imports RendaVik.TalriRel.BusinessObjects.Hosting
+Imports Xunit
+
+''' <summary>
+''' Job A8's Microsoft 365 orders through TalriRelService (SubscribeO365CSPHosting, SubscribeMultiple) against the CSP
+''' stand-in of ConfigOptionsFixture: orders without an agreement template, for a plan that is not a reseller plan.
+''' </summary>
+<Collection(PanelFixture.Collection)>
+Public Class O365OrderTests
+    Implements IClassFixture(Of ConfigOptionsFixture)
+
+    Private ReadOnly _db As ConfigOptionsFixture
+
+    Public Sub New(db As ConfigOptionsFixture)
+        _db = db
+    End Sub
+
+    Private Function Order(tenant As String) As SaaSHosting.O365Hosting
+        Return New SaaSHosting.O365Hosting With {
+            .CustomerId = ConfigOptionsFixture.CustomerId, .PackageId = CInt(_db.Scalar("SELECT PackageId FROM HB_tblPackages WHERE WHMCS_ProdId = 802")),
+            .CycleId = 4, .PaymentGroupId = 1, .CountryId = 1, .LocaleId = "1", .TenantPrefix = tenant, .DomainName = tenant & ".example",
+            .CompanyName = "Olga Inc", .FirstName = "Olga", .LastName = "Office", .Email = "olga@example.test", .Address1 = "5th Avenue 1", .City = "New York",
+            .ZipORpostalCode = "10001", .StateORProvince = "NY", .PhoneNumber = "2125550100",
+            .O365SubscriptionsList = New List(Of SaaSHosting.O365Subscription) From {New SaaSHosting.O365Subscription With {
+                .OfferId = CStr(_db.Scalar("SELECT TOP 1 OfferId FROM HB_tblO365PackageOffers WHERE OfferName = N'business basic'")), .MSOfferId = "6D1F6C4B-7D8E-4B6A-9E0A-1A2B3C4D5E01", .Quantity = 3, .UnitPrice = 6, .SubscriptionName = "business basic"}}}
+    End Function
+
+    <Fact>
+    Public Sub OrdersWithoutAnAgreementTemplateAreSubscribed()
+        Dim placed = _db.Service().SubscribeO365CSPHosting(Order("olga1"), False)
+        Assert.True(placed.ResponseStatus, placed.ResponseMessage)
+        Assert.Equal(1, CInt(_db.Scalar("SELECT COUNT(*) FROM HB_tblO365Hosting WHERE SubscriptionId = @p0", CInt(placed.AssociatedKey))))
+
+        Dim batch = _db.Service().SubscribeMultiple({Order("olga2")}, ConfigOptionsFixture.CustomerId, 1, False)
+        Assert.True(batch.Single().ResponseStatus, batch.Single().ResponseMessage)
+    End Sub
+End Class
