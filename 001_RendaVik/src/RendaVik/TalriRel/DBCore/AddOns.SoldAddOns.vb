@@ -12,12 +12,12 @@ Namespace RendaVik.TalriRel.DBCore
 
         ''' <summary>
         ''' The sold add-on (every column of HB_tblSoldAddOns), with AddOnId (its add-on type, the item
-        ''' its invoice lines bill), the add-on type's AddOnTypeName and the PackageTypeId of the
-        ''' subscription it is sold on. No row when there is none.
+        ''' its invoice lines bill), the add-on type's AddOnTypeName and PackageTypeId, and the PackageTypeId of the
+        ''' subscription it is sold on (SoldToPackageTypeId). No row when there is none.
         ''' </summary>
         Public Shared Function GetSoldAddOn(ByVal SoldAddonId As Object) As SqlDataReader
             Return General.ExecuteReader(Nothing,
-                "SELECT sa.*, sa.AddOnTypeId AS AddOnId, t.AddOnTypeName, s.PackageTypeId AS SoldToPackageTypeId " &
+                "SELECT sa.*, sa.AddOnTypeId AS AddOnId, t.AddOnTypeName, t.PackageTypeId, s.PackageTypeId AS SoldToPackageTypeId " &
                 "FROM HB_tblSoldAddOns sa " &
                 "INNER JOIN HB_tblAddOnTypes t ON t.AddOnTypeId = sa.AddOnTypeId " &
                 "LEFT JOIN HB_tblSubscriptions s ON s.Id = sa.AccountId " &
