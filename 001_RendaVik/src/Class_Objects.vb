@@ -576,6 +576,16 @@ Public Class SSLOrder
         End Set
     End Property
 
+    <System.Xml.Serialization.XmlElement(ElementName:="Property_DomainName")>
+    Public Property DomainName() As String
+        Get
+            Return Domain
+        End Get
+        Set(ByVal value As String)
+            Domain = value
+        End Set
+    End Property
+
     <System.Xml.Serialization.XmlElement(ElementName:="Property_CycleId")>
     Public Property CycleId() As Integer
         Get

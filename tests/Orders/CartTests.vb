@@ -50,4 +50,14 @@ Public Class CartTests
         Assert.Equal(7, left.OrderQuantity)
     End Sub
 
+    <Fact>
+    Public Sub TheSameCertificateForTheSameDomainIsAddedOnce()
+        Dim cart As New Cart("C:\carts\" & Guid.NewGuid().ToString("N") & ".xml", "3", "1")
+        Add(cart, Serialize(New SSLOrder(21, "0", 4, 7, 1, 1, "PositiveSSL", 49) With {.DomainName = "shop.example"}))
+        cart.SectigoOrderExists("7", "other.example")
+        cart.SectigoOrderExists("8", "shop.example")
+        Assert.Equal("Selected product for the specified domain is already added to the cart",
+                     Assert.Throws(Of Exception)(Sub() cart.SectigoOrderExists("7", "shop.example")).Message)
+    End Sub
+
 End Class
