@@ -129,7 +129,7 @@ Public Class MPAuthenticationHeader
     ''' </summary>
     Private Sub ActAsReseller()
         Dim ownerCompanyId As Integer = 0
-        Using reseller As SqlDataReader = Clients.GetCustomerByCustomerId(ImpersonateAsResellerId)
+        Using reseller As SqlDataReader = General.ReadRowById(Nothing, "HB_tblCustomers", "CustomerId", ImpersonateAsResellerId)
             If reseller.Read() Then ownerCompanyId = CInt(reseller("OwnerId"))
         End Using
         If ownerCompanyId = 0 OrElse ownerCompanyId = 1 Then Return

@@ -113,6 +113,7 @@ Public Class ApiAccountsTests
         Dim refused = _db.Service("rita-api", "Pw-rita-api").UpdateCustomerTimeZone(CInt(providers.AssociatedKey), "UTC")
         Assert.Equal(ResponseCodes.NoAccess, refused.ResponseCode)
         Assert.True(_db.Service().UpdateCustomerTimeZone(CInt(providers.AssociatedKey), "UTC").ResponseStatus)
+        Assert.Equal(ResponseCodes.NoAccess, _db.Service().UpdateCustomerTimeZone(999999, "UTC").ResponseCode)
     End Sub
 
     <Fact>

@@ -12,9 +12,10 @@ Namespace RendaVik.TalriRel.DBCore
         ''' <summary>
         ''' The customer row: FirstName, LastName, CompanyName, PrimaryEmail, CompanyId, OwnerId,
         ''' LocaleId, LanguageId, PassportLogin, PassportPassword, StillCustomer, LinkedADUserId…
+        ''' An unknown customer throws an exception whose message contains "No records found".
         ''' </summary>
         Public Shared Function GetCustomerByCustomerId(ByVal CustomerId As Object) As SqlDataReader
-            Return General.ReadRowById(Nothing, "HB_tblCustomers", "CustomerId", CustomerId)
+            Return General.ExecuteFoundReader("customer " & General.ToText(CustomerId), "SELECT * FROM HB_tblCustomers WHERE CustomerId = @Id", General.Param("@Id", General.ToInt(CustomerId)))
         End Function
 
         ''' <summary>

@@ -133,9 +133,7 @@ Namespace RendaVik.TalriRel.DBCore
             Dim recipient As String = String.Empty
             Dim greetingName As String = String.Empty
             Using customer As SqlDataReader = Clients.GetCustomerByCustomerId(_customerId)
-                If Not customer.Read() Then
-                    Throw New DataException("No record found: customer " & _customerId & ".")
-                End If
+                customer.Read()
                 recipient = General.ToText(customer("PrimaryEmail")).Trim()
                 greetingName = (General.ToText(customer("FirstName")) & " " & General.ToText(customer("LastName"))).Trim()
             End Using

@@ -27,7 +27,7 @@ Namespace RendaVik.TalriRel.DBCore
         Public Sub New(ByVal TaxId As Object, ByVal CustomerId As Object, ByVal CompanyId As Object)
             Dim company As Integer = General.ToInt(CompanyId)
             Dim countryId As Integer = 0
-            Using customer As SqlDataReader = Clients.GetCustomerByCustomerId(CustomerId)
+            Using customer As SqlDataReader = General.ReadRowById(Nothing, "HB_tblCustomers", "CustomerId", CustomerId)
                 If customer.Read() Then
                     countryId = General.ToInt(customer("CountryId"))
                     IsTaxExempt = Not IsDBNull(customer("IsTaxExempt")) AndAlso CBool(customer("IsTaxExempt"))

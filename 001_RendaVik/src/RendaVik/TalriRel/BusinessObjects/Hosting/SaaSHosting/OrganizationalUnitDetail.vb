@@ -65,7 +65,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
             Const Title As String = "Create organizational unit"
             If OU Is Nothing OrElse String.IsNullOrWhiteSpace(OU.OrganizationName) Then Return New ResponseArguments(Title, ResponseCodes.RequiredField, "The organization name is missing.", False)
             Dim companyId As Integer
-            Using customer As SqlDataReader = DBCore.Clients.GetCustomerByCustomerId(OU.CustomerId)
+            Using customer As SqlDataReader = DBCore.General.ReadRowById(Nothing, "HB_tblCustomers", "CustomerId", OU.CustomerId)
                 If Not customer.Read() Then Return New ResponseArguments(Title, ResponseCodes.InvalidInput, "There is no customer " & OU.CustomerId & ".", False)
                 companyId = CInt(customer("CompanyId"))
             End Using
