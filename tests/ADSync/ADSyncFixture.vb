@@ -28,7 +28,7 @@ Public Class ADSyncFixture
         Execute("SET IDENTITY_INSERT HB_tblADDomains ON; INSERT INTO HB_tblADDomains (ADDomainId, DomainName, DomainNETBIOS, AgentURL) " &
                 "VALUES (7, N'hosted.example', N'HOSTED', @p0); SET IDENTITY_INSERT HB_tblADDomains OFF", $"http://127.0.0.1:{Agent.Port}/")
         Execute("INSERT INTO HB_tblHostedOrganizations (ADDomainId, CustomerId, CompanyId, OrganizationName, OUInternalName, OULDAPURL, UPNSuffix) " &
-                "VALUES (7, @p0, 1, N'Acme', @p1, N'LDAP://hosted.example/OU=acme501,OU=Hosting,DC=hosted,DC=example', N'acme.example')", CustomerId, OU)
+                "VALUES (7, @p0, 1, N'Acme', @p1, N'LDAP://OU=acme501,OU=Hosting,DC=hosted,DC=example', N'acme.example')", CustomerId, OU)
     End Sub
 
     ''' <summary>The header the AD Sync utility sends: its credentials encrypted with the key it shares with the panel.</summary>

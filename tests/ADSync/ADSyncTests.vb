@@ -34,6 +34,7 @@ Public Class ADSyncTests
         Assert.Equal({"Bob Lee|bob.lee@acme.example|True|S-1-5-21-9-1101", "Cy Doe|cy@acme.example|False|S-1-5-21-9-1102"},
                      users.Select(Function(u) $"{u.DisplayName}|{u.UserPrincipalName}|{u.IsEnabled}|{u.OnPremisesUserSID}"))
         Assert.Equal("CN=Cy Doe", svc.GetHostedUserCanonicalName("S-1-5-21-9-1102", ADSyncFixture.OU))
+        Assert.Equal("LDAP://CN=Bob Lee,OU=acme501,OU=Hosting,DC=hosted,DC=example", users(0).UserLDAPURL)
         Assert.Equal(ADSyncFixture.OU, svc.GetHostedOrganizations().Single().OUInternalName)
 
         ' The directory holds them: the users with their logon names, the group with its uploaded member.

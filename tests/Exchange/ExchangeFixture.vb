@@ -32,8 +32,8 @@ Public Class ExchangeFixture
         Execute("SET IDENTITY_INSERT HB_tblADDomains ON; INSERT INTO HB_tblADDomains (ADDomainId, DomainName, DomainNETBIOS, AgentURL) " &
                 "VALUES (9, N'hosted.example', N'HOSTED', @p0); SET IDENTITY_INSERT HB_tblADDomains OFF", $"http://127.0.0.1:{Agent.Port}/")
         Execute("INSERT INTO HB_tblHostedOrganizations (ADDomainId, CustomerId, CompanyId, OrganizationName, OUInternalName, OULDAPURL, UPNSuffix) VALUES " &
-                "(9, 601, 1, N'Contoso', N'contoso601', N'LDAP://hosted.example/OU=contoso601,DC=hosted,DC=example', N'contoso.example'), " &
-                "(9, 602, 2, N'Fabrikam', N'fabrikam602', N'LDAP://hosted.example/OU=fabrikam602,DC=hosted,DC=example', N'fabrikam.example')")
+                "(9, 601, 1, N'Contoso', N'contoso601', N'LDAP://OU=contoso601,DC=hosted,DC=example', N'contoso.example'), " &
+                "(9, 602, 2, N'Fabrikam', N'fabrikam602', N'LDAP://OU=fabrikam602,DC=hosted,DC=example', N'fabrikam.example')")
         Execute("INSERT INTO HB_tblExchangeServerGroups (ServerGroupName, ADDomainId) VALUES (N'Exchange 1', 9); " &
                 "INSERT INTO HB_tblExchangeServerGroupMembers (ServerGroupId, ServerAlias, ServerFQDN, CASExternalFQDN) VALUES (1, N'EX1', N'ex1.hosted.example', N'mail.hosted.example'); " &
                 "INSERT INTO HB_tblExchangeMailboxDatabases (SGMemberId, DatabaseName) VALUES (1, N'DB01'), (1, N'DB02')")

@@ -42,6 +42,21 @@ Public Class ExchangeHelperTests
     End Sub
 
     <Fact>
+    Public Sub OutlookProfileOfAMailboxIsZipped()
+        ' A unit made by the panel, with an organisation and a mailbox in it.
+        Dim unit = _panel.Service().CreateOrganizationalUnit(New Hosting.SaaSHosting.OrganizationalUnitDetail With {.OrganizationName = "Contoso Desk", .CustomerId = 601, .UPNSuffix = "desk.contoso.example"})
+        Dim org = _panel.Service().AddExchangeOrganization(New EM.ExchangeOrganization With {.OrganizationName = "contoso-desk", .DefaultDomain = "desk.contoso.example", .HostedOrgId = CInt(unit.AssociatedKey)}, 1)
+        Dim upn = _panel.AddMailbox("ola", CInt(org.AssociatedKey), "desk.contoso.example")
+        Dim mailboxId = _panel.Service().GetMailboxListing(CInt(org.AssociatedKey), "", upn).Single().MailboxId.ToString()
+        Dim request As New WebRequest("Exchange/MailboxDetail.aspx")
+        ExchangeHelper.OutLookProfile(mailboxId, "2016", New System.Web.UI.Page(), "1", "1", "9")
+        Assert.Equal($"~/Cache/Temp/Setup-ola_{mailboxId}.zip", request.Session("fileUrl"))
+        Dim folder = RendaVik.TalriRel.Utility.Utility.GetBaseFolderPath() & $"cache\temp\Setup-ola_{mailboxId}"
+        Assert.True(IO.File.Exists(folder & ".zip"))
+        Assert.Equal({"ola.prf", $"ola_{mailboxId}.reg", "readme.txt"}, IO.Directory.GetFiles(folder).Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
     Public Sub AliasesAndForwardingAreKeptOnlyOnTheOrganizationsFreeDomains()
         _panel.AddMailbox("quin")
         Assert.Equal(" new@contoso.example↝boss@contoso.example↝1",

@@ -160,7 +160,7 @@ Public Class ExchangeTests
     Public Sub OUGetsAUserWhosePasswordIsReset()
         Ok(_panel.Service().CreateOrganizationalUnit(New OrganizationalUnitDetail With {.OrganizationName = "Contoso Labs", .CustomerId = 601, .UPNSuffix = "labs.contoso.example"}))
         Dim unit = _panel.Service().GetOrgUnits("Labs", 601, "", "", "").Single()
-        Assert.Equal("contosolabs601|LDAP://hosted.example/OU=contosolabs601,DC=hosted,DC=example", $"{unit.OUInternalName}|{unit.OULDAPURL}")
+        Assert.Equal("contosolabs601|LDAP://OU=contosolabs601,DC=hosted,DC=example", $"{unit.OUInternalName}|{unit.OULDAPURL}")
         Ok(_panel.Service().AddADUser(New ActiveDirectoryUser With {.HostedOrgId = unit.OrganizationId, .UserPrincipalName = "max@labs.contoso.example",
                                                                      .UserDisplayName = "Max", .Password = "First-Pass-123"}))
         Dim user = _panel.Service().GetActiveDirectoryUsers(601, unit.OrganizationId, 0).Single()
@@ -168,7 +168,7 @@ Public Class ExchangeTests
         Ok(_panel.Service().ChangePassword(New ActiveDirectoryUser With {.UserId = user.UserId, .Password = "Second-Pass-456"}))
 
         Dim directory As New ActiveDirectory.HostedDirectory(New RendaVik.TalriRel.DBCore.Exchange2007.Standalone.ADDomain("9"))
-        Dim path = "LDAP://hosted.example/CN=max,OU=contosolabs601,DC=hosted,DC=example"
+        Dim path = "LDAP://CN=max,OU=contosolabs601,DC=hosted,DC=example"
         Assert.NotNull(directory.Bind(path, "max@labs.contoso.example", "Second-Pass-456", False))
         Assert.Null(directory.Bind(path, "max@labs.contoso.example", "First-Pass-123", False))
         Assert.Equal(ResponseCodes.OperationNotAllowed, _panel.Service().RemoveOrganizationalUnit(unit.OrganizationId).ResponseCode)

@@ -2004,7 +2004,7 @@ CREATE TABLE HB_tblADDomains (
 GO
 
 -- A customer's hosted organisation: an organisational unit of a hosted domain. OUInternalName is the unit's unique
--- name (its OU= part), OULDAPURL its path (LDAP://domain/OU=…,DC=…), UPNSuffix the domain of its users' logon
+-- name (its OU= part), OULDAPURL its path (LDAP://OU=…,DC=…), UPNSuffix the domain of its users' logon
 -- names. OnPremisesOUName: the customer's own (on-premises) unit the AD Sync agent uploads into this one.
 -- SubscriptionId, PlanId and ServiceTypeId: the subscription, package and package type the unit was made for (0:
 -- none).
@@ -2033,7 +2033,7 @@ CREATE TABLE HB_tblADUserAccountTypes (
 )
 GO
 
--- A user of a hosted organisation. UserLDAPURL is its path (LDAP://domain/CN=…,OU=…), UPName its logon name;
+-- A user of a hosted organisation. UserLDAPURL is its path (LDAP://CN=…,OU=…), UPName its logon name;
 -- Password is stored encrypted (Utility.Encrypt); MustChangePassword: the password must be changed at next logon;
 -- OnPremisesUserSID: the on-premises user the AD Sync agent uploaded it from (empty: made in the panel).
 -- FirstName, LastName and AlternateEmail (where a user's notices go, e.g. PST download links); Locked: the user is

@@ -195,19 +195,12 @@ Namespace RendaVik.TalriRel.BusinessObjects.ADSyncService
         End Function
 
         ''' <summary>
-        ''' The path of a new object named Name in the organisation's unit (LDAP://host/CN=Name,OU=…); when
+        ''' The path of a new object named Name in the organisation's unit (LDAP://CN=Name,OU=…); when
         ''' the domain has that path already, CN=Name (Qualifier).
         ''' </summary>
         Private Shared Function NewPath(ByVal Org As Organization, ByVal Name As String, ByVal Qualifier As String) As String
-            Dim unit As String = Org.OULDAPURL
-            Dim prefix As String = String.Empty
-            If unit.StartsWith("LDAP://", StringComparison.OrdinalIgnoreCase) Then
-                Dim slash As Integer = unit.IndexOf("/"c, "LDAP://".Length)
-                prefix = unit.Substring(0, slash + 1)
-                unit = unit.Substring(slash + 1)
-            End If
             For Each candidate As String In {Name, Name & " (" & Qualifier & ")"}
-                Dim path As String = prefix & "CN=" & EscapeRdn(candidate) & "," & unit
+                Dim path As String = Hosting.ServiceMangement.ExchangeManagement.ChildLDAPURL(Org.OULDAPURL, "CN=" & EscapeRdn(candidate))
                 If Not DBCore.ActiveDirectory.IsLDAPPathInUse(Org.ADDomainId, path) Then Return path
             Next
             Throw New InvalidOperationException("The name " & Name & " is already in use in organisation " & Org.OUInternalName & ".")

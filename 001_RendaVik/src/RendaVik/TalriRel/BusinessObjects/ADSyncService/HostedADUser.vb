@@ -7,7 +7,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.ADSyncService
     Public Class HostedADUser
 
         ''' <summary>
-        ''' The user's LDAP path (LDAP://domain/CN=…,OU=…).
+        ''' The user's LDAP path (LDAP://CN=…,OU=…).
         ''' </summary>
         Public Property UserLDAPURL As String
 

@@ -8,7 +8,7 @@ Namespace RendaVik.TalriRel.RemoteServer.ActiveDirectory
     ''' the users and groups the panel writes there, and the check of a user's password (a bind).
     ''' </summary>
     ''' <remarks>
-    ''' On the agent a user is an "aduser" object whose id is its LDAP path (LDAP://domain/CN=…,OU=…), with
+    ''' On the agent a user is an "aduser" object whose id is its LDAP path (LDAP://CN=…,OU=…), with
     ''' "upn", "samAccountName", "displayName", "firstName", "lastName", "description", "enabled",
     ''' "mustChangePassword", "onPremisesSid" and "passwordHash" (hexadecimal SHA-256 of the lower-case path,
     ''' ":" and the password: the directory keeps no password); a group is an "adgroup" object whose id is its

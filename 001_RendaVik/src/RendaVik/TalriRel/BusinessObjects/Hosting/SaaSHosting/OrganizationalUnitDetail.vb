@@ -20,7 +20,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
         Public Property CustomerCompanyName As String = String.Empty
         ''' <summary>The hosted domain's DNS name.</summary>
         Public Property ADDomainName As String = String.Empty
-        ''' <summary>The unit's LDAP path (LDAP://domain/OU=…,DC=…).</summary>
+        ''' <summary>The unit's LDAP path (LDAP://OU=…,DC=…).</summary>
         Public Property OULDAPURL As String = String.Empty
 
 #End Region
@@ -83,7 +83,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
                 counter += 1
                 internalName = baseName & OU.CustomerId & "-" & counter
             End While
-            Dim path As String = "LDAP://" & domain.DomainName & "/OU=" & internalName & ",DC=" & String.Join(",DC=", domain.DomainName.Split("."c))
+            Dim path As String = "LDAP://OU=" & internalName & ",DC=" & String.Join(",DC=", domain.DomainName.Split("."c))
 
             Dim directory As New RemoteServer.ActiveDirectory.HostedDirectory(domain)
             directory.SaveOrganizationalUnit(path, New JObject(

@@ -266,8 +266,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         End Function
 
         ''' <summary>
-        ''' The LDAP path of an object in a container: "LDAP://domain/CN=Name,OU=…" for the relative name
-        ''' "CN=Name" in the container "LDAP://domain/OU=…".
+        ''' The LDAP path of an object in a container: "LDAP://CN=Name,OU=…" for the relative name
+        ''' "CN=Name" in the container "LDAP://OU=…" (a container "LDAP://host/OU=…" keeps its host).
         ''' </summary>
         Friend Shared Function ChildLDAPURL(ByVal ContainerLDAPURL As String, ByVal RelativeName As String) As String
             Dim container As String = If(ContainerLDAPURL, String.Empty)
