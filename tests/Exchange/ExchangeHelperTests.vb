@@ -33,7 +33,18 @@ Public Class ExchangeHelperTests
         ExchangeJobHandler.ProcessJobs(jobId, True)
         Dim request = _panel.Servers().ListObjects("mailboxexportrequest").Single()
         Assert.Equal($"{upn}|Queued|5", $"{request("mailbox")}|{request("status")}|{request("badItemLimit")}")
-        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Running), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Queued), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+
+        ' The page offers suspend for a queued request and resume for a suspended or failed one.
+        ExchangeHelper.SuspendPSTJob(jobId)
+        Assert.Equal("Suspended|Suspended", $"{_panel.Servers().ListObjects("mailboxexportrequest").Single()("status")}|{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}")
+        ExchangeHelper.ResumePSTJob(jobId)
+        Dim requestId = $"{upn}\{Standalone.GetPSTRequestName(jobId)}"
+        _panel.Servers().ChangeObject("mailboxexportrequest", requestId, New JObject(New JProperty("status", "Failed"), New JProperty("failureMessage", "disk full")))
+        ExchangeJobHandler.ProcessJobs(jobId, True)
+        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Suspended), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+        ExchangeHelper.ResumePSTJob(jobId)
+        Assert.Equal("Queued|Queued", $"{_panel.Servers().FindObject("mailboxexportrequest", requestId)("status")}|{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}")
 
         ExchangeHelper.CancelPSTJob(jobId, "audit")
         Assert.Empty(_panel.Servers().ListObjects("mailboxexportrequest"))

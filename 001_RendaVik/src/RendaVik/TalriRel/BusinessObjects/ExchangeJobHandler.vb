@@ -113,7 +113,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
             Dim serverStatus As String = RemoteServer.RemoteServerClient.TextOf(request, "status")
             Select Case serverStatus.ToLowerInvariant()
                 Case "queued", "inprogress"
-                    DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, PSTStatus.Running, serverStatus)
+                    DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, CType([Enum].Parse(GetType(PSTStatus), serverStatus, True), PSTStatus), serverStatus)
                     DBCore.Exchange2007.Standalone.UpdateExchangeGroupJobStatus(Nothing, jobId, CInt(JobStatus.Running), "The request is " & serverStatus & ".")
                 Case "suspended"
                     DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, PSTStatus.Suspended, serverStatus)
@@ -125,7 +125,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                     DBCore.Exchange2007.Standalone.UpdateExchangeGroupJobStatus(Nothing, jobId, CInt(JobStatus.Completed), "The request completed" & If(withErrors, " with warnings.", "."))
                 Case Else
                     Dim reason As String = RemoteServer.RemoteServerClient.TextOf(request, "failureMessage")
-                    DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, PSTStatus.Completed_with_errors, serverStatus & " " & reason)
+                    DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, PSTStatus.Suspended, serverStatus & " " & reason)
                     DBCore.Exchange2007.Standalone.UpdateExchangeGroupJobStatus(Nothing, jobId, CInt(JobStatus.Failed), "The request " & serverStatus & ": " & reason)
             End Select
         End Sub

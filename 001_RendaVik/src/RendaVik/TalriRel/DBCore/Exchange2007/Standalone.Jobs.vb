@@ -94,7 +94,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' Makes the PST export (JobType 53) or import (63) request of a job on the mailbox's server (status
-        ''' Queued) and records it as Running. FilePath is where the PST file is written or read on the server.
+        ''' Queued) and records it as Queued. FilePath is where the PST file is written or read on the server.
         ''' </summary>
         Public Shared Sub NewMailboxPSTRequest(ByVal JobId As String, ByVal MailboxId As Integer, ByVal SGMemberId As Integer, ByVal JobType As Integer,
                                                ByVal UPN As String, ByVal FilePath As String, ByVal BadItemLimit As Integer)
@@ -108,7 +108,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
                 "VALUES (@JobId, @MailboxId, @SGMemberId, @JobType, @RequestName, @FilePath, @Status, @StatusComments)",
                 General.Param("@JobId", JobId), General.Param("@MailboxId", MailboxId), General.Param("@SGMemberId", SGMemberId),
                 General.Param("@JobType", JobType), General.Param("@RequestName", requestName), General.Param("@FilePath", FilePath),
-                General.Param("@Status", CInt(Constants.MailboxPSTJobStatus.Running)), General.Param("@StatusComments", "Queued"))
+                General.Param("@Status", CInt(Constants.MailboxPSTJobStatus.Queued)), General.Param("@StatusComments", "Queued"))
         End Sub
 
         ''' <summary>
@@ -146,17 +146,17 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' Resumes a job's suspended or failed PST export request on the server (queued again). Records it as
-        ''' Running.
+        ''' Queued.
         ''' </summary>
         Public Shared Sub ResumeMailboxExportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(53, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Running)
+            ChangePSTRequest(53, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
         End Sub
 
         ''' <summary>
         ''' Resumes a job's suspended or failed PST import request on the server, as ResumeMailboxExportRequest.
         ''' </summary>
         Public Shared Sub ResumeMailboxImportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(63, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Running)
+            ChangePSTRequest(63, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
         End Sub
 
         Private Shared Sub ChangePSTRequest(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String, ByVal NewStatus As String,
