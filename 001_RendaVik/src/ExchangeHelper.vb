@@ -2222,6 +2222,7 @@ Public Class ExchangeHelper
                 Row("Type") = [Enum].Parse(GetType(Constants.DistributionListType), Row("DistributionListType")).ToString.Replace("DistributionGroup", "")
                 Row("PrimaryEmail") = Row("PrimaryEmailAddress")
                 Row("Requireallsendersareauthenticated") = Row("RequireSenderAuthentication")
+                Row("ManagerEmails") = Row("ManagerUPN")
                 If Not IsDBNull(Row("ManagerEmails")) Then
                     If Not String.IsNullOrEmpty(CType(Row("ManagerEmails"), String)) Then
                         Dim str As String = ""

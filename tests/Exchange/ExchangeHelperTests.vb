@@ -6,7 +6,8 @@ Imports EM = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.Exchange
 
 ''' <summary>
 ''' Job C11: the Exchange pages' helpers (ExchangeHelper) on the organisation of ExchangeFixture: a mailbox's PST
-''' export job started then cancelled, and the check of aliases and forwarding against the accepted domains.
+''' export job started, suspended, resumed (also once failed) then cancelled, a mailbox's Outlook profile, the
+''' export of the distribution lists, and the check of aliases and forwarding against the accepted domains.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class ExchangeHelperTests
@@ -65,6 +66,15 @@ Public Class ExchangeHelperTests
         Dim folder = RendaVik.TalriRel.Utility.Utility.GetBaseFolderPath() & $"cache\temp\Setup-ola_{mailboxId}"
         Assert.True(IO.File.Exists(folder & ".zip"))
         Assert.Equal({"ola.prf", $"ola_{mailboxId}.reg", "readme.txt"}, IO.Directory.GetFiles(folder).Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
+    Public Sub DistributionListsAreExportedWithTheirManagers()
+        Dim rae = _panel.AddMailbox("rae")
+        Dim sam = _panel.AddMailbox("sam")
+        Assert.True(_panel.Service().CreateGroup(_panel.Contoso, New EM.DistributionList With {.DisplayName = "Desk", .EmailAddress = "desk@contoso.example", .ManagedBy = rae, .Members = {sam}}).ResponseStatus)
+        Dim row = ExchangeHelper.GetDataToExportDistributionList(_panel.Contoso).Select("DisplayName = 'Desk'").Single()
+        Assert.Equal($"{rae}|{sam}", $"{row("ManagerEmails")}|{row("MemberEmails")}")
     End Sub
 
     <Fact>

@@ -159,8 +159,9 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
 
         ''' <summary>
         ''' The groups of an organisation for the export: DistListName, PrimaryEmailAddress,
-        ''' DistributionListType, RequireSenderAuthentication, ManagerUPN, GroupMembers ("address×address" of
-        ''' each member, comma-separated) and EmailAddresses (the other addresses, comma-separated).
+        ''' DistributionListType, RequireSenderAuthentication, ManagerUPN ("address×address" of the manager, if any),
+        ''' GroupMembers ("address×address" of each member, comma-separated) and EmailAddresses (the other addresses,
+        ''' comma-separated).
         ''' </summary>
         Public Shared Function GetDistributionListForExport(ByVal OrganizationId As Integer) As DataTable
             Dim table As DataTable = General.FillTable(Nothing, "DistributionLists",
@@ -171,6 +172,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
             table.Columns.Add("EmailAddresses", GetType(String))
             For Each row As DataRow In table.Rows
                 Dim groupId As Integer = CInt(row("DistListId"))
+                If row("ManagerUPN").ToString().Length > 0 Then row("ManagerUPN") = row("ManagerUPN").ToString() & "×" & row("ManagerUPN").ToString()
                 Dim members As New List(Of String)
                 For Each member As DataRow In HMC40.GetDistributionListMembers(Nothing, groupId).Rows
                     members.Add(member("MemberEmail").ToString() & "×" & member("MemberEmail").ToString())
