@@ -6,7 +6,8 @@ Imports EM = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.Exchange
 
 ''' <summary>
 ''' Job C11: the Exchange pages' helpers (ExchangeHelper) on the organisation of ExchangeFixture: a mailbox's PST
-''' export job started then cancelled, and the check of aliases and forwarding against the accepted domains.
+''' export job started, suspended, resumed (also once failed) then cancelled, a mailbox's Outlook profile, the
+''' export of the distribution lists, and the check of aliases and forwarding against the accepted domains.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class ExchangeHelperTests
@@ -33,12 +34,47 @@ Public Class ExchangeHelperTests
         ExchangeJobHandler.ProcessJobs(jobId, True)
         Dim request = _panel.Servers().ListObjects("mailboxexportrequest").Single()
         Assert.Equal($"{upn}|Queued|5", $"{request("mailbox")}|{request("status")}|{request("badItemLimit")}")
-        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Running), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Queued), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+
+        ' The page offers suspend for a queued request and resume for a suspended or failed one.
+        ExchangeHelper.SuspendPSTJob(jobId)
+        Assert.Equal("Suspended|Suspended", $"{_panel.Servers().ListObjects("mailboxexportrequest").Single()("status")}|{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}")
+        ExchangeHelper.ResumePSTJob(jobId)
+        Dim requestId = $"{upn}\{Standalone.GetPSTRequestName(jobId)}"
+        _panel.Servers().ChangeObject("mailboxexportrequest", requestId, New JObject(New JProperty("status", "Failed"), New JProperty("failureMessage", "disk full")))
+        ExchangeJobHandler.ProcessJobs(jobId, True)
+        Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Suspended), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
+        ExchangeHelper.ResumePSTJob(jobId)
+        Assert.Equal("Queued|Queued", $"{_panel.Servers().FindObject("mailboxexportrequest", requestId)("status")}|{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}")
 
         ExchangeHelper.CancelPSTJob(jobId, "audit")
         Assert.Empty(_panel.Servers().ListObjects("mailboxexportrequest"))
         Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Cancelled), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
         Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.GroupOperationStatus.Completed), CInt(Standalone.GetJob(jobId).Rows(0)("StatusId")))
+    End Sub
+
+    <Fact>
+    Public Sub OutlookProfileOfAMailboxIsZipped()
+        ' A unit made by the panel, with an organisation and a mailbox in it.
+        Dim unit = _panel.Service().CreateOrganizationalUnit(New Hosting.SaaSHosting.OrganizationalUnitDetail With {.OrganizationName = "Contoso Desk", .CustomerId = 601, .UPNSuffix = "desk.contoso.example"})
+        Dim org = _panel.Service().AddExchangeOrganization(New EM.ExchangeOrganization With {.OrganizationName = "contoso-desk", .DefaultDomain = "desk.contoso.example", .HostedOrgId = CInt(unit.AssociatedKey)}, 1)
+        Dim upn = _panel.AddMailbox("ola", CInt(org.AssociatedKey), "desk.contoso.example")
+        Dim mailboxId = _panel.Service().GetMailboxListing(CInt(org.AssociatedKey), "", upn).Single().MailboxId.ToString()
+        Dim request As New WebRequest("Exchange/MailboxDetail.aspx")
+        ExchangeHelper.OutLookProfile(mailboxId, "2016", New System.Web.UI.Page(), "1", "1", "9")
+        Assert.Equal($"~/Cache/Temp/Setup-ola_{mailboxId}.zip", request.Session("fileUrl"))
+        Dim folder = RendaVik.TalriRel.Utility.Utility.GetBaseFolderPath() & $"cache\temp\Setup-ola_{mailboxId}"
+        Assert.True(IO.File.Exists(folder & ".zip"))
+        Assert.Equal({"ola.prf", $"ola_{mailboxId}.reg", "readme.txt"}, IO.Directory.GetFiles(folder).Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
+    Public Sub DistributionListsAreExportedWithTheirManagers()
+        Dim rae = _panel.AddMailbox("rae")
+        Dim sam = _panel.AddMailbox("sam")
+        Assert.True(_panel.Service().CreateGroup(_panel.Contoso, New EM.DistributionList With {.DisplayName = "Desk", .EmailAddress = "desk@contoso.example", .ManagedBy = rae, .Members = {sam}}).ResponseStatus)
+        Dim row = ExchangeHelper.GetDataToExportDistributionList(_panel.Contoso).Select("DisplayName = 'Desk'").Single()
+        Assert.Equal($"{rae}|{sam}", $"{row("ManagerEmails")}|{row("MemberEmails")}")
     End Sub
 
     <Fact>
