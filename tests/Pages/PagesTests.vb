@@ -73,6 +73,9 @@ Public Class PagesTests
         Dim customers = JArray.Parse(CStr(New TalriRelService().GetCustomers()))
         Assert.Equal({"-1", "21", "22", "23"}, customers.Select(Function(i) CStr(i("value"))))
         Assert.Equal("Ann Acme - Acme - 21", CStr(customers(1)("text")))
+        Dim types = JObject.Parse(CStr(New TalriRelService().GetProductTypes(True, True, True, True, True, "1", "0")))("items")
+        Assert.DoesNotContain(types, Function(i) i("text").Type = JTokenType.Null)
+        Assert.Equal("Hosted Exchange", CStr(types.Single(Function(i) CStr(i("value")) = "16")("text")))
 
         SignIn("-1")
         owners = JObject.Parse(CStr(New TalriRelService().GetOwners()))
