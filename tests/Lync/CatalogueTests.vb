@@ -14,6 +14,8 @@ Public Class CatalogueTests
     <Fact>
     Public Sub JobTextOfAnActionTypeHasItsParametersFilledIn()
         Assert.Equal("Update user <b>ann@<wbr>example.test</b>", Helper.GetO365CommandText(GroupActions.UpdateUser, "ann@example.test"))
+        Assert.Equal("Delete User <b>ann@<wbr>example.test</b> and mailbox?", Helper.GetO365CommandText(GroupActions.RemoveUser, "ann@example.test"))
+        Assert.Equal("Remove member(s) <b>ann@<wbr>example.test</b>?", Helper.GetO365CommandText(GroupActions.RemoveGroupMember, "ann@example.test"))
         Assert.Equal("Add Skype for Business User", Helper.GetCommandText(CStr(RendaVik.TalriRel.BusinessObjects.Constants.Scheduler_Lync_Add_User), 18, "ann×bob"))
         Assert.Equal(16, Helper.GetActionTypes("18").Count)
     End Sub
