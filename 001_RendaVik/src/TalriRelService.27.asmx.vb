@@ -301,11 +301,8 @@ Partial Public Class TalriRelService
                 objLead.LeadFirstName = Name.Split(" "c)(0)
 
                 Try
-                    ' Replace removes every occurrence of the first name and keeps the separator,
-                    ' so "Ann Lee Smith" gives " Lee Smith". If Name is empty or starts with a
-                    ' space, the first name is "", Replace throws, and the Catch sets an empty
-                    ' last name.
-                    objLead.LeadLastName = Name.Replace(objLead.LeadFirstName, "")
+                    ' The last name is what follows the first word: "Ann Lee Smith" gives "Lee Smith".
+                    objLead.LeadLastName = Name.Substring(objLead.LeadFirstName.Length).Trim()
                 Catch
                     objLead.LeadLastName = ""
                 End Try

@@ -65,8 +65,8 @@ Partial Public Class TalriRelService
                 Lead.LeadCity = City
                 Lead.LeadZIPPostalCode = Zip
                 Lead.LeadWebsite = Website
-                LeadDescription = "IP: " + IPCountry + "\n"
-                LeadDescription = LeadDescription + "VAT: " + VAT + "\n"
+                LeadDescription = "IP: " + IPCountry + vbLf
+                LeadDescription = LeadDescription + "VAT: " + VAT + vbLf
                 LeadDescription = LeadDescription + "Chamber Of Commerce: " + ChamberOfCommerce
                 Lead.LeadDescription = LeadDescription
                 Lead.LeadTypeId = 0

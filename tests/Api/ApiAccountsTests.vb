@@ -142,13 +142,23 @@ Public Class ApiAccountsTests
 
     <Fact>
     Public Sub ALeadIsCreatedAndReadBack()
-        Dim created = _db.Service().CreateLead("Eva Lead", "eva@example.test", "Eva BV", "+31 20 123", "Call me", "Cloud_PBX", ApiFixture.Login, ApiFixture.Password)
+        Dim created = _db.Service().CreateLead("Eva Evanson", "eva@example.test", "Eva BV", "+31 20 123", "Call me", "Cloud_PBX", ApiFixture.Login, ApiFixture.Password)
         Assert.True(created.ResponseStatus, created.ResponseMessage)
+        Assert.Equal("Evanson", _db.Scalar("SELECT LeadLastName FROM HB_tblLeads WHERE LeadEmail = N'eva@example.test'"))
         _db.Service().GetLead("eva@example.test", "cloud pbx", ApiFixture.Login, ApiFixture.Password)
         Dim lead = Newtonsoft.Json.Linq.JObject.Parse(_db.Request.ResponseText())
         Assert.False(CBool(lead("IsCloudPBXPaid")))
         Assert.Equal(ResponseCodes.API_Error_InvalidAuthenticationHeader,
                      _db.Service().CreateLead("X", "x@example.test", "", "", "", "", ApiFixture.Login, "wrong").ResponseCode)
+    End Sub
+
+    <Fact>
+    Public Sub ATeamsSignupLeadKeepsItsDetailsOnLinesOfTheirOwn()
+        Dim created = _db.Service().CreateTeamsSignupLead("Tom", "Teams", "tom@example.test", "+31 20 456", "Tom BV", "Main St 1", "", "Utrecht", "3511",
+                                                          "tom.example", "NL123", "CC9", "NL", "Teams", ApiFixture.Login, ApiFixture.Password)
+        Assert.True(created.ResponseStatus, created.ResponseMessage)
+        Assert.Equal("IP: NL" & vbLf & "VAT: NL123" & vbLf & "Chamber Of Commerce: CC9",
+                     _db.Scalar("SELECT LeadDescription FROM HB_tblLeads WHERE LeadEmail = N'tom@example.test'"))
     End Sub
 
 End Class
