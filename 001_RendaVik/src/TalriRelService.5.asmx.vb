@@ -296,9 +296,22 @@ Partial Public Class TalriRelService
         Return InPageScriptMethodExecutor.Execute(Function()
                                                       SetThreadCulture()
 
+                                                      Dim container As New JObject()
+                                                      Dim itemsArray As New JArray()
                                                       Dim timeZones As SqlDataReader
                                                       timeZones = SystemSettings.GetTimeZones()
+                                                      While timeZones.Read()
+                                                          itemsArray.Add(New JObject(New JProperty("text", timeZones("TimeZoneTime")), New JProperty("value", timeZones("TimeZone"))))
+                                                      End While
+                                                      timeZones.Close()
 
+                                                      Using customer As SqlDataReader = Clients.GetCustomerByCustomerId(customerId)
+                                                          customer.Read()
+                                                          container.Add(New JProperty("initialValue", customer("TimeZone")))
+                                                      End Using
+                                                      container.Add(New JProperty("show", True))
+                                                      container.Add(New JProperty("items", itemsArray))
+                                                      Return JsonConvert.SerializeObject(container)
                                                   End Function)
 
     End Function
@@ -350,6 +363,7 @@ Partial Public Class TalriRelService
                 gridColumns.Add(New Vue.GridColumn With {.Key = "whmcs_userid", .Title = Resources.Content.USM0159, .CssClass = "col-xs-1 hidden-xs"}) 'WHMCS User ID
                 gridColumns.Add(New Vue.GridColumn With {.Key = "name", .Title = Resources.Content.GN000170, .CssClass = "col-sm-2 col-xs-3"}) 'Client Name
                 gridColumns.Add(New Vue.GridColumn With {.Key = "custcompanyname", .Title = Resources.Content.GN00001077, .CssClass = "col-sm-2 col-xs-3"}) 'CustomerCompanyName
+                vueGrid.schema.Columns = gridColumns
 
                 Return Helper.ParseToCamelCaseJSON(vueGrid)
             End Function)

@@ -31,11 +31,12 @@ Namespace RendaVik.TalriRel.DBCore
 
         ''' <summary>
         ''' The active companies, one row each by id: CompanyID, CompanyName, FirstName and LastName (the
-        ''' company's contact) and ResellerType. Company 1, the provider, is the first row.
+        ''' company's contact) and ResellerType (true for company 1: the provider, the first row, is no
+        ''' commission-based reseller, and the owner lists that leave those out keep it).
         ''' </summary>
         Public Shared Function GetOwners() As SqlDataReader
             Return General.ExecuteReader(Nothing,
-                "SELECT CompanyId AS CompanyID, CompanyName, FirstName, LastName, ResellerType " &
+                "SELECT CompanyId AS CompanyID, CompanyName, FirstName, LastName, CAST(CASE WHEN CompanyId = 1 THEN 1 ELSE ResellerType END AS BIT) AS ResellerType " &
                 "FROM HB_tblCompanies WHERE IsActive = @IsActive ORDER BY CompanyId",
                 General.Param("@IsActive", True))
         End Function
