@@ -12,8 +12,9 @@ Public Class O365SvcTests
     Public Sub New(panel As PanelFixture)
         panel.Execute("DELETE FROM HB_tblO365SyncedUsers; DELETE FROM HB_tblO365SyncedMailboxes")
         panel.Execute("INSERT INTO HB_tblO365SyncedUsers (O365HostingId, ObjectId, MemberOf) VALUES (4, N'u-1', N'[""Sales"",""Staff""]')")
-        panel.Execute("INSERT INTO HB_tblO365SyncedMailboxes (O365HostingId, ObjectId, MailboxDelegates) " &
-                      "VALUES (4, N'u-1', N'[{""Identity"":""bo@acme.example"",""ObjectId"":""8a1c1b1e-0000-4000-8000-000000000001"",""DelegateType"":1}]')")
+        panel.Execute("INSERT INTO HB_tblO365SyncedMailboxes (O365HostingId, ObjectId, MailboxDelegates, CalendarPermissions) " &
+                      "VALUES (4, N'u-1', N'[{""Identity"":""bo@acme.example"",""ObjectId"":""8a1c1b1e-0000-4000-8000-000000000001"",""DelegateType"":1}]', " &
+                      "N'{""DefaultAccessRight"":""AvailabilityOnly"",""UserAccessRights"":{""bo@acme.example"":""Editor""}}')")
     End Sub
 
     ''' <summary>The parameters a page of the session writes: session id, tenant record, (unused), object id, delegate type.</summary>
@@ -27,6 +28,9 @@ Public Class O365SvcTests
         Dim svc As New O365Svc()
         Assert.Equal({"Sales", "Staff"}, svc.GetUserMemberShipInfo(Parameters(request.Session.SessionID)))
         Assert.Equal({"bo@acme.example|8a1c1b1e-0000-4000-8000-000000000001"}, svc.GetMailboxDelegates(Parameters(request.Session.SessionID)))
+        Dim calendar = Newtonsoft.Json.Linq.JObject.Parse(Utility.Decrypt(svc.GetMailboxCalendarPermission(Parameters(request.Session.SessionID))))
+        Assert.Equal("AvailabilityOnly", CStr(calendar("DefaultAccessRight")))
+        Assert.Equal("Editor", CStr(calendar("UserAccessRights").Single()("Value")))
     End Sub
 
     <Theory>

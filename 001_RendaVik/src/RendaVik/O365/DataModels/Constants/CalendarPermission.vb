@@ -4,7 +4,6 @@ Namespace RendaVik.O365.DataModels.Constants
     ''' Who may do what in the calendar of a Microsoft 365 mailbox: the access right of everyone in the
     ''' organisation (the "Default" entry) and of each user given one.
     ''' </summary>
-    <Serializable()>
     Public Class CalendarPermission
 
         ''' <summary>
