@@ -42,7 +42,7 @@ Partial Public Class Helper
                         actionName = Resources.Content.strSetUserRoles
                     Case GroupActions.SetUserSignInStatus
                         actionName = Resources.Content.strSetUserSignInStatus
-                    Case GroupActions.ResetUserPassword
+                    Case GroupActions.SetUserPassword
                         actionName = Resources.Content.strSetUserPassword
                     Case GroupActions.SetUserLicenses
                         actionName = Resources.Content.strSetUserLicenses
@@ -56,21 +56,21 @@ Partial Public Class Helper
                         actionName = Resources.Content.strAddMailbox
                     Case GroupActions.SetMailboxSettings
                         actionName = Resources.Content.strSetMailboxSettings
-                    Case GroupActions.SetMailboxSettingsArchivingSettings
+                    Case GroupActions.SetArchiveEnabledDisable
                         ' This member maps to the enable/disable archive text, while
                         ' SetArchivingSettings further down uses a different resource.
                         actionName = Resources.Content.strSetArchiveEnabledDisable
                     Case GroupActions.SetMailboxArchiveQuota
                         actionName = Resources.Content.strSetMailboxArchiveQuota
-                    Case GroupActions.SetMailboxCASMailboxSettings
+                    Case GroupActions.SetCASMailboxSettings
                         actionName = Resources.Content.strSetCASMailboxSettings
                     Case GroupActions.SetMailboxRegionalSettings
                         actionName = Resources.Content.strSetMailboxRegionalSettings
                     Case GroupActions.SetMailboxDelegates
                         actionName = Resources.Content.strSetMailboxDelegates
-                    Case GroupActions.SetResourceMailboxBookingOptions
+                    Case GroupActions.SetBookingOptions
                         actionName = Resources.Content.strSetBookingOptions
-                    Case GroupActions.SyncTenant
+                    Case GroupActions.SynchronizeTenantDomainsLicensesPoliciesAndRoles
                         actionName = Resources.Content.strSyncTenantDomainsLicensesPoliciesAndRoles
                     Case GroupActions.AddGroup
                         actionName = Resources.Content.strAddGroup
@@ -90,25 +90,25 @@ Partial Public Class Helper
                         actionName = Resources.Content.strSetGroupDelegation
                     Case GroupActions.SetGroupEmailOptions
                         actionName = Resources.Content.strSetGroupEmailOptions
-                    Case GroupActions.SyncTenantLicenses
+                    Case GroupActions.SynchronizeTenantLicenses
                         actionName = Resources.Content.strSyncTenantLicenses
-                    Case GroupActions.SyncUsersFromBackend
+                    Case GroupActions.SynchronizeUsersFromBackend
                         actionName = Resources.Content.strSyncUsersFromBackend
-                    Case GroupActions.SyncUserFromO365
+                    Case GroupActions.SynchronizeUserFromO365
                         actionName = Resources.Content.strSyncUserFromO365
-                    Case GroupActions.SyncMailboxesFromBackend
+                    Case GroupActions.SynchronizeMailboxesFromBackend
                         actionName = Resources.Content.strSyncMailboxesFromBackend
-                    Case GroupActions.SyncContactsFromBackend
+                    Case GroupActions.SynchronizeContactsFromBackend
                         actionName = Resources.Content.strSyncContactsFromBackend
-                    Case GroupActions.SyncGroupsFromBackend
+                    Case GroupActions.SynchronizeGroupsFromBackend
                         actionName = Resources.Content.strSyncGroupsFromBackend
                     Case GroupActions.SetMailboxUMSettings
                         actionName = Resources.Content.strSetMailboxUMSettings
-                    Case GroupActions.SyncMailboxes
+                    Case GroupActions.SynchronizeMailboxesFromBackend
                         actionName = Resources.Content.strSyncMailbox
                     Case GroupActions.RemoveMailbox
                         actionName = Resources.Content.strRemoveMailbox
-                    Case GroupActions.SyncSfBUserFromBackend
+                    Case GroupActions.SynchronizeSfBUser
                         actionName = Resources.Content.strSyncSfBUser
                     Case GroupActions.SetSfBUserSettings
                         actionName = Resources.Content.strSetSfBUserSettings
@@ -116,14 +116,14 @@ Partial Public Class Helper
                         actionName = Resources.Content.strAddGroupMember
                     Case GroupActions.RemoveGroupMember
                         actionName = Resources.Content.strRemoveGroupMember
-                    Case GroupActions.DeleteGroup
+                    Case GroupActions.BulkDeleteGroup
                         ' Unlike the cases above, these resource keys do not start with "str".
                         actionName = Resources.Content.BulkDeleteGroupJobText
                     Case GroupActions.UserMemberOf
                         actionName = Resources.Content.UserMemberOf
                     Case GroupActions.RemoveContact
                         actionName = Resources.Content.RemoveContact
-                    Case GroupActions.SyncSfbUsersFromBackend
+                    Case GroupActions.SynchronizeSfBUsersFromBackend
                         actionName = Resources.Content.SyncSFBUsersFromBackend
                     Case GroupActions.SetMailboxAutomaticReply
                         actionName = Resources.Content.SetMailboxAutomaticReply
@@ -131,46 +131,46 @@ Partial Public Class Helper
                         actionName = Resources.Content.SetMailboxCalendarPermission
                     Case GroupActions.RemoveMailboxCalendarPermission
                         actionName = Resources.Content.RemoveMailboxCalendarPermission
-                    Case GroupActions.SetUsersAutoReplySettings
+                    Case GroupActions.UserGroupOperationAutoReplySettings
                         ' These resource strings contain a "{0}" slot that is filled elsewhere.
                         ' Blanking it gives a name with no target, though any spacing or
                         ' punctuation around the slot stays in the text.
                         actionName = Resources.Content.StrUserGroupOperationAutoReplySettings.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUsersCalendarPermissions
+                    Case GroupActions.UserGroupOperationCalendarPermissions
                         actionName = Resources.Content.StrUserGroupOperationCalendarPermissions.Replace("{0}", String.Empty)
-                    Case GroupActions.AddEmailAlias
+                    Case GroupActions.UserGroupOperationAddEmailAliases
                         actionName = Resources.Content.StrUserGroupOperationAddEmailAliases.Replace("{0}", String.Empty)
-                    Case GroupActions.SetMailboxForwarding
+                    Case GroupActions.UserGroupOperationSetEmailForwarding
                         actionName = Resources.Content.StrUserGroupOperationSetEmailForwarding.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUsersGeneralInfo
+                    Case GroupActions.UserGroupOperationSetGeneralInfo
                         actionName = Resources.Content.StrUserGroupOperationSetGeneralInfo.Replace("{0}", String.Empty)
-                    Case GroupActions.SetMailboxPermission
+                    Case GroupActions.UserGroupOperationGrantPermissions
                         actionName = Resources.Content.StrUserGroupOperationGrantPermissions.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUserGroupMembership
+                    Case GroupActions.UserGroupOperationSetGroupMembership
                         actionName = Resources.Content.StrUserGroupOperationSetGroupMembership.Replace("{0}", String.Empty)
-                    Case GroupActions.SetMailboxLitigationHold
+                    Case GroupActions.UserGroupOperationSetLitigationHold
                         actionName = Resources.Content.StrUserGroupOperationSetLitigationHold.Replace("{0}", String.Empty)
-                    Case GroupActions.SetMailboxGeneralSettings
+                    Case GroupActions.UserGroupOperationMailboxGeneralSettings
                         actionName = Resources.Content.StrUserGroupOperationMailboxGeneralSettings.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUserPermissionsAndLicences
+                    Case GroupActions.UserGroupOperationSetPermissionsAndLicenses
                         actionName = Resources.Content.StrUserGroupOperationSetPermissionsAndLicenses.Replace("{0}", String.Empty)
-                    Case GroupActions.RemoveMailboxPermission
+                    Case GroupActions.UserGroupOperationRemovePermissions
                         actionName = Resources.Content.StrUserGroupOperationRemovePermissions.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUsersUMSettings
+                    Case GroupActions.UserGroupOperationUnifiedMessaging
                         actionName = Resources.Content.StrUserGroupOperationUnifiedMessaging.Replace("{0}", String.Empty)
-                    Case GroupActions.SetArchivingSettings
+                    Case GroupActions.UserGroupOperationArchiveSettings
                         actionName = Resources.Content.StrUserGroupOperationArchiveSettings.Replace("{0}", String.Empty)
-                    Case GroupActions.UpdatePasswordToUserParameter
+                    Case GroupActions.UserGroupOperationUpdatePassword
                         actionName = Resources.Content.strUserGroupOperationUpdatePassword.Replace("{0}", String.Empty)
-                    Case GroupActions.UpdateUserParameter
+                    Case GroupActions.UpdateUser
                         actionName = Resources.Content.StrUpdateUser.Replace("{0}", String.Empty)
-                    Case GroupActions.UpdatePasswordToUserParameterNever
+                    Case GroupActions.SetPasswordNeverExpires
                         actionName = Resources.Content.StrSetPasswordNeverExpires.Replace("{0}", String.Empty)
-                    Case GroupActions.SyncTenantLicencesWithDelay
+                    Case GroupActions.SynchronizeTenantLicensesWithDelay
                         actionName = Resources.Content.strSyncTenantLicensesWithDelay.Replace("{0}", String.Empty)
                     Case GroupActions.AddTenantDomain
                         actionName = Resources.Content.strAddTenantDomain.Replace("{0}", String.Empty)
-                    Case GroupActions.SetUserPolicy
+                    Case GroupActions.UpdateSfBUserPolicies
                         actionName = Resources.Content.StrUpdateSfBUserPolicies.Replace("{0}", String.Empty)
                     ' Members without a case show their raw enum name. A new GroupActions member
                     ' therefore appears here untranslated until a case is added for it.

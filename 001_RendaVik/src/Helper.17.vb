@@ -36,91 +36,91 @@ Partial Public Class Helper
                 Select Case ActionTypeId
                     Case RendaVik.O365.DataModels.Constants.GroupActions.AddUser
                         Text = Resources.Content.strAddUser
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateUserGeneralInfo
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetUserGeneralDetails
                         Text = Resources.Content.strSetUserGeneralDetails
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateUserRoles
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetUserRoles
                         Text = Resources.Content.strSetUserRoles
                     Case RendaVik.O365.DataModels.Constants.GroupActions.SetUserSignInStatus
                         Text = Resources.Content.strSetUserSignInStatus
                     Case RendaVik.O365.DataModels.Constants.GroupActions.SetUserPassword
                         Text = Resources.Content.strSetUserPassword
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateUserLicenses
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetUserLicenses
                         Text = Resources.Content.strSetUserLicenses
                     Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveUser
                         Text = Resources.Content.strRemoveUser
                     Case RendaVik.O365.DataModels.Constants.GroupActions.PurgeRemovedUser
                         Text = Resources.Content.strPurgeRemovedUser
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.RestoreRemovedUser
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.RestoreUser
                         Text = Resources.Content.strRestoreUser
                     Case RendaVik.O365.DataModels.Constants.GroupActions.AddMailbox
                         Text = Resources.Content.strAddMailbox
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailbox
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxSettings
                         Text = Resources.Content.strSetMailboxSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxArchive
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetArchiveEnabledDisable
                         Text = Resources.Content.strSetArchiveEnabledDisable
                     Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxArchiveQuota
                         Text = Resources.Content.strSetMailboxArchiveQuota
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailboxCAS
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetCASMailboxSettings
                         Text = Resources.Content.strSetCASMailboxSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailboxRegional
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxRegionalSettings
                         Text = Resources.Content.strSetMailboxRegionalSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailboxDelegates
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxDelegates
                         Text = Resources.Content.strSetMailboxDelegates
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailboxBooking
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetBookingOptions
                         Text = Resources.Content.strSetBookingOptions
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncTennant
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeTenantDomainsLicensesPoliciesAndRoles
                         Text = Resources.Content.strSyncTenantDomainsLicensesPoliciesAndRoles
                     Case RendaVik.O365.DataModels.Constants.GroupActions.AddGroup
                         Text = Resources.Content.strAddGroup
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupGeneral
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupGeneralSettings
                         Text = Resources.Content.strSetGroupGeneralSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupMembers
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupMembers
                         Text = Resources.Content.strSetGroupMembers
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateTeamMembers
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetTeamMembers
                         Text = Resources.Content.StrSetTeamMembers
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupOwners
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupOwners
                         Text = Resources.Content.strSetGroupOwners
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupMailDelivery
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupMailDeliverySettings
                         Text = Resources.Content.strSetGroupMailDeliverySettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupMessageApproval
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupMessageApprovalSettings
                         Text = Resources.Content.strSetGroupMessageApprovalSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupDelegation
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupDelegation
                         Text = Resources.Content.strSetGroupDelegation
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateGroupEmailOptions
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetGroupEmailOptions
                         Text = Resources.Content.strSetGroupEmailOptions
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncTennantLicenses
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeTenantLicenses
                         Text = Resources.Content.strSyncTenantLicenses
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncUsers
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeUsersFromBackend
                         Text = Resources.Content.strSyncUsersFromBackend
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncUser
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeUserFromO365
                         Text = Resources.Content.strSyncUserFromO365
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncMailboxes
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeMailboxesFromBackend
                         Text = Resources.Content.strSyncMailboxesFromBackend
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncContacts
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeContactsFromBackend
                         Text = Resources.Content.strSyncContactsFromBackend
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncGroups
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeGroupsFromBackend
                         Text = Resources.Content.strSyncGroupsFromBackend
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateMailboxUM
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxUMSettings
                         Text = Resources.Content.strSetMailboxUMSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncMailbox
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeMailbox
                         Text = Resources.Content.strSyncMailbox
                     Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveMailbox
                         Text = Resources.Content.strRemoveMailbox
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncSfBUser
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeSfBUser
                         Text = Resources.Content.strSyncSfBUser
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateSfBUser
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetSfBUserSettings
                         Text = Resources.Content.strSetSfBUserSettings
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.AddUserGroupMember
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.AddGroupMember
                         Text = Resources.Content.strAddGroupMember
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveUserGroupMember
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveGroupMember
                         Text = Resources.Content.strRemoveGroupMember
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.BulkDeleteGroups
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.BulkDeleteGroup
                         Text = Resources.Content.BulkDeleteGroupJobText
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncUserMemberOf
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserMemberOf
                         Text = Resources.Content.UserMemberOf
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveContacts
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveContact
                         Text = Resources.Content.RemoveContact
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncSfBUsers
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeSfBUsersFromBackend
                         Text = Resources.Content.SyncSFBUsersFromBackend
                     Case RendaVik.O365.DataModels.Constants.GroupActions.SetMailboxAutomaticReply
                         Text = Resources.Content.SetMailboxAutomaticReply
@@ -128,42 +128,42 @@ Partial Public Class Helper
                         Text = Resources.Content.SetMailboxCalendarPermission
                     Case RendaVik.O365.DataModels.Constants.GroupActions.RemoveMailboxCalendarPermission
                         Text = Resources.Content.RemoveMailboxCalendarPermission
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserAutomaticReply
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationAutoReplySettings
                         ' These templates carry a {0} slot for a name. The slot is removed so the
                         ' text compared is the bare template. A caller's text only matches if it
                         ' was built the same way, with nothing put into the slot.
                         Text = Resources.Content.StrUserGroupOperationAutoReplySettings.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserCalendarPermissions
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationCalendarPermissions
                         Text = Resources.Content.StrUserGroupOperationCalendarPermissions.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserAddEmailAliases
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationAddEmailAliases
                         Text = Resources.Content.StrUserGroupOperationAddEmailAliases.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetEmailForwarding
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationSetEmailForwarding
                         Text = Resources.Content.StrUserGroupOperationSetEmailForwarding.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetGeneralInfo
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationSetGeneralInfo
                         Text = Resources.Content.StrUserGroupOperationSetGeneralInfo.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserGrantPermissions
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationGrantPermissions
                         Text = Resources.Content.StrUserGroupOperationGrantPermissions.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetGroupMembership
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationSetGroupMembership
                         Text = Resources.Content.StrUserGroupOperationSetGroupMembership.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetLitigationHold
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationSetLitigationHold
                         Text = Resources.Content.StrUserGroupOperationSetLitigationHold.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserMailboxGeneralSettings
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationMailboxGeneralSettings
                         Text = Resources.Content.StrUserGroupOperationMailboxGeneralSettings.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetPermissionsAndLicenses
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationSetPermissionsAndLicenses
                         Text = Resources.Content.StrUserGroupOperationSetPermissionsAndLicenses.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserRemovePermissions
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationRemovePermissions
                         Text = Resources.Content.StrUserGroupOperationRemovePermissions.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserUnifiedMessaging
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationUnifiedMessaging
                         Text = Resources.Content.StrUserGroupOperationUnifiedMessaging.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserArchiveSettings
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationArchiveSettings
                         Text = Resources.Content.StrUserGroupOperationArchiveSettings.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangeUserGroupPassword
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UserGroupOperationUpdatePassword
                         Text = Resources.Content.strUserGroupOperationUpdatePassword.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserUpdateUser
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.UpdateUser
                         Text = Resources.Content.StrUpdateUser.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.ChangePasswordUserSetPasswordNeverExpires
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SetPasswordNeverExpires
                         Text = Resources.Content.StrSetPasswordNeverExpires.Replace("{0}", String.Empty)
-                    Case RendaVik.O365.DataModels.Constants.GroupActions.SyncTennantLicensesWithDelay
+                    Case RendaVik.O365.DataModels.Constants.GroupActions.SynchronizeTenantLicensesWithDelay
                         Text = Resources.Content.strSyncTenantLicensesWithDelay.Replace("{0}", String.Empty)
                     Case RendaVik.O365.DataModels.Constants.GroupActions.AddTenantDomain
                         Text = Resources.Content.strAddTenantDomain.Replace("{0}", String.Empty)

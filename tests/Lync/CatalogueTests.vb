@@ -21,6 +21,15 @@ Public Class CatalogueTests
     End Sub
 
     <Fact>
+    Public Sub Office365ActionListsNameEachActionOnce()
+        Dim actions = Helper.GetOffice365GroupActionTypes()
+        Assert.Equal(actions.Count, actions.Select(Function(a) a.Value).Distinct().Count())
+        Assert.Single(actions, Function(a) a.Value = CStr(CInt(GroupActions.SetArchiveEnabledDisable)))
+        Dim names = Helper.GetOffice365GroupActionTypeslstOfString()
+        Assert.Equal(names.Count, names.Distinct().Count())
+    End Sub
+
+    <Fact>
     Public Sub UnknownActionTypeHasNoText()
         Assert.Equal("Resource string for 9999 is not found", Assert.Throws(Of Exception)(Function() Helper.GetO365CommandText(CType(9999, GroupActions), "x")).Message)
         Assert.Equal("", Helper.GetCommandText("99", 18, "x"))
