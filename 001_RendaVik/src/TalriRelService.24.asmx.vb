@@ -335,7 +335,7 @@ Partial Public Class TalriRelService
                                 'to ensure proper association of addons subscription to respective new hosting,
                                 'in case hosting signup is NOT re-signup, user action buy more addons on existing hosting would not cross this condition
 
-                                Dim dt As DataTable = DBCore.AddOns.GetSoldAddOnsOfSubscription(SubsId, MPType)
+                                Dim dt As DataTable = DBCore.AddOns.GetAccountAddOns(MPType, SubsId)
                                 ' Only an uncancelled purchase of the same addon type for the same
                                 ' customer counts as existing; the first such row is used.
                                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then

@@ -123,7 +123,7 @@ Namespace RendaVik.TalriRel.DBCore
         ''' The add-ons sold on a subscription of the package type, cancelled ones too, by SoldAddOnId: every
         ''' column of HB_tblSoldAddOns with the add-on type's AddOnTypeName, Description and PackageTypeId.
         ''' </summary>
-        Public Shared Function GetSoldAddOnsOfSubscription(ByVal SubscriptionId As Integer, ByVal PackageTypeId As Integer) As DataTable
+        Public Shared Function GetAccountAddOns(ByVal PackageTypeId As Integer, ByVal SubscriptionId As Integer) As DataTable
             Return General.FillTable(Nothing, "SoldAddOns",
                 "SELECT sa.*, t.AddOnTypeName, t.Description, t.PackageTypeId FROM HB_tblSoldAddOns sa " &
                 "INNER JOIN HB_tblAddOnTypes t ON t.AddOnTypeId = sa.AddOnTypeId " &

@@ -137,7 +137,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' </summary>
         Public Shared Function GetSubscriptionAddons(ByVal PackageType As Integer, ByVal HostingId As Integer) As List(Of AddOnInfo)
             Dim addOns As New List(Of AddOnInfo)
-            For Each row As DataRow In DBCore.AddOns.GetSoldAddOnsOfSubscription(HostingId, PackageType).Rows
+            For Each row As DataRow In DBCore.AddOns.GetAccountAddOns(PackageType, HostingId).Rows
                 addOns.Add(ToAddOnInfo(row))
             Next
             Return addOns
