@@ -19,12 +19,6 @@ Imports System.Net
 
     Partial Public Class TalriRelService
         Inherits System.Web.Services.WebService
-        ''' <summary>
-        ''' ASMX fills this field from the incoming SOAP header because each method's
-        ''' SoapHeader("MPHeader") attribute names it. Renaming the field without changing every
-        ''' attribute breaks that binding.
-        ''' </summary>
-
 #Region " API For WHMCS "
 
         <WebMethod(EnableSession:=True, Description:="Web Method to get List of Service Plans defined for current company and service type")>

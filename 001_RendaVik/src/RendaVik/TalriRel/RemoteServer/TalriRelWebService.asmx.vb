@@ -23,11 +23,6 @@ Partial Public Class TalriRelService
 	Inherits System.Web.Services.WebService
 
     ''' <summary>
-    ''' ASP.NET fills this from the SOAP header named "MPHeader" on each request. It stays Nothing
-    ''' when the caller sends no header, so every method checks it before calling Validate.
-    ''' </summary>
-
-    ''' <summary>
     ''' Builds a contact from key/value pairs and only validates it; nothing is saved. Returns
     ''' Nothing when the contact is valid, a one-element array with the message when it is not, and
     ''' the InvalidAPIStatus code when authentication fails.

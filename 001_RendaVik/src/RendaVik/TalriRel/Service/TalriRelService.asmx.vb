@@ -12,11 +12,6 @@ Imports Utility = RendaVik.TalriRel.Utility
   Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
-    ''' <summary>
-    ''' Filled from the SOAP header of each call. The SoapHeader attributes bind to this member by
-    ''' name, so renaming it breaks them. It is Nothing when the client sends no header.
-    ''' </summary>
-
 #Region " Platform Setup - Skype4B"
 
 #Region "    Username LYnc  "

@@ -21,12 +21,6 @@ Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.Auth
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
-    ''' <summary>
-    ''' ASMX fills this field from the incoming SOAP header named "MPHeader" because of the
-    ''' SoapHeader attribute on each method. It stays Nothing when a request carries no such header,
-    ''' so every method checks for Nothing before it calls Validate.
-    ''' </summary>
-
 #Region "SaaS Web Methods"
 
 #Region "Hosting"

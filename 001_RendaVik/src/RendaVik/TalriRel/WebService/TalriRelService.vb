@@ -12,11 +12,6 @@ Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.Auth
 Partial Class TalriRelService
     Inherits System.Web.Services.WebService
 
-    ''' <summary>
-    ''' Filled from the SOAP header by name. The member name in each SoapHeader attribute must stay
-    ''' "MPHeader".
-    ''' </summary>
-
 #Region "WHMCS Addon"
 
 #Region "Subscribe Addon into TalriRel Hosting service request"

@@ -15,12 +15,6 @@ Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.Auth
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService
 
-    ''' <summary>
-    ''' Filled from the client's SOAP header on each call and left Nothing when the header is
-    ''' omitted, so every method tests it for Nothing before reading CompanyId, EmployeeId or
-    ''' UserName.
-    ''' </summary>
-
 
     ''' <summary>
     ''' Never throws to the client: every outcome, including authentication failure, comes back as a
