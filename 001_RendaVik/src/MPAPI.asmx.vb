@@ -23,7 +23,6 @@ Imports RendaVik.TalriRel.DataModels.Hosting
 Imports RendaVik.TalriRel.RemoteServer
 Imports RendaVik.TalriRel.Utility
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports RendaVik.O365.DataModels
 
 Partial Public Class TalriRelService

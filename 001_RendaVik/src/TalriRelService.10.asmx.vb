@@ -16,7 +16,6 @@ Imports System.Web
 Imports System.Web.Script.Serialization
 Imports computils_clientv2
 Imports Google.Authenticator
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -3,7 +3,6 @@ Imports System.Web.Services.Protocols
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Extensions
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -21,7 +21,6 @@ Imports BusinessObjects.Provisioning
 Imports RendaVik.TalriRel.RemoteServer
 Imports BusinessObjects.Provisioning.Billing
 Imports RendaVik.TalriRel.DataModels
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Imports BusinessObjects.Authentication
 Imports Fido2NetLib

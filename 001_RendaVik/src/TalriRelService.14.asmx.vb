@@ -25,7 +25,6 @@ Imports Newtonsoft.Json.Linq
 Imports System.Web.Compilation
 Imports RendaVik.O365.DataModels
 Imports RendaVik.TalriRel.BusinessObjects.O365.CSP
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports System.Transactions
 Imports BusinessObjects.O365.DNS
 Imports RendaVik.O365.DataModels.Entities.DNS

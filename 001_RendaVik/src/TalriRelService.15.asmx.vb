@@ -21,7 +21,6 @@ Imports BusinessObjects
 Imports BusinessObjects.Constants
 Imports RendaVik.TalriRel.BusinessObjects.O365
 Imports TalriRel = RendaVik.TalriRel
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -12,7 +12,6 @@ Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.Utility.Constants
 Imports System.Data.SqlClient
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
 	Inherits System.Web.Services.WebService

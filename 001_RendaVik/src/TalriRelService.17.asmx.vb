@@ -11,7 +11,6 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports RendaVik.TalriRel.RemoteServer.RemoteServerModels
 Imports System.Web.UI
 Imports Resources
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
 Imports ServiceHostingBase = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceHostingBase
 

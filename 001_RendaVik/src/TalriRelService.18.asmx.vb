@@ -2,7 +2,6 @@ Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -3,7 +3,6 @@ Imports System.Web.Services.Protocols
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports RendaVik.TalriRel.DBCore
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 
 Partial Public Class TalriRelService

@@ -17,7 +17,6 @@ Imports System.Web.Services.WebServiceAttribute
 Imports System.Web.Services.WebServiceBindingAttribute
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports BusinessObjects.Microsoft365.RootComponents
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports Utility = RendaVik.TalriRel.Utility
 
 Partial Public Class TalriRelService

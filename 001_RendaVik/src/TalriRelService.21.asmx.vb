@@ -21,7 +21,6 @@ Imports System.Web.Configuration
 Imports RendaVik.TalriRel.Utility
 Imports BusinessObjects
 Imports RendaVik.TalriRel.BusinessObjects.Constants
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits WebService

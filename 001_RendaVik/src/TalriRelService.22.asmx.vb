@@ -10,7 +10,6 @@ Imports RendaVik.TalriRel.Utility
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.ExchangeManagement
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports Utility = RendaVik.TalriRel.Utility
 
 Partial Public Class TalriRelService

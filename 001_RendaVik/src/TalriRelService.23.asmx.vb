@@ -4,7 +4,6 @@ Imports System.Web.Services.Protocols
 Imports RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

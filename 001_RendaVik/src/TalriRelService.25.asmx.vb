@@ -10,7 +10,6 @@ Imports RendaVik.TalriRel.Utility
 Imports O365Admin = RendaVik.O365.DataModels.Admin
 Imports System.Xml
 Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -18,7 +18,6 @@ Imports System.Web.Script.Services
 Imports Newtonsoft.Json.Linq
 Imports Newtonsoft.Json
 Imports RendaVik.TalriRel.DBCore
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

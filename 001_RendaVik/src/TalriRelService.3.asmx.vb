@@ -13,7 +13,6 @@ Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DataModels
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports OCS = RendaVik.TalriRel.DataModels.OCS
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

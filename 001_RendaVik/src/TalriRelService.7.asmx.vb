@@ -14,7 +14,6 @@ Imports FIDO2.Models
 Imports System.Data.SqlClient
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.DataModels
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -20,7 +20,6 @@ Imports RendaVik.TalriRel.DBCore
 Imports System.Security.Claims
 Imports RendaVik.TalriRel.Utility.Extensions
 Imports RendaVik
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
 
 #End Region

@@ -20,7 +20,6 @@ Imports GoogleAuth = Google.Authenticator
 Imports Microsoft.Ajax.Utilities
 Imports RendaVik.TalriRel.DBCore.Clients
 Imports System.Web.Optimization
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 
 Partial Public Class TalriRelService

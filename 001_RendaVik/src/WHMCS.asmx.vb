@@ -12,7 +12,6 @@ Imports BOConstants = BusinessObjects.Constants
 Imports BusinessObjects.HelperClasses
 Imports BusinessObjects.Orders
 Imports ResponseArguments = RendaVik.TalriRel.BusinessObjects.ResponseArguments
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports Customer = RendaVik.TalriRel.BusinessObjects.Customer
 Imports MPHostingType = RendaVik.TalriRel.BusinessObjects.MPHostingType
 

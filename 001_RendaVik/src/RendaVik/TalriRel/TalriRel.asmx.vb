@@ -8,7 +8,6 @@ Imports System.Web.HttpContext
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.Utility
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.DataModels
 Imports System.Web.Script.Services

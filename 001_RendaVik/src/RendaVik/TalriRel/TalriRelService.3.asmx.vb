@@ -9,7 +9,6 @@ Imports System.Data.SqlClient
 Imports RendaVik.TalriRel.DBCore
 Imports RendaVik.TalriRel.DataModels
 Imports Newtonsoft.Json
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 
     Partial Public Class TalriRelService

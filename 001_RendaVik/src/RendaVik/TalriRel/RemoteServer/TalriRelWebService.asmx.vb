@@ -17,7 +17,6 @@ Imports RendaVik.TalriRel.Utility.Constants
 Imports RendaVik.TalriRel.BusinessObjects.SSLC
 Imports RendaVik.TalriRel.Utility
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports FIDO2.Models
 Partial Public Class TalriRelService
 	Inherits System.Web.Services.WebService

@@ -16,7 +16,6 @@ Imports RendaVik.TalriRel.BusinessObjects.Services.Exchange
 Imports ExInstallers = RendaVik.TalriRel.BusinessObjects.ExchangeInstallers
 Imports MiscTools = RendaVik.TalriRel.Utility.MiscTools
 Imports Newtonsoft.Json
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -7,7 +7,6 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports BO = RendaVik.TalriRel.BusinessObjects
 Imports DC = RendaVik.TalriRel.DataModels
 Imports O365 = RendaVik.O365
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Class TalriRelService
     Inherits System.Web.Services.WebService

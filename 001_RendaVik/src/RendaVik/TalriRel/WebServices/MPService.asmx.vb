@@ -10,7 +10,6 @@ Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System.Xml.Serialization
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

@@ -5,7 +5,6 @@ Imports RendaVik.TalriRel.BusinessObjects
 Imports System.Web.Script.Services
 Imports RendaVik.O365.DataModels
 Imports Google.Authenticator
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 Partial Public Class TalriRelService
     Inherits System.Web.Services.WebService

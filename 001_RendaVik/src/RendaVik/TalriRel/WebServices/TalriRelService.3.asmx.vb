@@ -6,7 +6,6 @@ Imports RendaVik.TalriRel.BusinessObjects
 Imports System.Web.Optimization
 Imports RendaVik.TalriRel.Utility
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 Imports System.Data.SqlClient
 Imports Microsoft.Ajax.Utilities
 Imports RendaVik.TalriRel.BusinessObjects.Constants

@@ -10,7 +10,6 @@ Imports RendaVik.TalriRel.DBCore
 Imports Newtonsoft.Json
 Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Utility = RendaVik.TalriRel.Utility
-Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 
 
