@@ -32,7 +32,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
        -e "s|\"IPToCountryURL\" value=\"[^\"]*\"|\"IPToCountryURL\" value=\"http://127.0.0.1:$IP2COUNTRY_PORT/\"|" \
        -e "s|\"CSPCatalogueURL\" value=\"[^\"]*\"|\"CSPCatalogueURL\" value=\"http://127.0.0.1:$CSP_PORT/\"|" \
        -e "s|\"MimeCastAPIURL\" value=\"[^\"]*\"|\"MimeCastAPIURL\" value=\"http://127.0.0.1:$MIMECAST_PORT/\"|" \
-       -e "s#http://127.0.0.1:[0-9]*/\(sepa\|paypal\|stripe\|razorpay\)/#http://127.0.0.1:$PAYMENT_PORT/\1/#" \
+       -e "s#http://127.0.0.1:[0-9]*/sepa/#http://127.0.0.1:$PAYMENT_PORT/sepa/#" \
        -e "s|\"PasswordlessAuthAppUrl\" value=\"[^\"]*\"|\"PasswordlessAuthAppUrl\" value=\"http://127.0.0.1:$FIDO2_PORT\"|" \
        -e "s|\"BaseURL\" value=\"[^\"]*\"|\"BaseURL\" value=\"http://127.0.0.1:$HTTP_PORT/\"|" "$RUN/site/Web.config"
 
@@ -67,7 +67,7 @@ echo $! > "$RUN/cspcatalogue.pid"
 [ -f "$RUN/mimecast.json" ] || cp stubs/MimeCast/mimecast.json "$RUN/mimecast.json"
 nohup dotnet stubs/MimeCast/bin/Release/net10.0/MimeCast.dll --port "$MIMECAST_PORT" --data "$RUN/mimecast.json" > "$RUN/logs/mimecast.log" 2>&1 &
 echo $! > "$RUN/mimecast.pid"
-# The payment gateways' stand-in (PayPal, Stripe, Razorpay, SEPA, EPG): it declines every payment.
+# The payment gateways' stand-in (SEPA, EPG): it declines every payment.
 nohup dotnet stubs/PaymentGateways/bin/Release/net10.0/PaymentGateways.dll --port "$PAYMENT_PORT" --store "$RUN/payments.json" \
   > "$RUN/logs/paymentgateways.log" 2>&1 &
 echo $! > "$RUN/paymentgateways.pid"

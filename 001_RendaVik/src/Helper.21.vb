@@ -449,7 +449,7 @@ Partial Public Class Helper
         Dim PayPalScript As String = ""
         ' Builds a complete HTML page that loads the PayPal checkout script, not a fragment for an
         ' existing page.
-        PayPalScript &= "<!DOCTYPE html>" & vbCrLf & "<head>" & vbCrLf & "<meta http-equiv=""X-UA-Compatible"" content=""IE=edge"" />" & vbCrLf & "<meta name=""viewport"" content=""width=device-width, initial-scale=1"">" & vbCrLf & "<script src='" & HttpUtility.HtmlAttributeEncode(ConfigurationManager.AppSettings("PayPalCheckoutScriptURL")) & "'></script>" & vbCrLf & "</head><body>" & vbCrLf & vbCrLf
+        PayPalScript &= "<!DOCTYPE html>" & vbCrLf & "<head>" & vbCrLf & "<meta http-equiv=""X-UA-Compatible"" content=""IE=edge"" />" & vbCrLf & "<meta name=""viewport"" content=""width=device-width, initial-scale=1"">" & vbCrLf & "<script src='https://www.paypalobjects.com/api/checkout.js'></script>" & vbCrLf & "</head><body>" & vbCrLf & vbCrLf
         ' LiveMode picks both the environment and the key that APISignatures is passed under as
         ' the client id. Amount, CurrencyISO and APISignatures go into single-quoted JavaScript
         ' strings as given, so none may contain a single quote.

@@ -19,7 +19,7 @@ Partial Public Class Helper
     Public Shared Function GetRazorPayCheckOutScript(APIKey As String, CurrencyISO As String, AmountInCents As String, CustomerName As String, CustomerEmail As String, Address As String, CustomerPhone As String, LiveMode As Boolean, Comments As String, GatewayOrderId As String, ReturnURL As String, HF_RazorPayPaymentId As String) As String
         Dim CheckOutScript As String = ""
 
-        CheckOutScript &= "<button id=""rzp-button1"" class=""btn btn-primary waves-effect m-b-10"">" & Resources.Content.String301 & "</button><script src=""" & HttpUtility.HtmlAttributeEncode(ConfigurationManager.AppSettings("RazorPayCheckoutScriptURL")) & """></script><script>" & vbNewLine
+        CheckOutScript &= "<button id=""rzp-button1"" class=""btn btn-primary waves-effect m-b-10"">" & Resources.Content.String301 & "</button><script src=""https://checkout.razorpay.com/v1/checkout.js""></script><script>" & vbNewLine
         CheckOutScript &= "var options = {""key"": """ & HttpUtility.JavaScriptStringEncode(APIKey) & """, ""amount"": """ & HttpUtility.JavaScriptStringEncode(AmountInCents) & """, ""currency"": """ & HttpUtility.JavaScriptStringEncode(CurrencyISO) & """, ""name"": """ & HttpUtility.JavaScriptStringEncode(Convert.ToString(HttpContext.Current.Session("CPCName"))) &
             """, ""description"": """ & HttpUtility.JavaScriptStringEncode(Comments) & """, ""image"": """ & HttpUtility.JavaScriptStringEncode(Convert.ToString(HttpContext.Current.Session("CLogo"))) & """, ""order_id"": """ & HttpUtility.JavaScriptStringEncode(GatewayOrderId) & """, " & vbNewLine
         CheckOutScript &= """remember_customer"": true, ""callback_url"": """ & HttpUtility.JavaScriptStringEncode(ReturnURL) & """, " & vbNewLine
@@ -42,7 +42,7 @@ Partial Public Class Helper
         Dim CheckOutScript As String = ""
 
         CheckOutScript &= "<form action=""" & HttpUtility.HtmlAttributeEncode(ActionURL) & """ method=""POST"">" & System.Environment.NewLine
-        CheckOutScript &= "<script src=""" & HttpUtility.HtmlAttributeEncode(ConfigurationManager.AppSettings("StripeCheckoutScriptURL")) & """ class=""stripe-button"" data-key=""" & HttpUtility.HtmlAttributeEncode(PrivateKey) & """"
+        CheckOutScript &= "<script src=""https://checkout.stripe.com/checkout.js"" class=""stripe-button"" data-key=""" & HttpUtility.HtmlAttributeEncode(PrivateKey) & """"
         CheckOutScript &= " data-amount=""" & DataAmount & """ data-currency=""" & HttpUtility.HtmlAttributeEncode(CurrencyCode) & """ data-name=""Stripe Payment Gateway"""
         CheckOutScript &= " data-image=""https://www.rendavik.com/images/stripe-logo.png"" data-locale=""auto"" data-zip-code=""true"">" & System.Environment.NewLine
         CheckOutScript &= "</script>" & System.Environment.NewLine

@@ -7,13 +7,6 @@ Imports System.Text.Json.Nodes
 ''' The gateways: the payments and mandates they are asked to make, kept in a JSON store, and the answers.
 ''' </summary>
 ''' <remarks>
-''' PayPal:   POST /paypal/v1/payments/payment {transactions: [{amount: {total, currency}}]} → {id, state "created"};
-'''           POST /paypal/v1/payments/payment/ID/execute → 400 INSTRUMENT_DECLINED (state "approved" once paid);
-'''           GET /paypal/v1/payments/payment/ID.
-''' Stripe:   POST /stripe/v1/payment_intents {amount, currency} → {id, status "requires_payment_method"};
-'''           POST /stripe/v1/payment_intents/ID/confirm → 402 card_declined (status "succeeded" once paid); GET …/ID.
-''' Razorpay: POST /razorpay/v1/orders {amount, currency, receipt} → {id, status "created"};
-'''           POST /razorpay/v1/orders/ID/pay → 400 payment failed (status "paid" once paid); GET …/ID.
 ''' SEPA:     POST /sepa/mandates {publicKey, debtorBankId, entranceCode, language, sequenceType, maxAmount, purchaseId}
 '''           → {eMandateId, transactionId, issuerAuthenticationUrl, status "Open"};
 '''           POST /sepa/mandates/status {publicKey, eMandateId, transactionId} → {status "Cancelled"} (the debtor's
@@ -27,13 +20,11 @@ Public Class Gateways
 
     Private ReadOnly _storePath As String
     Private ReadOnly _allowTestPayments As Boolean
-    Private ReadOnly _scripts As String
     Private ReadOnly _store As JsonObject
 
-    Public Sub New(storePath As String, allowTestPayments As Boolean, scriptsFolder As String)
+    Public Sub New(storePath As String, allowTestPayments As Boolean)
         _storePath = storePath
         _allowTestPayments = allowTestPayments
-        _scripts = scriptsFolder
         If storePath IsNot Nothing AndAlso File.Exists(storePath) Then
             _store = JsonNode.Parse(File.ReadAllText(storePath)).AsObject()
         Else
@@ -42,46 +33,21 @@ Public Class Gateways
     End Sub
 
     ''' <summary>
-    ''' A gateway's checkout script, calling back to this stand-in at baseUrl.
-    ''' </summary>
-    Public Function Script(path As String, baseUrl As String) As String
-        Dim gateway = path.Trim("/"c).Split("/"c)(0).ToLowerInvariant()
-        Dim file = IO.Path.Combine(_scripts, gateway & ".js")
-        If Not {"paypal", "stripe", "razorpay"}.Contains(gateway) OrElse Not IO.File.Exists(file) Then
-            Throw New StandInError(404, "not_found", $"No checkout script at {path}.")
-        End If
-        Return IO.File.ReadAllText(file).Replace("%GATEWAY%", baseUrl & "/" & gateway)
-    End Function
-
-    ''' <summary>
     ''' Answers a gateway request.
     ''' </summary>
     Public Function Handle(method As String, path As String, body As JsonObject) As JsonNode
         Dim parts = path.Trim("/"c).Split("/"c)
         Dim route = String.Join("/", parts)
         Select Case True
-            Case method = "POST" AndAlso route = "paypal/v1/payments/payment"
-                Dim amount = body("transactions")?(0)?("amount")
-                Return Create("paypal", "PAYID-", "state", "created", Number(amount?("total")), Text(amount?("currency")), body)
-            Case method = "POST" AndAlso route.StartsWith("paypal/v1/payments/payment/") AndAlso parts.Last() = "execute"
-                Return Settle(Find(parts(4), "paypal"), 400, "INSTRUMENT_DECLINED", "The buyer's funding instrument was declined.")
-            Case method = "POST" AndAlso route = "stripe/v1/payment_intents"
-                Return Create("stripe", "pi_", "status", "requires_payment_method", Number(body("amount")) / 100, Text(body("currency")), body)
-            Case method = "POST" AndAlso route.StartsWith("stripe/v1/payment_intents/") AndAlso parts.Last() = "confirm"
-                Return Settle(Find(parts(3), "stripe"), 402, "card_declined", "Your card was declined.")
-            Case method = "POST" AndAlso route = "razorpay/v1/orders"
-                Return Create("razorpay", "order_", "status", "created", Number(body("amount")) / 100, Text(body("currency")), body)
-            Case method = "POST" AndAlso route.StartsWith("razorpay/v1/orders/") AndAlso parts.Last() = "pay"
-                Return Settle(Find(parts(3), "razorpay"), 400, "BAD_REQUEST_ERROR", "Payment failed: the bank declined it.")
             Case method = "POST" AndAlso route = "epg/payments"
                 If String.IsNullOrWhiteSpace(Text(body("callbackUrl"))) Then Throw New StandInError(400, "invalid_request", "callbackUrl is needed.")
-                Return Create("epg", "EPG", "status", "DECLINED", Number(body("amount")), Text(body("currency")), body)
+                Return Create(Number(body("amount")), Text(body("currency")), body)
             Case method = "POST" AndAlso route = "sepa/mandates"
                 Return CreateMandate(body)
             Case method = "POST" AndAlso route = "sepa/mandates/status"
                 Return MandateStatus(body)
-            Case method = "GET" AndAlso parts.Length >= 2 AndAlso {"paypal", "stripe", "razorpay", "epg"}.Contains(parts(0))
-                Return Find(parts.Last(), parts(0)).DeepClone()
+            Case method = "GET" AndAlso parts.Length >= 2 AndAlso parts(0) = "epg"
+                Return Find(parts.Last()).DeepClone()
             Case method = "POST" AndAlso route = "test/pay"
                 Return Pay(body)
             Case Else
@@ -98,36 +64,28 @@ Public Class Gateways
     End Property
 
     ''' <summary>
-    ''' Records a payment the gateway is asked to take, in its unpaid state.
+    ''' Records a payment EPG is asked to take, in its unpaid state.
     ''' </summary>
-    Private Function Create(gateway As String, prefix As String, stateField As String, unpaid As String, amount As Double, currency As String, request As JsonObject) As JsonNode
+    Private Function Create(amount As Double, currency As String, request As JsonObject) As JsonNode
         If amount <= 0 Then Throw New StandInError(400, "invalid_amount", "The amount must be more than 0.")
         Dim number = CInt(_store("next"))
         _store("next") = number + 1
-        Dim id = prefix & number.ToString("D6")
+        Dim id = "EPG" & number.ToString("D6")
         Dim payment As New JsonObject From {
-            {"id", id}, {"gateway", gateway}, {"amount", Math.Round(amount, 2)}, {"currency", currency.ToUpperInvariant()},
-            {stateField, unpaid}, {"paid", False}, {"created", DateTime.UtcNow.ToString("o")}, {"request", request.DeepClone()}}
-        If gateway = "epg" Then payment("callbackUrl") = Text(request("callbackUrl"))
+            {"id", id}, {"gateway", "epg"}, {"amount", Math.Round(amount, 2)}, {"currency", currency.ToUpperInvariant()},
+            {"status", "DECLINED"}, {"paid", False}, {"created", DateTime.UtcNow.ToString("o")}, {"request", request.DeepClone()},
+            {"callbackUrl", Text(request("callbackUrl"))}}
         Payments(id) = payment
         Save()
         Return payment.DeepClone()
     End Function
 
-    Private Function Find(id As String, gateway As String) As JsonObject
+    Private Function Find(id As String) As JsonObject
         Dim payment = TryCast(Payments(id), JsonObject)
-        If payment Is Nothing OrElse Text(payment("gateway")) <> gateway Then
-            Throw New StandInError(404, "not_found", $"No {gateway} payment {id}.")
+        If payment Is Nothing OrElse Text(payment("gateway")) <> "epg" Then
+            Throw New StandInError(404, "not_found", $"No epg payment {id}.")
         End If
         Return payment
-    End Function
-
-    ''' <summary>
-    ''' The buyer's attempt to pay: declined, unless a test set the payment paid.
-    ''' </summary>
-    Private Shared Function Settle(payment As JsonObject, status As Integer, code As String, description As String) As JsonNode
-        If Not CBool(payment("paid")) Then Throw New StandInError(status, code, description)
-        Return payment.DeepClone()
     End Function
 
     ''' <summary>
@@ -154,14 +112,9 @@ Public Class Gateways
         Dim payment = TryCast(Payments(id), JsonObject)
         If payment Is Nothing Then Throw New StandInError(404, "not_found", $"No payment {id}.")
         payment("paid") = True
-        Select Case Text(payment("gateway"))
-            Case "paypal" : payment("state") = "approved"
-            Case "stripe" : payment("status") = "succeeded"
-            Case "razorpay" : payment("status") = "paid"
-            Case "epg" : payment("status") = "PAID"
-        End Select
+        payment("status") = "PAID"
         Save()
-        If Text(payment("gateway")) = "epg" Then payment("callbackStatus") = CallBack(Text(payment("callbackUrl")), id)
+        payment("callbackStatus") = CallBack(Text(payment("callbackUrl")), id)
         Return payment.DeepClone()
     End Function
 

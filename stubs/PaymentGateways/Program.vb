@@ -1,9 +1,8 @@
-' Payment-gateway stand-in: this program stands in for the payment gateways the panel's pay pages work with,
-' which can't be had on this machine: PayPal (express checkout), Stripe (checkout), Razorpay (checkout), the
-' SEPA direct-debit eMandate provider (DBCore.SEPA.SEPACore2019, appSetting SEPA2019ServiceURL) and EPG (which
-' calls the panel back at checkout.aspx?callback_gw=epg). It serves the gateways' checkout scripts and keeps the
-' payments and mandates it is asked to make in a JSON file. Every payment is answered unpaid or declined and
-' every mandate refused by the debtor's bank: nothing here takes money. Only a test may set one paid, with
+' Payment-gateway stand-in: this program stands in for the payment gateways the panel's server calls, which
+' can't be had on this machine: the SEPA direct-debit eMandate provider (DBCore.SEPA.SEPACore2019, appSetting
+' SEPA2019ServiceURL) and EPG (which calls the panel back at checkout.aspx?callback_gw=epg). It keeps the
+' payments and mandates it is asked to make in a JSON file. Every payment is answered declined and every
+' mandate refused by the debtor's bank: nothing here takes money. Only a test may set one paid, with
 ' POST /test/pay, and only when the stand-in was started with --allow-test-payments (start.sh never does).
 
 Imports System.IO
@@ -18,8 +17,8 @@ Imports System.Text.Json.Nodes
 ''' <remarks>
 ''' Usage: PaymentGateways --port N [--store FILE] [--allow-test-payments] [--parent-pid N]
 ''' --port 0 takes a free port; the first line on standard output is "PaymentGateways listening on
-''' 127.0.0.1:PORT". Requests and answers are JSON (the checkout scripts are JavaScript); a refused request
-''' gets an HTTP error status and {"code": …, "description": …}. The paths: see Gateways.
+''' 127.0.0.1:PORT". Requests and answers are JSON; a refused request gets an HTTP error status and
+''' {"code": …, "description": …}. The paths: see Gateways.
 ''' </remarks>
 Public Module Program
 
@@ -50,39 +49,33 @@ Public Module Program
             Return 2
         End Try
 
-        _gateways = New Gateways(storePath, allowTestPayments, Path.Combine(AppContext.BaseDirectory, "scripts"))
+        _gateways = New Gateways(storePath, allowTestPayments)
         Return HttpStandIn.ServeRequests("PaymentGateways", port.Value, parentPid, AddressOf Serve)
     End Function
 
     ''' <summary>
-    ''' Answers one request: a checkout script, or a gateway's JSON answer.
+    ''' Answers one request with a gateway's JSON answer.
     ''' </summary>
     Private Sub Serve(context As HttpListenerContext)
         Dim request = context.Request
         Dim status = 200
-        Dim contentType = "application/json; charset=utf-8"
         Dim text As String
         Try
             Dim path = request.Url.AbsolutePath.TrimEnd("/"c)
-            If request.HttpMethod = "GET" AndAlso path.EndsWith("/checkout.js", StringComparison.OrdinalIgnoreCase) Then
-                contentType = "application/javascript; charset=utf-8"
-                text = _gateways.Script(path, $"http://127.0.0.1:{request.Url.Port}")
-            Else
-                Dim body As JsonObject = New JsonObject
-                If request.HasEntityBody Then
-                    Dim raw As String
-                    Using reader As New StreamReader(request.InputStream, Encoding.UTF8)
-                        raw = reader.ReadToEnd()
-                    End Using
-                    If raw.Trim().Length > 0 Then
-                        body = TryCast(JsonNode.Parse(raw), JsonObject)
-                        If body Is Nothing Then Throw New StandInError(400, "invalid_request", "The request body must be a JSON object.")
-                    End If
+            Dim body As JsonObject = New JsonObject
+            If request.HasEntityBody Then
+                Dim raw As String
+                Using reader As New StreamReader(request.InputStream, Encoding.UTF8)
+                    raw = reader.ReadToEnd()
+                End Using
+                If raw.Trim().Length > 0 Then
+                    body = TryCast(JsonNode.Parse(raw), JsonObject)
+                    If body Is Nothing Then Throw New StandInError(400, "invalid_request", "The request body must be a JSON object.")
                 End If
-                SyncLock Lock
-                    text = _gateways.Handle(request.HttpMethod, path, body).ToJsonString()
-                End SyncLock
             End If
+            SyncLock Lock
+                text = _gateways.Handle(request.HttpMethod, path, body).ToJsonString()
+            End SyncLock
         Catch ex As StandInError
             status = ex.Status
             text = New JsonObject From {{"code", ex.Code}, {"description", ex.Message}}.ToJsonString()
@@ -90,7 +83,7 @@ Public Module Program
             status = 400
             text = New JsonObject From {{"code", "invalid_request"}, {"description", ex.Message}}.ToJsonString()
         End Try
-        HttpStandIn.Reply(context, status, contentType, text)
+        HttpStandIn.Reply(context, status, "application/json; charset=utf-8", text)
     End Sub
 
 End Module
