@@ -1015,14 +1015,7 @@ namespace webpay.client
 
         private void showSslInfo(string serverName, SslStream sslStream)
         {
-            // The report only feeds DebugMessage, so it is built only with debugging on, as in
-            // logBasicDetails. Under Mono (BoringSSL) SslStream.HashStrength throws after every
-            // handshake, which would otherwise fail each connection.
-            if (!Webpay.debuggingOn)
-            {
-                return;
-            }
-
+            if (!Webpay.debuggingOn) return;
             this.DebugMessage("SSL Connect Report for :     " + serverName);
             this.DebugMessage("Is Authenticated:            " + sslStream.IsAuthenticated.ToString());
             this.DebugMessage("Is Encrypted:                " + sslStream.IsEncrypted.ToString());
