@@ -1,3 +1,5 @@
+' FIDO2 stand-in: this program stands in for the passwordless sign-in service, which can't be had on this machine.
+
 Imports System.IO
 
 ''' <summary>

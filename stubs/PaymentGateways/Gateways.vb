@@ -1,3 +1,5 @@
+' Payment-gateway stand-in: this program stands in for the SEPA and EPG payment gateways, which can't be had on this machine.
+
 Imports System.IO
 Imports System.Net.Http
 Imports System.Text

@@ -1,3 +1,5 @@
+' Remote agent stand-in: this program stands in for the remote servers the panel commands, which can't be had on this machine.
+
 Imports System.IO
 Imports System.Text.Json
 Imports System.Text.Json.Nodes
