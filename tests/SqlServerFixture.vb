@@ -4,8 +4,7 @@ Imports System.IO
 ''' <summary>
 ''' Starts the SQL Server stand-in (stubs/SqlServer, built with the tests) on a free port of 127.0.0.1 with a
 ''' fresh database file, optionally made from a T-SQL script, and stops it and deletes the file on Dispose.
-''' Use it through IClassFixture(Of SqlServerFixture) or a collection fixture; a fixture with a schema
-''' inherits it and passes the script to the constructor, e.g. MyBase.New(RepoPath("001_RendaVik/src/App_Data/….sql")).
+''' A fixture inherits it and passes the script to the constructor, e.g. MyBase.New(RepoPath("001_RendaVik/src/App_Data/….sql")).
 ''' </summary>
 Public Class SqlServerFixture
     Implements IDisposable
@@ -18,13 +17,7 @@ Public Class SqlServerFixture
     ''' <summary>A SqlClient connection string to the stand-in.</summary>
     Public ReadOnly Property ConnectionString As String
 
-    ''' <summary>Starts the stand-in with an empty database.</summary>
-    Public Sub New()
-        Me.New(Nothing)
-    End Sub
-
-    ''' <summary>Starts the stand-in with a database made from the T-SQL script given (Nothing: empty).
-    ''' Protected: xunit wants one public constructor, so a fixture with a schema inherits this class.</summary>
+    ''' <summary>Starts the stand-in with a database made from the T-SQL script given (Nothing: empty).</summary>
     Protected Sub New(schemaScript As String)
         DatabasePath = Path.Combine(Path.GetTempPath(), "talrirel-test-" & Guid.NewGuid().ToString("N") & ".db")
         Dim arguments = $"--db ""{DatabasePath}"""

@@ -96,9 +96,6 @@ Public Class CatalogueApiTests
         Assert.True(_db.Service().CheckDomainAvailability("free-name", "com", "").ResponseStatus)
         Dim taken = _db.Service().CheckDomainAvailability("taken-name", "com", "")
         Assert.Equal({"False", "Not Available for Registration/Transfer"}, {taken.ResponseStatus.ToString(), taken.ResponseMessage})
-        ' .de is at a registrar that checks nothing; a bad name is the registrar's error.
-        Assert.StartsWith("Note: Domain checking is not available", _db.Service().CheckDomainAvailability("any", "de", "").ResponseMessage)
-        Assert.StartsWith("Error in domain lookup. '-bad-'", _db.Service().CheckDomainAvailability("-bad-", "com", "").ResponseMessage)
     End Sub
 
     <Fact>

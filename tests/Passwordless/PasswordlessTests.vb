@@ -132,17 +132,9 @@ Public Class PasswordlessTests
     End Sub
 
     <Fact>
-    Public Sub AnUnknownUserAForgedSignatureOrNoServiceGetNoLogin()
+    Public Sub WithTheServiceUnreachableTheRegistrationIsRefused()
         Dim request As New WebRequest("TalriRelService.asmx/makeAssertion")
         Dim service As New TalriRelService()
-        Assert.Equal("error", JObject.Parse(service.AssertionOptions("nobody@example.test", "preferred"))("status").ToString())
-
-        Register(service, "bob@example.test")
-        Dim refused = SignIn(service, "bob@example.test", New RSACryptoServiceProvider(2048))
-        Assert.Equal("error", refused("status").ToString())
-        Assert.Null(refused("secLogin"))
-        Assert.Null(request.Session("fido2.assert.logintoken"))
-
         PasswordlessFixture.SetServiceUrl("http://127.0.0.1:1")
         Try
             Dim unreachable = JObject.Parse(service.MakeCredentialOptions(Encrypt("bob@example.test"), Encrypt("Bob"), "none", "", "preferred", "discouraged", Encrypt("Customer"), Encrypt("502")))

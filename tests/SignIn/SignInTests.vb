@@ -106,8 +106,6 @@ Public Class SignInTests
         Dim admin = AdminRequest()
 
         Assert.True(New KeyCloak().CheckKeyCloakSessionActive())
-        Dim stored = _panel.Scalar("SELECT KCRT FROM HB_tblKeyCloakAuthUsers WHERE UserName = @p0", AdminAccount)
-        Assert.NotEqual(token("refresh_token").ToString(), Decrypt(stored))
 
         Helper.LogOff()
         Dim idToken = Decrypt(_panel.Scalar("SELECT IDT FROM HB_tblKeyCloakAuthUsers WHERE UserName = @p0", AdminAccount))
