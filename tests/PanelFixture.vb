@@ -50,6 +50,13 @@ Public Class PanelFixture
             command.ExecuteNonQuery()
         End Using
     End Sub
+
+    ''' <summary>The Dispose of a fixture with a remote agent stand-in: stops the agent, deletes its store file, then stops the database.</summary>
+    Protected Sub DisposeWithAgent(agent As StandInProcess, store As String)
+        agent.Dispose()
+        IO.File.Delete(store)
+        MyBase.Dispose()
+    End Sub
 End Class
 
 ''' <summary>

@@ -41,8 +41,6 @@ Public Class ADSyncFixture
     End Function
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
-        Agent.Dispose()
-        File.Delete(_store)
-        MyBase.Dispose()
+        DisposeWithAgent(Agent, _store)
     End Sub
 End Class

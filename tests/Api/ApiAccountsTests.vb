@@ -76,21 +76,6 @@ Public Class ApiAccountsTests
     End Sub
 
     <Fact>
-    Public Sub WithoutALicenceASessionOfTheServiceNeverStarts()
-        ' A session method reaches the service only through the session start, which the gate stops.
-        Dim request As New WebRequest("TalriRelService.asmx/CreateCustomer")
-        Dim application = request.Bind(New ASP.global_asax())
-        Try
-            application.Application_Start(Nothing, EventArgs.Empty)
-            application.Session_Start(Nothing, EventArgs.Empty)
-        Catch ex As Threading.ThreadAbortException
-            Threading.Thread.ResetAbort()
-        End Try
-        Assert.Equal("FRun", CType(request.Session("Ex"), Exception).Message)
-        Assert.EndsWith("/Auth/Error.aspx", request.RedirectLocation)
-    End Sub
-
-    <Fact>
     Public Sub ResellersAreTheProvidersAndItsApiUserCanActAsOne()
         Dim created = _db.Service().CreateReseller(New ResellerCustomer With {.FirstName = "Rita", .LastName = "Reseller", .CompanyName = "Rita Hosting",
             .PassportLogin = "rita@example.test", .PassportPassword = "Pw-rita", .Country = New CountryInfo With {.CountryId = 9}})

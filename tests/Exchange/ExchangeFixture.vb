@@ -67,8 +67,6 @@ Public Class ExchangeFixture
     End Function
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
-        Agent.Dispose()
-        File.Delete(_store)
-        MyBase.Dispose()
+        DisposeWithAgent(Agent, _store)
     End Sub
 End Class

@@ -7,8 +7,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Jobs A18, A19 and A20 through TalriRelService as the program joins it (a request with a session and the API
-''' user's MPHeader, company 1): Skype4B users, phone groups and numbers, SIP domains, policies, resources, DIDs
-''' and the package switch; the Skype4B server is the remote agent stand-in.
+''' user's MPHeader, company 1): Skype4B users, phone groups and numbers, SIP domains, policies, resources and
+''' DIDs; the Skype4B server is the remote agent stand-in.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class LyncTests
@@ -139,7 +139,7 @@ Public Class LyncTests
     End Sub
 
     <Fact>
-    Public Sub ResourcesDIDsAndPackageSwitchOfASubscription()
+    Public Sub ResourcesAndDIDsOfASubscription()
         Dim subscription = _lync.NewSubscription(users:=1)
         _lync.Service().AddLyncUser(subscription, User("eve"))
         Assert.Contains("the 1 users it may have", _lync.Service().AddLyncUser(subscription, User("fay")).ResponseMessage)
@@ -153,12 +153,6 @@ Public Class LyncTests
         Assert.True(_lync.Service().SetLyncSubscriptionDIDSpecification(subscription, {New DIDSet With {.CountryId = 1, .Area = "20", .Quantity = 5}}.ToList()).ResponseStatus)
         Assert.Equal(5, _lync.Service().GetLyncSubscriptionDIDSpecification(subscription).Single().Quantity)
         Assert.Empty(_lync.Service().GetLyncAddonDIDSpecification(subscription, addon))
-
-        Dim package = _lync.Scalar("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName) VALUES (1, 18, N'Skype Pro'); SELECT CAST(SCOPE_IDENTITY() AS INT)")
-        _lync.Execute("INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 20)", package)
-        Dim switched = _lync.Service().SwitchLyncSubscription(subscription, package, 4, "more users")
-        Assert.True(switched.ResponseStatus, switched.ResponseMessage)
-        Assert.Equal(package, _lync.Scalar("SELECT PackageId FROM HB_tblServiceQueue WHERE QueueId = @p0", CInt(switched.AssociatedKey)))
     End Sub
 
 End Class

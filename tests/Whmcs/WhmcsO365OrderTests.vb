@@ -26,13 +26,13 @@ Public Class WhmcsO365OrderTests
 
     <Fact>
     Public Sub AMicrosoft365OrderBuysItsOffersForANewTenant()
-        Dim badZip = _db.Service().SubmitWHMCSOrder("9601", "802", "una.example", User(901, "NY"), WhmcsOrderTests.Fields("tenantname", "una901"), WhmcsOrderTests.Fields("business basic", "5"))
+        Dim badZip = _db.Service().SubmitWHMCSOrder("9601", "802", "una.example", User(901, "NY"), WhmcsTests.Params("tenantname", "una901"), WhmcsTests.Params("business basic", "5"))
         Assert.Equal(ResponseCodes.Input_Parameters_Missing, badZip.ResponseCode)
         Assert.Contains("99999", badZip.ResponseMessage)
         Dim stateless = User(901, "10001")
         stateless.State = New StateInfo()
-        Assert.Contains("state is missing", _db.Service().SubmitWHMCSOrder("9603", "802", "una.example", stateless, WhmcsOrderTests.Fields("tenantname", "una901"), WhmcsOrderTests.Fields("business basic", "5")).ResponseMessage)
-        Dim placed = _db.Service().SubmitWHMCSOrder("9602", "802", "una.example", User(901, "10001"), WhmcsOrderTests.Fields("tenantname", "una901"), WhmcsOrderTests.Fields("business basic", "5"))
+        Assert.Contains("state is missing", _db.Service().SubmitWHMCSOrder("9603", "802", "una.example", stateless, WhmcsTests.Params("tenantname", "una901"), WhmcsTests.Params("business basic", "5")).ResponseMessage)
+        Dim placed = _db.Service().SubmitWHMCSOrder("9602", "802", "una.example", User(901, "10001"), WhmcsTests.Params("tenantname", "una901"), WhmcsTests.Params("business basic", "5"))
         Assert.True(placed.ResponseStatus, placed.ResponseMessage)
         Assert.Equal(21, CInt(_db.Scalar("SELECT PackageTypeId FROM HB_tblSubscriptions WHERE Id = @p0", CInt(placed.AssociatedKey))))
         ' the tenant kept with the subscription; its offers queued for the provisioning service with the order

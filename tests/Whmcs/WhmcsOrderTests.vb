@@ -1,4 +1,3 @@
-Imports System.Xml
 Imports RendaVik.TalriRel.BusinessObjects
 Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Xunit
@@ -37,17 +36,6 @@ Public Class WhmcsOrderTests
                    "SELECT PackageId, 17, N'Deutsch', 1031 FROM HB_tblPackages WHERE WHMCS_ProdId = 317")
     End Sub
 
-    ''' <summary>The key/value array a WHMCS module sends (as XmlNode()).</summary>
-    Friend Shared Function Fields(ParamArray pairs As String()) As XmlNode()
-        Dim doc As New XmlDocument()
-        Return Enumerable.Range(0, pairs.Length \ 2).Select(Function(i)
-                                                                 Dim item = doc.CreateElement("item")
-                                                                 item.AppendChild(doc.CreateElement("key")).InnerText = pairs(2 * i)
-                                                                 item.AppendChild(doc.CreateElement("value")).InnerText = pairs(2 * i + 1)
-                                                                 Return CType(item, XmlNode)
-                                                             End Function).ToArray()
-    End Function
-
     Private Shared Function User(whmcsId As Integer, email As String, Optional reseller As Boolean = False) As Customer
         Dim c As Customer = If(reseller, New ResellerCustomer(), New Customer())
         c.FirstName = "Wim" : c.LastName = "User" & whmcsId : c.PassportLogin = email : c.WHMCS_UserId = whmcsId
@@ -56,7 +44,7 @@ Public Class WhmcsOrderTests
     End Function
 
     Private Function Order(service As Integer, product As Integer, whmcsUser As Customer, ParamArray fieldPairs As String()) As ResponseArguments
-        Return _db.Service().SubmitWHMCSOrder(service.ToString(), product.ToString(), "shop.example", whmcsUser, Fields(fieldPairs), Nothing)
+        Return _db.Service().SubmitWHMCSOrder(service.ToString(), product.ToString(), "shop.example", whmcsUser, WhmcsTests.Params(fieldPairs), Nothing)
     End Function
 
     ''' <summary>The provisioning order (XML) queued for a subscription.</summary>
@@ -84,7 +72,7 @@ Public Class WhmcsOrderTests
         ' A WHMCS service already ordered, and a WHMCS product the company does not sell, are refused.
         Assert.Equal(ResponseCodes.Functionality_Not_Supported, Order(9101, 301, User(801, "wim801@example.test")).ResponseCode)
         Assert.Equal(ResponseCodes.Record_Not_Found, Order(9103, 399, User(801, "wim801@example.test")).ResponseCode)
-        Assert.False(_db.Service(password:="wrong").SubmitWHMCSOrder("9104", "301", "shop.example", User(801, "wim801@example.test"), Fields(), Nothing).ResponseStatus)
+        Assert.False(_db.Service(password:="wrong").SubmitWHMCSOrder("9104", "301", "shop.example", User(801, "wim801@example.test"), WhmcsTests.Params(), Nothing).ResponseStatus)
     End Sub
 
     <Fact>
@@ -146,17 +134,17 @@ Public Class WhmcsOrderTests
         Dim resellerCompany As Integer
         Assert.True(Customer.IsResellerCustomer(resellerAccount, resellerCompany))
         _db.Execute("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName, WHMCS_ProdId) VALUES (@p0, 1, N'Resold', 301)", resellerCompany)
-        Dim viaReseller = _db.Service(impersonate:=resellerAccount).SubmitWHMCSOrder("9503", "301", "shop.example", User(807, "sub807@example.test", reseller:=True), Fields(), Nothing)
+        Dim viaReseller = _db.Service(impersonate:=resellerAccount).SubmitWHMCSOrder("9503", "301", "shop.example", User(807, "sub807@example.test", reseller:=True), WhmcsTests.Params(), Nothing)
         Assert.Equal(ResponseCodes.Functionality_Not_Supported, viaReseller.ResponseCode)
         Assert.Contains("only provider", viaReseller.ResponseMessage)
     End Sub
 
     <Fact>
     Public Sub AMimeCastOrderCreatesTheMailSecurityAccount()
-        Dim noProducts = _db.Service().SubmitWHMCSOrder("9701", "0", "una.example", User(808, "una808@example.test"), Fields("mailplatform", "o365"), Fields("mc-12|Archive", "0"))
+        Dim noProducts = _db.Service().SubmitWHMCSOrder("9701", "0", "una.example", User(808, "una808@example.test"), WhmcsTests.Params("mailplatform", "o365"), WhmcsTests.Params("mc-12|Archive", "0"))
         Assert.Equal(ResponseCodes.Input_Parameters_Missing, noProducts.ResponseCode)
-        Dim made = _db.Service().SubmitWHMCSOrder("9702", "0", "una.example", User(808, "una808@example.test"), Fields("mailplatform", "o365", "companyregistrationnumber", "NL-42"),
-                                                  Fields("mc-12|Archive", "10"))
+        Dim made = _db.Service().SubmitWHMCSOrder("9702", "0", "una.example", User(808, "una808@example.test"), WhmcsTests.Params("mailplatform", "o365", "companyregistrationnumber", "NL-42"),
+                                                  WhmcsTests.Params("mc-12|Archive", "10"))
         Assert.True(made.ResponseStatus, made.ResponseMessage)
         Assert.Equal(10, CInt(_db.Scalar("SELECT NumberOfUsers FROM HB_tblMimeCastAccounts WHERE PrimaryDomainName = N'una.example'")))
     End Sub

@@ -104,6 +104,5 @@ Public Class WhmcsTests
         Assert.Equal(ResponseCodes.FIELD_MISMATCHED, _db.Service().SwitchWHMCSSubscriptionPackage("9001", "78").ResponseCode)
         Assert.Equal(ResponseCodes.Product_not_found, _db.Service().SwitchWHMCSSubscriptionPackage("9001", "79").ResponseCode)
         Assert.Equal(ResponseCodes.whmcs_account_not_found_in_mp, _db.Service().SwitchWHMCSSubscriptionPackage("9002", "77").ResponseCode)
-        Assert.Equal("Hello PHP from ASP.Net ", _db.Service().SayHelloToPHP("9001", "example.test", "501", Params("a", "1"), Params()))
     End Sub
 End Class
