@@ -36,7 +36,6 @@ Public Class MPAuthenticationHeader
 #Region "Set by the service"
     Private _companyId As Integer
     Private _employeeId As Integer
-    Private _employeeName As String = String.Empty
     Private _authenticationToken As String = String.Empty
 
     ''' <summary>
@@ -58,15 +57,6 @@ Public Class MPAuthenticationHeader
     End Property
 
     ''' <summary>
-    ''' The first and last name of that employee.
-    ''' </summary>
-    Public ReadOnly Property EmployeeName As String
-        Get
-            Return _employeeName
-        End Get
-    End Property
-
-    ''' <summary>
     ''' The token the Authenticate method issued for this call, or "" (the WHMCS log names each call
     ''' by it).
     ''' </summary>
@@ -82,7 +72,6 @@ Public Class MPAuthenticationHeader
 
     Public Sub SetEmployeeInfo(ByVal EmployeeId As Integer, ByVal EmployeeName As String)
         _employeeId = EmployeeId
-        _employeeName = If(EmployeeName, String.Empty).Trim()
     End Sub
 
     Public Sub SetAuthenticationToken(ByVal Token As String)

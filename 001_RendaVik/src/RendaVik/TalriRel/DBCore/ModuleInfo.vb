@@ -26,7 +26,6 @@ Namespace RendaVik.TalriRel.DBCore
 
 #Region "Switches"
 
-        Private _companyId As String
         Private _advancedBilling As Boolean
         Private _caldavikCustomPages As Boolean
         Private _billing As Boolean
@@ -55,13 +54,6 @@ Namespace RendaVik.TalriRel.DBCore
         Private _workFolder As Boolean
         Private _sipHosting As Boolean
         Private _hostedVoice As Boolean
-
-        ''' <summary>The company the switches belong to.</summary>
-        Public ReadOnly Property CompanyId As String
-            Get
-                Return _companyId
-            End Get
-        End Property
 
         ''' <summary>Advanced billing (AdvancedBillingEnabled).</summary>
         Public ReadOnly Property IsAdvancedBillingEnabled As Boolean
@@ -267,7 +259,6 @@ Namespace RendaVik.TalriRel.DBCore
         ''' Reads the company's switches. Throws when the company has no settings row.
         ''' </summary>
         Public Sub New(ByVal CompanyId As String)
-            _companyId = CompanyId
             Dim settings As DataRow = SystemSettings.GetCompanySettingsRow(CompanyId)
             Dim modules As DataTable = SystemSettings.GetModules()
 

@@ -23,7 +23,7 @@ Namespace RendaVik.TalriRel.Utility
 
         ''' <summary>
         ''' Appends one line to a log file:
-        ''' "2026-01-31 14:05:09.123  SubmitWHMCSOrder  employee=12  token=...9f2c  message", followed
+        ''' "2026-01-31 14:05:09.123  SubmitWHMCSOrder  employee=12  token=4e1b9f2c  message", followed
         ''' by the error details when ex is given and by data (text, or JSON for an object).
         ''' Nothing is written when writeEntry is False: callers pass IsExtendedLoggingEnabled() or a
         ''' debug flag there. The file's folder is created when missing; a Windows path naming a
@@ -32,7 +32,7 @@ Namespace RendaVik.TalriRel.Utility
         ''' throws: a failure to write is reported to the trace listeners and the caller goes on.
         ''' </summary>
         ''' <param name="logFile">Full path of the log file.</param>
-        ''' <param name="authToken">The caller's API token, of which only the last four characters are written.</param>
+        ''' <param name="authToken">The caller's API token.</param>
         ''' <param name="employeeId">The employee acting, if any.</param>
         ''' <param name="source">What is logging: the web method or operation.</param>
         ''' <param name="ex">An error to describe after the message.</param>
@@ -48,7 +48,7 @@ Namespace RendaVik.TalriRel.Utility
                 entry.Append(Date.Now.ToString("yyyy-MM-dd HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture))
                 entry.Append(vbTab).Append(source)
                 If Not IsNothingOrEmpty(employeeId) Then entry.Append(vbTab).Append("employee=").Append(CStr(employeeId))
-                If Not IsNothingOrEmpty(authToken) Then entry.Append(vbTab).Append("token=").Append(MaskSecret(CStr(authToken)))
+                If Not IsNothingOrEmpty(authToken) Then entry.Append(vbTab).Append("token=").Append(CStr(authToken))
                 entry.Append(vbTab).Append(message)
                 If data IsNot Nothing Then
                     entry.Append(vbTab).Append(If(TypeOf data Is String, CStr(data), JsonConvert.SerializeObject(data)))
@@ -163,14 +163,6 @@ Namespace RendaVik.TalriRel.Utility
             Return value Is Nothing OrElse TypeOf value Is DBNull OrElse CStr(value).Length = 0
         End Function
 
-        ''' <summary>
-        ''' "..." and the last four characters, so entries can be told apart without the log holding
-        ''' usable credentials.
-        ''' </summary>
-        Private Function MaskSecret(ByVal secret As String) As String
-            If secret.Length <= 4 Then Return "..."
-            Return "..." & secret.Substring(secret.Length - 4)
-        End Function
 #End Region
 
     End Module

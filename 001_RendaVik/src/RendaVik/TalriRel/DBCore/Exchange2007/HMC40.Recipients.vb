@@ -391,16 +391,6 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         End Function
 
         ''' <summary>
-        ''' The group of an address in an organisation. Throws an exception whose message contains
-        ''' "No record found" when there is none.
-        ''' </summary>
-        Public Shared Function GetDistributionListByEmail(ByVal Cmd As SqlCommand, ByVal OrganizationId As Integer, ByVal EmailAddress As String) As SqlDataReader
-            Return General.ExecuteRequiredReader(Cmd, "group " & EmailAddress,
-                GroupSelect & "WHERE OrganizationId = @OrganizationId AND EmailAddress = @EmailAddress",
-                General.Param("@OrganizationId", OrganizationId), General.Param("@EmailAddress", If(EmailAddress, String.Empty).Trim()))
-        End Function
-
-        ''' <summary>
         ''' The primary address of a group, or an empty string.
         ''' </summary>
         Public Shared Function GetDListPrimaryEmail(ByVal DistListId As Object) As String

@@ -39,13 +39,6 @@ Namespace RendaVik.TalriRel.RemoteServer.ActiveDirectory
         End Sub
 
         ''' <summary>
-        ''' The user at the path with the fields the directory keeps, or Nothing when there is none.
-        ''' </summary>
-        Public Function FindUser(ByVal UserLDAPURL As String) As JObject
-            Return _Agent.FindObject("aduser", UserLDAPURL)
-        End Function
-
-        ''' <summary>
         ''' Removes the user at the path; one the directory no longer has counts as removed.
         ''' </summary>
         Public Sub RemoveUser(ByVal UserLDAPURL As String)
