@@ -123,6 +123,9 @@ Public Class SubscriptionTests
         Dim listed = Assert.Single(_db.Service().GetFilteredCreditCards(New CreditCardInfo.FilterCreteria With {.CustomerId = OrdersFixture.CustomerId}))
         Assert.Equal("XXXXXXXXXXXX1111", listed.CardNumber)
         Assert.Contains(_db.Service().GetAllCreditCards(), Function(c) c.CardId = cardId)
+        ' An unknown card is not changed, and the default card it would clear stays the default.
+        Assert.Equal(ResponseCodes.Record_Not_Found, _db.Service().SaveCreditCard(cardId + 1000, card).ResponseCode)
+        Assert.True(CBool(_db.Scalar("SELECT IsDefault FROM HB_tblCreditCards WHERE CardId = @p0", cardId)))
 
         card.CardNumber = "4111 1111 1111 1112"
         Assert.Equal(ResponseCodes.InvalidValue, _db.Service().SaveCreditCard(0, card).ResponseCode)

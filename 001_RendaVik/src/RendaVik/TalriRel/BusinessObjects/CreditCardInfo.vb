@@ -102,27 +102,23 @@ Namespace RendaVik.TalriRel.BusinessObjects
             End If
             Dim lastFour As String = If(number.Length >= 4, number.Substring(number.Length - 4), String.Empty)
 
-            Dim connection As SqlConnection = DBCore.General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
+            Dim found As Boolean = True
             Try
-                connection.Open()
-                transaction = connection.BeginTransaction()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                If CardId = 0 Then
-                    CardId = DBCore.Billing.InsertCreditCard(cmd, Card.CustomerId, company, cardType, Card.CardHolderName.Trim(), lastFour, encrypted,
-                                                             Card.ExpiryMonth, Card.ExpiryYear, Card.IsDefault, General.ToInt(EmployeeId), IPAddress)
-                ElseIf Not DBCore.Billing.UpdateCreditCard(cmd, CardId, company, Card.CustomerId, cardType, Card.CardHolderName.Trim(), lastFour, encrypted,
-                                                           Card.ExpiryMonth, Card.ExpiryYear, Card.IsDefault) Then
-                    transaction.Rollback()
-                    Return New ResponseArguments(Title, Constants.ResponseCodes.Record_Not_Found, "Card " & CardId & " is not a card of the customer.", False)
-                End If
-                transaction.Commit()
+                DBCore.General.InTransaction(
+                    Sub(cmd)
+                        If CardId = 0 Then
+                            CardId = DBCore.Billing.InsertCreditCard(cmd, Card.CustomerId, company, cardType, Card.CardHolderName.Trim(), lastFour, encrypted,
+                                                                     Card.ExpiryMonth, Card.ExpiryYear, Card.IsDefault, General.ToInt(EmployeeId), IPAddress)
+                        Else
+                            found = DBCore.Billing.UpdateCreditCard(cmd, CardId, company, Card.CustomerId, cardType, Card.CardHolderName.Trim(), lastFour, encrypted,
+                                                                    Card.ExpiryMonth, Card.ExpiryYear, Card.IsDefault)
+                            ' Throwing rolls back the default card it cleared.
+                            If Not found Then Throw New DataException("No record found: card " & CardId & ".")
+                        End If
+                    End Sub)
             Catch ex As Exception
-                If transaction IsNot Nothing AndAlso transaction.Connection IsNot Nothing Then transaction.Rollback()
+                If Not found Then Return New ResponseArguments(Title, Constants.ResponseCodes.Record_Not_Found, "Card " & CardId & " is not a card of the customer.", False)
                 Return New ResponseArguments(Title, Constants.ResponseCodes.OperationFailed, "The card was not saved: " & ex.Message, False)
-            Finally
-                DBCore.General.CloseConnection(connection)
             End Try
             Return New ResponseArguments(Title, Constants.ResponseCodes.Success, "Card " & CardId & " saved.", True, CStr(CardId))
         End Function

@@ -36,32 +36,21 @@ Namespace RendaVik.TalriRel.DBCore
             If account.Length = 0 Then
                 Throw New ArgumentException("A KeyCloak sign-in needs the account it belongs to.", NameOf(UserName))
             End If
-            Dim connection As SqlConnection = General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
-            Try
-                connection.Open()
-                transaction = connection.BeginTransaction()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                General.ExecuteNonQuery(cmd, "DELETE FROM HB_tblKeyCloakAuthUsers WHERE UserName = @UserName",
-                    General.Param("@UserName", account))
-                General.ExecuteNonQuery(cmd,
-                    "INSERT INTO HB_tblKeyCloakAuthUsers (UserName, AuthLevel, KCT, KCRT, IDT, LogInDate, UpdatedDate) " &
-                    "VALUES (@UserName, @AuthLevel, @KCT, @KCRT, @IDT, @LogInDate, @UpdatedDate)",
-                    General.Param("@UserName", account),
-                    General.Param("@AuthLevel", AuthLevel),
-                    General.Param("@KCT", Utility.Utility.Encrypt(KCT)),
-                    General.Param("@KCRT", Utility.Utility.Encrypt(KCRT)),
-                    General.Param("@IDT", Utility.Utility.Encrypt(IDT)),
-                    General.Param("@LogInDate", LogInDate),
-                    General.Param("@UpdatedDate", UpdatedDate))
-                transaction.Commit()
-            Catch
-                If transaction IsNot Nothing Then transaction.Rollback()
-                Throw
-            Finally
-                General.CloseConnection(connection)
-            End Try
+            General.InTransaction(
+                Sub(cmd)
+                    General.ExecuteNonQuery(cmd, "DELETE FROM HB_tblKeyCloakAuthUsers WHERE UserName = @UserName",
+                        General.Param("@UserName", account))
+                    General.ExecuteNonQuery(cmd,
+                        "INSERT INTO HB_tblKeyCloakAuthUsers (UserName, AuthLevel, KCT, KCRT, IDT, LogInDate, UpdatedDate) " &
+                        "VALUES (@UserName, @AuthLevel, @KCT, @KCRT, @IDT, @LogInDate, @UpdatedDate)",
+                        General.Param("@UserName", account),
+                        General.Param("@AuthLevel", AuthLevel),
+                        General.Param("@KCT", Utility.Utility.Encrypt(KCT)),
+                        General.Param("@KCRT", Utility.Utility.Encrypt(KCRT)),
+                        General.Param("@IDT", Utility.Utility.Encrypt(IDT)),
+                        General.Param("@LogInDate", LogInDate),
+                        General.Param("@UpdatedDate", UpdatedDate))
+                End Sub)
         End Sub
 
         ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 Namespace RendaVik.TalriRel.DBCore
 
     ''' <summary>
@@ -47,32 +45,16 @@ Namespace RendaVik.TalriRel.DBCore
             If String.IsNullOrWhiteSpace(LicenseData) Then
                 Throw New ArgumentException("The activation answer is empty.", NameOf(LicenseData))
             End If
-            Dim connection As SqlConnection = General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
-            Try
-                connection.Open()
-                transaction = connection.BeginTransaction()
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                General.ExecuteNonQuery(cmd, "UPDATE HB_tblLicenses SET IsCurrent = 0 WHERE IsCurrent = 1")
-                General.ExecuteNonQuery(cmd,
-                    "INSERT INTO HB_tblLicenses (LicenseKey, LicenseData, IsActivated, IsCurrent, UpdatedDate) " &
-                    "VALUES (@LicenseKey, @LicenseData, @IsActivated, 1, GETDATE())",
-                    General.Param("@LicenseKey", If(LicenseKey, String.Empty)),
-                    General.Param("@LicenseData", LicenseData.Trim()),
-                    General.Param("@IsActivated", IsActivated))
-                transaction.Commit()
-            Catch
-                If transaction IsNot Nothing Then
-                    Try
-                        transaction.Rollback()
-                    Catch
-                    End Try
-                End If
-                Throw
-            Finally
-                General.CloseConnection(connection)
-            End Try
+            General.InTransaction(
+                Sub(cmd)
+                    General.ExecuteNonQuery(cmd, "UPDATE HB_tblLicenses SET IsCurrent = 0 WHERE IsCurrent = 1")
+                    General.ExecuteNonQuery(cmd,
+                        "INSERT INTO HB_tblLicenses (LicenseKey, LicenseData, IsActivated, IsCurrent, UpdatedDate) " &
+                        "VALUES (@LicenseKey, @LicenseData, @IsActivated, 1, GETDATE())",
+                        General.Param("@LicenseKey", If(LicenseKey, String.Empty)),
+                        General.Param("@LicenseData", LicenseData.Trim()),
+                        General.Param("@IsActivated", IsActivated))
+                End Sub)
         End Sub
 
         ''' <summary>

@@ -311,26 +311,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
             End If
 
             Dim invoiceId As Integer = 0
-            Dim connection As SqlConnection = DBCore.General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
             Try
-                connection.Open()
-                transaction = connection.BeginTransaction(IsolationLevel.ReadCommitted)
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                Dim billedItem As Integer = SaveAccount(cmd, price, employee)
-                SaveServiceDetails(cmd, price)
-                If WHMCSHostingId > 0 Then DBCore.Subscriptions.InsertWHMCSToMPHosting(cmd, CompanyId, WHMCSHostingId, HostingId, HostingTypeId)
-                invoiceId = Bill(cmd, price, billedItem, employee, billing, CBool(SendInvoiceEmail))
-                DBCore.ServiceHosting.InsertServiceJob(cmd, CompanyId, CustomerId, HostingId, HostingTypeId, ProvisionAction, price.ItemId, price.BillingCycleId,
-                                                       employee, Comments, ToXml(), 1)
-                transaction.Commit()
+                General.InTransaction(
+                    Sub(cmd)
+                        Dim billedItem As Integer = SaveAccount(cmd, price, employee)
+                        SaveServiceDetails(cmd, price)
+                        If WHMCSHostingId > 0 Then DBCore.Subscriptions.InsertWHMCSToMPHosting(cmd, CompanyId, WHMCSHostingId, HostingId, HostingTypeId)
+                        invoiceId = Bill(cmd, price, billedItem, employee, billing, CBool(SendInvoiceEmail))
+                        DBCore.ServiceHosting.InsertServiceJob(cmd, CompanyId, CustomerId, HostingId, HostingTypeId, ProvisionAction, price.ItemId, price.BillingCycleId,
+                                                               employee, Comments, ToXml(), 1)
+                    End Sub)
             Catch ex As Exception
-                If transaction IsNot Nothing Then transaction.Rollback()
                 HostingId = 0
                 Return New ResponseArguments(title, ResponseCodes.OperationFailed, "The subscription was not made: " & ex.Message, False)
-            Finally
-                DBCore.General.CloseConnection(connection)
             End Try
 
             Dim message As String = SubscriptionName & " subscribed successfully (subscription " & HostingId & ", invoice " & invoiceId & ")."
@@ -596,26 +589,19 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
                 End Using
             End If
 
-            Dim queueId As String
-            Dim connection As SqlConnection = DBCore.General.GetConnection()
-            Dim transaction As SqlTransaction = Nothing
+            Dim queueId As String = String.Empty
             Try
-                connection.Open()
-                transaction = connection.BeginTransaction(IsolationLevel.ReadCommitted)
-                Dim cmd As SqlCommand = connection.CreateCommand()
-                cmd.Transaction = transaction
-                DBCore.Subscriptions.UpdateSubscriptionState(cmd, HostingId, suspended, cancelled, status, Comments)
-                If creditLine > 0 Then
-                    DBCore.Billing.CancelInvoiceItem(cmd, creditInvoice, company, creditLine, Comments, employee, customer, credit, credit > 0)
-                    DBCore.Billing.ApplyBalanceOnInvoicesOfCustomer(cmd, customer, employee, company)
-                End If
-                queueId = DBCore.Billing.InsertInServiceQueue(cmd, 0, company, ServiceTypeId, HostingId, 1, employee, Comments, CInt(Action), True)
-                transaction.Commit()
+                General.InTransaction(
+                    Sub(cmd)
+                        DBCore.Subscriptions.UpdateSubscriptionState(cmd, HostingId, suspended, cancelled, status, Comments)
+                        If creditLine > 0 Then
+                            DBCore.Billing.CancelInvoiceItem(cmd, creditInvoice, company, creditLine, Comments, employee, customer, credit, credit > 0)
+                            DBCore.Billing.ApplyBalanceOnInvoicesOfCustomer(cmd, customer, employee, company)
+                        End If
+                        queueId = DBCore.Billing.InsertInServiceQueue(cmd, 0, company, ServiceTypeId, HostingId, 1, employee, Comments, CInt(Action), True)
+                    End Sub)
             Catch ex As Exception
-                If transaction IsNot Nothing Then transaction.Rollback()
                 Return New ResponseArguments(title, ResponseCodes.OperationFailed, "The subscription's state was not changed: " & ex.Message, False)
-            Finally
-                DBCore.General.CloseConnection(connection)
             End Try
 
             Dim message As String = "Subscription " & HostingId & ": " & Action.ToString() & " queued as task " & queueId & "."
