@@ -97,6 +97,10 @@ Public Class ExchangeTests
         Ok(_panel.Service().SetMailboxEmailAddressAsPrimary(_panel.Contoso, upn, "sales@contoso.example"))
         Assert.Equal({"sales@contoso.example|True", "eve@contoso.example|False"},
                      _panel.Service().GetMailboxEmailAddresses(_panel.Contoso, upn).Select(Function(a) $"{a.EmailAddress}|{a.IsPrimary}"))
+        Ok(_panel.Service().AddMailboxEmailAddress(_panel.Contoso, upn, New EM.MailboxEmailAddress With {.EmailAddress = "info@contoso.example"}))
+        Ok(_panel.Service().RemoveMailboxEmailAddress(_panel.Contoso, upn, New EM.MailboxEmailAddress With {.EmailAddress = "info@contoso.example"}))
+        Assert.Equal("The address eve@contoso.example is the mailbox's user principal name.",
+                     _panel.Service().RemoveMailboxEmailAddress(_panel.Contoso, upn, New EM.MailboxEmailAddress With {.EmailAddress = upn}).ResponseMessage)
 
         Dim foreign = _panel.Service().AddMailboxEmailAddress(_panel.Contoso, upn, New EM.MailboxEmailAddress With {.EmailAddress = "eve@fabrikam.example"})
         Assert.Equal(ResponseCodes.InvalidInput, foreign.ResponseCode)
@@ -154,6 +158,9 @@ Public Class ExchangeTests
         Assert.Equal({"team@contoso.example"}, _panel.Service().GetMailboxGroupMembership(_panel.Contoso, lou))
         Ok(_panel.Service().RemoveGroupMember(_panel.Contoso, "team@contoso.example", kim))
         Assert.Equal({lou}, _panel.Service().GetGroupListing(_panel.Contoso).Single(Function(g) g.EmailAddress = "team@contoso.example").Members)
+        Ok(_panel.Service().AddGroupEmail(_panel.Contoso, "team@contoso.example", New EM.GroupEmailAddress With {.EmailAddress = "crew@contoso.example", .IsPrimary = True}))
+        Ok(_panel.Service().RemoveGroupEmail(_panel.Contoso, "crew@contoso.example", "team@contoso.example"))
+        Assert.Equal({"crew@contoso.example|True"}, _panel.Service().GetGroupEmails(_panel.Contoso, "crew@contoso.example").Select(Function(a) $"{a.EmailAddress}|{a.IsPrimary}"))
     End Sub
 
     <Fact>

@@ -192,12 +192,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' </summary>
         Public Shared Function GetGroupEmails(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal GroupEmail As String) As List(Of GroupEmailAddress)
             Dim org As OrganizationContext = OpenOrganization(OrganizationId, CompanyId)
-            Dim server As JObject = ServerGroup(org, OpenGroup(org, GroupEmail))
-            Dim result As New List(Of GroupEmailAddress) From {New GroupEmailAddress With {.EmailAddress = RemoteServer.RemoteServerClient.TextOf(server, "primarySmtpAddress"), .IsPrimary = True}}
-            For Each address As String In SecondaryAddresses(server)
-                result.Add(New GroupEmailAddress With {.EmailAddress = address})
-            Next
-            Return result
+            Return AddressList(ServerGroup(org, OpenGroup(org, GroupEmail)), Function(address, primary) New GroupEmailAddress With {.EmailAddress = address, .IsPrimary = primary})
         End Function
 
         ''' <summary>
@@ -210,17 +205,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                 Function(org, group)
                     If ObjEmail Is Nothing Then Throw New ArgumentException("The e-mail address is missing.")
                     Dim address As String = RequireFreeOrganizationAddress(org, ObjEmail.EmailAddress, "The e-mail address")
-                    Dim server As JObject = ServerGroup(org, group)
-                    Dim primary As String = RemoteServer.RemoteServerClient.TextOf(server, "primarySmtpAddress")
-                    Dim others As List(Of String) = SecondaryAddresses(server)
-                    If ObjEmail.IsPrimary Then
-                        others.Add(primary)
-                        primary = address
-                    Else
-                        others.Add(address)
-                    End If
-                    SaveGroupAddresses(org, group, primary, others)
-                    Return Done(Title, "Address " & address & " added to " & group.Name & ".")
+                    Return AddAddress(Title, ServerGroup(org, group), address, ObjEmail.IsPrimary, group.Name, Sub(primary, others) SaveGroupAddresses(org, group, primary, others))
                 End Function)
         End Function
 
@@ -232,15 +217,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Return RunOnGroup(Title, OrganizationId, CompanyId, GroupEmail, AuditAccount, EventItem.DListDataModification,
                 Function(org, group)
                     Dim address As String = RequireAddress(EmailAddress, "The e-mail address")
-                    Dim server As JObject = ServerGroup(org, group)
-                    Dim primary As String = RemoteServer.RemoteServerClient.TextOf(server, "primarySmtpAddress")
-                    If String.Equals(address, primary, StringComparison.OrdinalIgnoreCase) Then
-                        Return Refused(Title, ResponseCodes.OperationNotAllowed, "The primary address " & address & " cannot be removed.")
-                    End If
-                    Dim others As List(Of String) = SecondaryAddresses(server)
-                    If others.RemoveAll(Function(a) String.Equals(a, address, StringComparison.OrdinalIgnoreCase)) = 0 Then Throw New ArgumentException("The group has no address " & address & ".")
-                    SaveGroupAddresses(org, group, primary, others)
-                    Return Done(Title, "Address " & address & " removed from " & group.Name & ".")
+                    Return RemoveAddress(Title, ServerGroup(org, group), address, group.Name, "The primary address " & address & " cannot be removed.", Nothing,
+                                         "The group has no address " & address & ".", Sub(primary, others) SaveGroupAddresses(org, group, primary, others))
                 End Function)
         End Function
 

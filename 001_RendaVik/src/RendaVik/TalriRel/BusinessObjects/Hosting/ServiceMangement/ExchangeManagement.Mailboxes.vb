@@ -391,13 +391,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
         ''' The e-mail addresses of a mailbox, the primary one first.
         ''' </summary>
         Public Shared Function GetMailboxEmailAddresses(ByVal OrganizationId As Integer, ByVal CompanyId As Object, ByVal MailboxUPN As String) As List(Of MailboxEmailAddress)
-            Dim mailbox As JObject = ReadMailbox(OrganizationId, CompanyId, MailboxUPN)
-            Dim result As New List(Of MailboxEmailAddress) From {
-                New MailboxEmailAddress With {.EmailAddress = RemoteServer.RemoteServerClient.TextOf(mailbox, "primarySmtpAddress"), .IsPrimary = True}}
-            For Each address As String In SecondaryAddresses(mailbox)
-                result.Add(New MailboxEmailAddress With {.EmailAddress = address})
-            Next
-            Return result
+            Return AddressList(ReadMailbox(OrganizationId, CompanyId, MailboxUPN), Function(address, primary) New MailboxEmailAddress With {.EmailAddress = address, .IsPrimary = primary})
         End Function
 
         ''' <summary>
@@ -411,17 +405,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
                 Function(org, mailbox)
                     If MBEmailAddress Is Nothing Then Throw New ArgumentException("The e-mail address is missing.")
                     Dim address As String = RequireFreeOrganizationAddress(org, MBEmailAddress.EmailAddress, "The e-mail address")
-                    Dim server As JObject = ServerMailbox(org, mailbox)
-                    Dim primary As String = RemoteServer.RemoteServerClient.TextOf(server, "primarySmtpAddress")
-                    Dim others As List(Of String) = SecondaryAddresses(server)
-                    If MBEmailAddress.IsPrimary Then
-                        others.Add(primary)
-                        primary = address
-                    Else
-                        others.Add(address)
-                    End If
-                    SaveMailboxAddresses(org, mailbox, primary, others, Nothing)
-                    Return Done(Title, "Address " & address & " added to " & mailbox.UPN & ".")
+                    Return AddAddress(Title, ServerMailbox(org, mailbox), address, MBEmailAddress.IsPrimary, mailbox.UPN, Sub(primary, others) SaveMailboxAddresses(org, mailbox, primary, others, Nothing))
                 End Function)
         End Function
 
@@ -434,20 +418,9 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Return RunOnMailbox(Title, OrganizationId, CompanyId, MailboxUPN, AuditAccount, EventItem.Delete,
                 Function(org, mailbox)
                     Dim address As String = RequireAddress(If(MBEmailAddress Is Nothing, String.Empty, MBEmailAddress.EmailAddress), "The e-mail address")
-                    Dim server As JObject = ServerMailbox(org, mailbox)
-                    Dim primary As String = RemoteServer.RemoteServerClient.TextOf(server, "primarySmtpAddress")
-                    If String.Equals(address, primary, StringComparison.OrdinalIgnoreCase) Then
-                        Return Refused(Title, ResponseCodes.OperationNotAllowed, "The primary address " & address & " cannot be removed: make another address primary first.")
-                    End If
-                    If String.Equals(address, mailbox.UPN, StringComparison.OrdinalIgnoreCase) Then
-                        Return Refused(Title, ResponseCodes.OperationNotAllowed, "The address " & address & " is the mailbox's user principal name.")
-                    End If
-                    Dim others As List(Of String) = SecondaryAddresses(server)
-                    If others.RemoveAll(Function(a) String.Equals(a, address, StringComparison.OrdinalIgnoreCase)) = 0 Then
-                        Throw New ArgumentException("The mailbox " & mailbox.UPN & " has no address " & address & ".")
-                    End If
-                    SaveMailboxAddresses(org, mailbox, primary, others, Nothing)
-                    Return Done(Title, "Address " & address & " removed from " & mailbox.UPN & ".")
+                    Return RemoveAddress(Title, ServerMailbox(org, mailbox), address, mailbox.UPN, "The primary address " & address & " cannot be removed: make another address primary first.",
+                                         If(String.Equals(address, mailbox.UPN, StringComparison.OrdinalIgnoreCase), "The address " & address & " is the mailbox's user principal name.", Nothing),
+                                         "The mailbox " & mailbox.UPN & " has no address " & address & ".", Sub(primary, others) SaveMailboxAddresses(org, mailbox, primary, others, Nothing))
                 End Function)
         End Function
 

@@ -340,6 +340,54 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
             Return result
         End Function
 
+        ''' <summary>
+        ''' The addresses of a server object, the primary one first, each made by Make (the address, whether
+        ''' it is the primary one).
+        ''' </summary>
+        Friend Shared Function AddressList(Of T)(ByVal Obj As JObject, ByVal Make As Func(Of String, Boolean, T)) As List(Of T)
+            Dim result As New List(Of T) From {Make(RemoteServer.RemoteServerClient.TextOf(Obj, "primarySmtpAddress"), True)}
+            For Each address As String In SecondaryAddresses(Obj)
+                result.Add(Make(address, False))
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' Adds an address to a server object's addresses (with AsPrimary as its primary one, the old primary
+        ''' then one of the others) and has Save keep the primary and the others. Name names the object in the
+        ''' answer.
+        ''' </summary>
+        Friend Shared Function AddAddress(ByVal Title As String, ByVal Obj As JObject, ByVal Address As String, ByVal AsPrimary As Boolean, ByVal Name As String,
+                                          ByVal Save As Action(Of String, List(Of String))) As ResponseArguments
+            Dim primary As String = RemoteServer.RemoteServerClient.TextOf(Obj, "primarySmtpAddress")
+            Dim others As List(Of String) = SecondaryAddresses(Obj)
+            If AsPrimary Then
+                others.Add(primary)
+                primary = Address
+            Else
+                others.Add(Address)
+            End If
+            Save(primary, others)
+            Return Done(Title, "Address " & Address & " added to " & Name & ".")
+        End Function
+
+        ''' <summary>
+        ''' Takes an address other than the primary one out of a server object's addresses and has Save keep
+        ''' the primary and the others left. Refused with PrimaryRefusal for the primary address, and with
+        ''' Refusal when it is not Nothing; an ArgumentException with NotFound when the object has no such
+        ''' address. Name names the object in the answer.
+        ''' </summary>
+        Friend Shared Function RemoveAddress(ByVal Title As String, ByVal Obj As JObject, ByVal Address As String, ByVal Name As String, ByVal PrimaryRefusal As String,
+                                             ByVal Refusal As String, ByVal NotFound As String, ByVal Save As Action(Of String, List(Of String))) As ResponseArguments
+            Dim primary As String = RemoteServer.RemoteServerClient.TextOf(Obj, "primarySmtpAddress")
+            If String.Equals(Address, primary, StringComparison.OrdinalIgnoreCase) Then Return Refused(Title, ResponseCodes.OperationNotAllowed, PrimaryRefusal)
+            If Refusal IsNot Nothing Then Return Refused(Title, ResponseCodes.OperationNotAllowed, Refusal)
+            Dim others As List(Of String) = SecondaryAddresses(Obj)
+            If others.RemoveAll(Function(a) String.Equals(a, Address, StringComparison.OrdinalIgnoreCase)) = 0 Then Throw New ArgumentException(NotFound)
+            Save(primary, others)
+            Return Done(Title, "Address " & Address & " removed from " & Name & ".")
+        End Function
+
 #End Region
 
     End Class
