@@ -63,6 +63,8 @@ Public Class ReportsTests
         Assert.Equal("Storage|2|2.5", String.Join("|", azure("MeterCategory"), azure("Quantity"), azure("Cost")))
         Assert.Equal(3, CInt(JArray.Parse(_db.Service().GetCSPDirectRoutingUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()("Calls")))
         Assert.Equal("Business Standard", CStr(JArray.Parse(_db.Service().GetCSPSubscriptionUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()("CustomOfferName")))
+        Dim offer = JArray.Parse(_db.Service().GetCSPDetailedUsageReportJSON(New ReportingCriteria With {.CompanyId = 1})).Single()
+        Assert.Equal("Business Standard|3", String.Join("|", offer("OfferName"), offer("AvailableLicenses")))
         Assert.Throws(Of Exception)(Function() _db.Service("beta-api", "Beta-Pass1").GetCSPDetailedUsageReportJSON(New ReportingCriteria()))
     End Sub
 End Class

@@ -8,16 +8,17 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365
 
         ''' <summary>
         ''' One row per tenant: its offers and the licences bought and assigned (see
-        ''' DBCore.Reports.CSPTenantUsage), in the language LanguageCode.
+        ''' DBCore.Reports.CSPTenantUsage), in the language LanguageCode; with Detailed one row per tenant
+        ''' and offer (GetDetailedUsageReport).
         ''' </summary>
         Public Shared Function GetUsageReport(ByVal LanguageCode As Object, ByVal TenantName As String, ByVal CustomerName As String, ByVal CompanyId As Object,
                                               ByVal CustomerId As Object, ByVal CompanyName As String, ByVal IncludeEmptyTenants As Boolean,
                                               ByVal OwnCustomersOnly As Boolean, ByVal IncludeCancelled As Boolean, ByVal SortColumn As String,
                                               ByVal SortDirection As String, ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal SubResellerID As Object,
-                                              ByRef TotalRecords As Integer, ByVal StaffRoleId As Object) As DataTable
+                                              ByRef TotalRecords As Integer, ByVal StaffRoleId As Object, Optional ByVal Detailed As Boolean = False) As DataTable
             Return New DBCore.Reports(LanguageCode, CompanyId, CustomerId, OwnCustomersOnly, IncludeCancelled).GenerateCSPTenantUsageReport(
                 TenantName, CustomerName, CompanyId, CustomerId, CompanyName, IncludeEmptyTenants, SortColumn, SortDirection, PageIndex, PageSize,
-                SubResellerID, TotalRecords, StaffRoleId, False)
+                SubResellerID, TotalRecords, StaffRoleId, Detailed)
         End Function
 
         ''' <summary>
@@ -29,9 +30,8 @@ Namespace RendaVik.TalriRel.BusinessObjects.O365
                                                       ByVal OwnCustomersOnly As Boolean, ByVal IncludeCancelled As Boolean, ByVal SortColumn As String,
                                                       ByVal SortDirection As String, ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal SubResellerID As Object,
                                                       ByRef TotalRecords As Integer, ByVal StaffRoleId As Object) As DataTable
-            Return New DBCore.Reports(LanguageCode, CompanyId, CustomerId, OwnCustomersOnly, IncludeCancelled).GenerateCSPTenantUsageReport(
-                TenantName, CustomerName, CompanyId, CustomerId, CompanyName, IncludeEmptyTenants, SortColumn, SortDirection, PageIndex, PageSize,
-                SubResellerID, TotalRecords, StaffRoleId, True)
+            Return GetUsageReport(LanguageCode, TenantName, CustomerName, CompanyId, CustomerId, CompanyName, IncludeEmptyTenants, OwnCustomersOnly,
+                                  IncludeCancelled, SortColumn, SortDirection, PageIndex, PageSize, SubResellerID, TotalRecords, StaffRoleId, True)
         End Function
 
         ''' <summary>
