@@ -115,6 +115,8 @@ Public Class PagesTests
         Assert.Equal("6", customers("Active Subscriptions"))
         Assert.Equal("2", Cards(stats, "Hosted Exchange")("Organizations"))
         Assert.Equal("3", Cards(stats, "Hosted Exchange")("Mailboxes"))
+        Dim crm = Cards(New JObject(New JProperty("categories", JArray.FromObject(New TalriRelService().GetUsageReportStatsHelper("1", "-1")))), "CRM")
+        Assert.Equal("2|7", crm("Organizations") & "|" & crm("Users"))
 
         SignIn("11")
         stats = JObject.Parse(CStr(New TalriRelService().GetDashboardStats("1", "-1")))

@@ -658,9 +658,9 @@ Namespace RendaVik.TalriRel.DBCore
                                                      ByVal MiscHosting As Boolean, ByVal ActiveDirectory As Boolean, ByVal DedicatedHosting As Boolean,
                                                      ByVal SSL As Boolean, ByVal DomainNames As Boolean, ByVal VPS As Boolean, ByVal Office365 As Boolean,
                                                      ByVal RDS As Boolean, ByVal WorkFolders As Boolean, ByVal SIPHosting As Boolean, ByVal SIPManaged As Boolean) As Integer
-            Dim types As New List(Of Integer)
+            Dim types As New List(Of SqlParameter)
             Dim add = Sub(allowed As Boolean, type As Utility.Constants.PackageTypes)
-                          If allowed Then types.Add(CInt(type))
+                          If allowed Then types.Add(General.Param("@PackageTypeId" & types.Count, CInt(type)))
                       End Sub
             add(Exchange, Utility.Constants.PackageTypes.Exchange) : add(Lync, Utility.Constants.PackageTypes.Lync)
             add(CRM, Utility.Constants.PackageTypes.CRM) : add(SharePoint, Utility.Constants.PackageTypes.SharePoint)
@@ -672,8 +672,8 @@ Namespace RendaVik.TalriRel.DBCore
             add(SIPHosting OrElse SIPManaged, Utility.Constants.PackageTypes.SIPHosting)
             If types.Count = 0 Then Return 0
             Return CountInScope("SELECT COUNT(*) FROM HB_tblSubscriptions s INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
-                                "WHERE s.IsCancelled = 0 AND s.IsPending = 0 AND s.IsSuspended = 0 AND s.PackageTypeId IN (" & String.Join(", ", types) & ")",
-                                CompanyId, SubResellerId, StaffRoleId)
+                                "WHERE s.IsCancelled = 0 AND s.IsPending = 0 AND s.IsSuspended = 0 AND s.PackageTypeId IN (" & String.Join(", ", types.Select(Function(t) t.ParameterName)) & ")",
+                                CompanyId, SubResellerId, StaffRoleId, types.ToArray())
         End Function
 
         ''' <summary>
@@ -748,13 +748,15 @@ Namespace RendaVik.TalriRel.DBCore
                                 New With {.Name = "RDSOrgCount", .Type = Utility.Constants.PackageTypes.RDS},
                                 New With {.Name = "SIPAccountsCount", .Type = Utility.Constants.PackageTypes.SIPHosting},
                                 New With {.Name = "HVoiceAccountsCount", .Type = Utility.Constants.PackageTypes.HostedVoice}}
-                columns.Add("(SELECT COUNT(*) " & active & " AND s.PackageTypeId = " & CInt(figure.Type) & ") AS " & figure.Name)
+                columns.Add("(SELECT COUNT(*) " & active & " AND s.PackageTypeId = @" & figure.Name & ") AS " & figure.Name)
+                parameters.Add(General.Param("@" & figure.Name, CInt(figure.Type)))
             Next
             For Each figure In {New With {.Name = "DBCount", .Kind = "Database"}, New With {.Name = "DBUserCount", .Kind = "DatabaseUser"},
                                 New With {.Name = "PleskDomainsCount", .Kind = "PleskDomain"}, New With {.Name = "CRMUserCount", .Kind = "CRMUser"},
                                 New With {.Name = "SPUserCount", .Kind = "SharePointUser"}}
                 columns.Add("(SELECT ISNULL(SUM(r.Used), 0) FROM HB_tblSubscriptionResourceUsage r INNER JOIN HB_tblSubscriptions s ON s.Id = r.SubscriptionId " &
-                            "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND r.ResourceKind = N'" & figure.Kind & "' AND " & scope & ") AS " & figure.Name)
+                            "INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId WHERE s.IsCancelled = 0 AND r.ResourceKind = @" & figure.Name & " AND " & scope & ") AS " & figure.Name)
+                parameters.Add(General.Param("@" & figure.Name, figure.Kind))
             Next
             columns.Add("(SELECT COUNT(*) FROM HB_tblExchangeMailboxes m INNER JOIN HB_tblExchangeOrganizations o ON o.OrganizationId = m.OrganizationId " &
                         "INNER JOIN HB_tblSubscriptions s ON s.Id = o.ExchHostingId INNER JOIN HB_tblCustomers cu ON cu.CustomerId = s.CustomerId " &
@@ -770,10 +772,11 @@ Namespace RendaVik.TalriRel.DBCore
 
         ''' <summary>
         ''' Counts the rows of a query on customers (alias cu) within the dashboard's scope; the query
-        ''' ends with its WHERE conditions, to which the scope is added.
+        ''' ends with its WHERE conditions, to which the scope is added. Values are the query's own parameters.
         ''' </summary>
-        Private Shared Function CountInScope(ByVal Sql As String, ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object) As Integer
-            Dim parameters As New List(Of SqlParameter)
+        Private Shared Function CountInScope(ByVal Sql As String, ByVal CompanyId As Object, ByVal SubResellerId As Object, ByVal StaffRoleId As Object,
+                                             ByVal ParamArray Values As SqlParameter()) As Integer
+            Dim parameters As New List(Of SqlParameter)(Values)
             Dim scope As String = DashboardScope(CompanyId, SubResellerId, StaffRoleId, parameters)
             Return General.ToInt(General.ExecuteScalar(Nothing, Sql & " AND " & scope, parameters.ToArray()))
         End Function
