@@ -51,10 +51,14 @@ Public Class PanelFixture
         End Using
     End Sub
 
-    ''' <summary>The Dispose of a fixture with a remote agent stand-in: stops the agent, deletes its store file, then stops the database.</summary>
+    ''' <summary>
+    ''' The Dispose of a fixture with a remote agent stand-in: stops the agent, deletes its store file and the
+    ''' folder of files it kept beside it (STORE.files), then stops the database.
+    ''' </summary>
     Protected Sub DisposeWithAgent(agent As StandInProcess, store As String)
         agent.Dispose()
         IO.File.Delete(store)
+        If IO.Directory.Exists(store & ".files") Then IO.Directory.Delete(store & ".files", True)
         MyBase.Dispose()
     End Sub
 End Class

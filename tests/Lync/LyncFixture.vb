@@ -67,9 +67,6 @@ Public Class LyncFixture
 
     ''' <summary>Stops the agent and deletes its store, then stops the database.</summary>
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
-        _agentProcess.Dispose()
-        File.Delete(_store)
-        If Directory.Exists(_store & ".files") Then Directory.Delete(_store & ".files", True)
-        MyBase.Dispose()
+        DisposeWithAgent(_agentProcess, _store)
     End Sub
 End Class

@@ -65,9 +65,7 @@ Public Class OrdersFixture
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         _gateways.Dispose()
-        _agent.Dispose()
-        File.Delete(_store)
-        MyBase.Dispose()
+        DisposeWithAgent(_agent, _store)
     End Sub
 
     ''' <summary>

@@ -31,12 +31,7 @@ Public Class WhmcsFixture
     End Sub
 
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
-        Agent.Dispose()
         MimeCast.Dispose()
-        For Each leftover In {_store, _store & ".files"}
-            If File.Exists(leftover) Then File.Delete(leftover)
-            If Directory.Exists(leftover) Then Directory.Delete(leftover, True)
-        Next
-        MyBase.Dispose()
+        DisposeWithAgent(Agent, _store)
     End Sub
 End Class
