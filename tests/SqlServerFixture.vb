@@ -38,13 +38,6 @@ Public Class SqlServerFixture
         End Get
     End Property
 
-    ''' <summary>What the stand-in wrote to standard output and standard error so far (its errors name the statement).</summary>
-    Public ReadOnly Property Output As String
-        Get
-            Return _standIn.Output
-        End Get
-    End Property
-
     ''' <summary>Stops the stand-in and deletes its database file.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         SqlConnection.ClearPool(New SqlConnection(ConnectionString))

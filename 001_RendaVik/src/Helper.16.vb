@@ -104,7 +104,7 @@ Partial Public Class Helper
                         actionName = Resources.Content.strSyncGroupsFromBackend
                     Case GroupActions.SetMailboxUMSettings
                         actionName = Resources.Content.strSetMailboxUMSettings
-                    Case GroupActions.SynchronizeMailboxesFromBackend
+                    Case GroupActions.SynchronizeMailbox
                         actionName = Resources.Content.strSyncMailbox
                     Case GroupActions.RemoveMailbox
                         actionName = Resources.Content.strRemoveMailbox

@@ -6,7 +6,7 @@ Imports EM = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.Exchange
 
 ''' <summary>
 ''' Job C11: the Exchange pages' helpers (ExchangeHelper) on the organisation of ExchangeFixture: a mailbox's PST
-''' export job started, suspended, resumed (also once failed) then cancelled, a mailbox's Outlook profile, the
+''' export job started, suspended, resumed (also once failed), completed then cancelled, a mailbox's Outlook profile, the
 ''' export of the distribution lists, and the check of aliases and forwarding against the accepted domains.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
@@ -46,6 +46,10 @@ Public Class ExchangeHelperTests
         Assert.Equal(CInt(RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus.Suspended), CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")))
         ExchangeHelper.ResumePSTJob(jobId)
         Assert.Equal("Queued|Queued", $"{_panel.Servers().FindObject("mailboxexportrequest", requestId)("status")}|{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}")
+        ' The resumed request is followed until the server completes it, and its size is recorded.
+        _panel.Servers().ChangeObject("mailboxexportrequest", requestId, New JObject(New JProperty("status", "Completed"), New JProperty("sizeMB", 12)))
+        ExchangeJobHandler.ProcessJobs(jobId, True)
+        Assert.Equal("Completed|12", $"{CType(CInt(Standalone.GetPSTJobByJobId(jobId).Rows(0)("Status")), RendaVik.TalriRel.DBCore.Constants.MailboxPSTJobStatus)}|{_panel.Scalar("SELECT SUM(SizeMB) FROM HB_tblExchangePSTQuotaUsage WHERE MailboxId = @p0 AND UsageType = 1", mailboxId)}")
 
         ExchangeHelper.CancelPSTJob(jobId, "audit")
         Assert.Empty(_panel.Servers().ListObjects("mailboxexportrequest"))

@@ -27,6 +27,9 @@ Public Class CatalogueTests
         Assert.Single(actions, Function(a) a.Value = CStr(CInt(GroupActions.SetArchiveEnabledDisable)))
         Dim names = Helper.GetOffice365GroupActionTypeslstOfString()
         Assert.Equal(names.Count, names.Distinct().Count())
+        ' Action 34 reads "Sync Mailbox", not its enum name.
+        Assert.Contains("Sync Mailbox", names)
+        Assert.DoesNotContain("SynchronizeMailbox", names)
     End Sub
 
     <Fact>

@@ -79,7 +79,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
         ''' <summary>
         ''' A PST job: the first run makes the export or import request on the mailbox's server (the job's
         ''' Comments hold "bad item limit↝addresses"); later runs record the request's state. A cancelled
-        ''' request ends the job.
+        ''' request ends the job; a failed one is recorded Suspended and waits, as a suspended one does, to be resumed.
         ''' </summary>
         Private Shared Sub ProcessPSTJob(ByVal Org As EM.OrganizationContext, ByVal Job As DataRow, ByVal Action As JobAction)
             Dim jobId As String = Job("JobId").ToString()
@@ -126,7 +126,7 @@ Namespace RendaVik.TalriRel.BusinessObjects
                 Case Else
                     Dim reason As String = RemoteServer.RemoteServerClient.TextOf(request, "failureMessage")
                     DBCore.Exchange2007.Standalone.UpdatePSTJobStatus(jobId, PSTStatus.Suspended, serverStatus & " " & reason)
-                    DBCore.Exchange2007.Standalone.UpdateExchangeGroupJobStatus(Nothing, jobId, CInt(JobStatus.Failed), "The request " & serverStatus & ": " & reason)
+                    DBCore.Exchange2007.Standalone.UpdateExchangeGroupJobStatus(Nothing, jobId, CInt(JobStatus.Waiting), "The request " & serverStatus & ": " & reason)
             End Select
         End Sub
 
