@@ -253,9 +253,17 @@ namespace webpay.client
             for (int i = 0; i < this.servers.Length; i++)
             {
                 this.DebugMessage("Trying connection " + this.servers[i] + ":" + this.serverPort);
-                // A DNS failure here is outside the per-address try, so it ends connect at once
-                // and no further servers are tried.
-                serverAddresses = Dns.GetHostEntry(this.servers[i]).AddressList;
+                // A DNS failure here is recorded and the next server is tried.
+                try
+                {
+                    serverAddresses = Dns.GetHostEntry(this.servers[i]).AddressList;
+                }
+                catch (Exception dnsEx)
+                {
+                    this.DebugMessage("Unable to resolve: " + dnsEx.Message);
+                    theServerAddressException = dnsEx;
+                    continue;
+                }
                 for (int j = 0; j < serverAddresses.Length; j++)
                 {
                     try
@@ -521,8 +529,8 @@ namespace webpay.client
         }
 
         /// <summary>
-        /// Runs on the finalizer thread. A stream handed to the pool is still referenced by this
-        /// instance, so it may be closed here while another instance is using it.
+        /// Runs on the finalizer thread. A stream handed to the pool is no longer referenced by
+        /// this instance, so only a stream this instance still holds is closed here.
         /// </summary>
         ~Webpay()
         {
@@ -888,6 +896,7 @@ namespace webpay.client
                     // Only the stream is reused. theTcpClient still refers to whatever this
                     // instance last opened, if anything.
                     this.sslStream = tMC.theSslStream;
+                    tMC.theSslStream = null;
 
                     return true;
 
@@ -904,6 +913,8 @@ namespace webpay.client
                         this.DebugMessage("Returning Connection to Queue");
                         tMC = new ManagedConnection(this.sslStream);
                         mc.Enqueue(tMC);
+                        this.sslStream = null;
+                        this.theTcpClient = null;
                     }
                     else
                     {
@@ -1072,9 +1083,8 @@ namespace webpay.client
         }
 
         /// <summary>
-        /// Holds a pooled stream. Its finalizer disposes the stream once the wrapper is collected,
-        /// which happens after the stream is dequeued and the wrapper is dropped, even while the
-        /// stream is still in use.
+        /// Holds a pooled stream. The stream is taken out of the wrapper when it is dequeued, so
+        /// the finalizer disposes only a stream the wrapper still holds.
         /// </summary>
         private class ManagedConnection
         {

@@ -4,8 +4,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The Webpay client library (004_webpayclient) against the gateway stand-in, which declines every transaction:
-''' a purchase and its answer, and Webpay.doExecute's way out when the connection drops before the completion's
-''' answer (up to 3 STATUS requests for the transaction's reference).
+''' a purchase and its answer, the next server taking it when the first does not resolve, and Webpay.doExecute's
+''' way out when the connection drops before the completion's answer (up to 3 STATUS requests for the
+''' transaction's reference).
 ''' </summary>
 <Collection(WebpayGatewayFixture.Collection)>
 Public Class WebpayClientTests
@@ -45,6 +46,16 @@ Public Class WebpayClientTests
         Dim reference = client.getValue("TXNREFERENCE")
         Assert.Contains($"{reference} PURCHASE started", _webpay.Gateway.Output)
         Assert.Empty(Drops(_webpay.Gateway, reference))
+    End Sub
+
+    ''' <summary>The first server's name does not resolve: the next server of the list takes the purchase.</summary>
+    <Fact>
+    Public Sub UnresolvableFirstServerFailsOverToTheNext()
+        Dim client = Purchase(_webpay.Gateway)
+        client.setServers("no-such-gateway.invalid;localhost")
+        client.execute()
+
+        Assert.Equal("DECLINED", client.getValue("RESPONSETEXT"))
     End Sub
 
     ''' <summary>The connection drops instead of the completion's answer: a STATUS request gets the declined result.</summary>
