@@ -4,7 +4,7 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Job B1: the on-premises AD Sync utility uploads users and groups into its customer's hosted organisation
+''' The on-premises AD Sync utility uploads users and groups into its customer's hosted organisation
 ''' through ADSyncSvc with its ADSyncAuthHeader, reads them back, and reads the panel version.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -3,7 +3,7 @@ Imports Xunit
 Imports AuthenticationException = RendaVik.TalriRel.BusinessObjects.Hosting.AuthenticationException
 
 ''' <summary>
-''' Jobs A5, A6, A7 through TalriRelService with the API user's header, on the shipped catalogue: reference
+''' The catalogue through TalriRelService with the API user's header, on the shipped catalogue: reference
 ''' data and the services a company sells; plans of a service type with their cycles, payment groups,
 ''' add-ons and templates, the CSP plans of a web store; TLD lists and prices, domain availability at the
 ''' registrar; the country of an address, countries, states and taxes.

@@ -3,7 +3,7 @@ Imports System.Web.UI.WebControls
 Imports Xunit
 
 ''' <summary>
-''' Job C10: the product editors' pickers (ProductHelper, Helper) filled from the shipped catalogue, and a
+''' The product editors' pickers (ProductHelper, Helper) filled from the shipped catalogue, and a
 ''' CSV file imported and written back.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -5,7 +5,7 @@ Imports RendaVik.TalriRel.Utility
 Imports Xunit
 
 ''' <summary>
-''' Job B2: the Exchange transport agent of a known server fetches a mailbox's e-mail signature through
+''' The Exchange transport agent of a known server fetches a mailbox's e-mail signature through
 ''' ExTAgent.GetSignature, behind the Mailbox Signature Licence gate.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -5,7 +5,7 @@ Imports Xunit
 Imports EM = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.ExchangeManagement
 
 ''' <summary>
-''' Job C11: the Exchange pages' helpers (ExchangeHelper) on the organisation of ExchangeFixture: a mailbox's PST
+''' The Exchange pages' helpers (ExchangeHelper) on the organisation of ExchangeFixture: a mailbox's PST
 ''' export job started, suspended, resumed (also once failed), completed then cancelled, a mailbox's Outlook profile, the
 ''' export of the distribution lists, and the check of aliases and forwarding against the accepted domains.
 ''' </summary>

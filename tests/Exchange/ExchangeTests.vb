@@ -8,7 +8,7 @@ Imports EM = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.Exchange
 Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCodes
 
 ''' <summary>
-''' Jobs A11-A17: hosted OUs and users, Exchange organisations and domains, mailboxes and their settings, mail
+''' Hosted OUs and users, Exchange organisations and domains, mailboxes and their settings, mail
 ''' contacts and distribution groups, through TalriRelService with the API user's MPHeader, with the remote
 ''' agent stand-in as the directory and Exchange servers.
 ''' </summary>

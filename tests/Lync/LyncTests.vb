@@ -6,8 +6,8 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Jobs A18, A19 and A20 through TalriRelService as the program joins it (a request with a session and the API
-''' user's MPHeader, company 1): Skype4B users, phone groups and numbers, SIP domains, policies, resources and
+''' Skype for Business through TalriRelService as the program joins it (a request with a session and the API
+''' user's MPHeader, company 1): its users, phone groups and numbers, SIP domains, policies, resources and
 ''' DIDs; the Skype4B server is the remote agent stand-in.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -2,7 +2,7 @@ Imports RendaVik.TalriRel.Utility
 Imports Xunit
 
 ''' <summary>
-''' Job B3: a panel page reads a tenant's synced Office 365 users and mailboxes through O365Svc with
+''' A panel page reads a tenant's synced Office 365 users and mailboxes through O365Svc with
 ''' parameters it encrypted for its own session.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -3,7 +3,7 @@ Imports System.Xml.Serialization
 Imports Xunit
 
 ''' <summary>
-''' Job C7: the shopping cart as the store pages use it: order items serialised to XML, written into the
+''' The shopping cart as the store pages use it: order items serialised to XML, written into the
 ''' cart's order document (kept as load-balancer temp data), read back, changed and removed.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -2,7 +2,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Hosting
 Imports Xunit
 
 ''' <summary>
-''' Job A8's Microsoft 365 orders through TalriRelService (SubscribeO365CSPHosting, SubscribeMultiple) against the CSP
+''' Microsoft 365 orders through TalriRelService (SubscribeO365CSPHosting, SubscribeMultiple) against the CSP
 ''' stand-in of ConfigOptionsFixture: orders without an agreement template, for a plan that is not a reseller plan.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -2,7 +2,7 @@ Imports Newtonsoft.Json.Linq
 Imports Xunit
 
 ''' <summary>
-''' Job C9: a SEPA direct-debit mandate completed from the bank's return (Helper.ParseSEPAResponse) against the
+''' A SEPA direct-debit mandate completed from the bank's return (Helper.ParseSEPAResponse) against the
 ''' gateways' stand-in, which refuses every mandate unless the test accepts it.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

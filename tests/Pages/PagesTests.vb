@@ -5,7 +5,7 @@ Imports RendaVik.TalriRel.Utility
 Imports Xunit
 
 ''' <summary>
-''' Jobs A27, A28, C5 and C6: the in-page JSON of the panel's pages (drop-downs, menu), the dashboard's
+''' The in-page JSON of the panel's pages (drop-downs, menu), the dashboard's
 ''' cards, the menus of the staff and customer panels, and the page plumbing (view state kept in the
 ''' database, audited control values, grid paging), through TalriRelService and the page classes as a
 ''' signed-in session calls them.

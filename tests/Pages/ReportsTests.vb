@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Hosting.Reporting
 Imports Xunit
 
 ''' <summary>
-''' Job A21: usage reports through the API, typed and as JSON, for the provider (every company) and for a
+''' Usage reports through the API, typed and as JSON, for the provider (every company) and for a
 ''' reseller (its own customers only, without the reseller column).
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -41,7 +41,7 @@ Public Class PasswordlessFixture
 End Class
 
 ''' <summary>
-''' Job A26: a browser registers an authenticator and signs in with it through TalriRelService's FIDO2 pre-login
+''' A browser registers an authenticator and signs in with it through TalriRelService's FIDO2 pre-login
 ''' methods and the FIDO2 stand-in; the test plays the authenticator (an RSA key, attestation format "none").
 ''' </summary>
 <Collection(PanelFixture.Collection)>

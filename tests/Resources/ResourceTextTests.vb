@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.DBCore
 Imports Xunit
 
 ''' <summary>
-''' Issue 4: the resource texts reach the results of the jobs (Resources.Content from 003's resource data).
+''' The resource texts reach the results of the jobs (Resources.Content from 003's resource data).
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class ResourceTextTests

@@ -2,7 +2,7 @@ Imports RendaVik.TalriRel.BusinessObjects
 Imports Xunit
 
 ''' <summary>
-''' Job C4, lock-out: LoginLockdownPolicyHelper as the login page drives it (check the account, then the password
+''' Lock-out: LoginLockdownPolicyHelper as the login page drives it (check the account, then the password
 ''' with SystemSettings.Authenticate, then record a failed sign-in) under company policies of the tests' own.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -6,7 +6,7 @@ Imports RendaVik.TalriRel.Utility
 Imports Xunit
 
 ''' <summary>
-''' Job C4: a provider opening a customer's panel, logging off back to the employee, KeyCloak refresh and sign-out, the
+''' A provider opening a customer's panel, logging off back to the employee, KeyCloak refresh and sign-out, the
 ''' sign-in cookie and session time-out, the locale cookie, the role pickers and the staff role's narrowing of the
 ''' access template. The login page those hand over to (~/Auth/Login.aspx) is not part of the program, so a hand-over
 ''' by Server.Transfer ends in the runtime's HttpException; the tests read what was done before it.

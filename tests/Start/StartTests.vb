@@ -2,7 +2,7 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Jobs C1, C2, C3 and C14: application start and the request guard, session start, the licence
+''' Application start and the request guard, session start, the licence
 ''' gate and module flags, the password policy and the company's locale.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

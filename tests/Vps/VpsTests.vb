@@ -6,7 +6,7 @@ Imports RendaVik.TalriRel.RemoteServer.VPS.HyperV
 Imports Xunit
 
 ''' <summary>
-''' Job C13: a VPS's guest configuration through Helper (network adapters, the floppy image with the guest's
+''' A VPS's guest configuration through Helper (network adapters, the floppy image with the guest's
 ''' settings script, the netplan file of a Linux guest, password, licence key, port, disk, host name), its
 ''' machine switched on and off, and its state followed through VPSHelper.CheckNUpdateVPSState, on the Hyper-V
 ''' server of VpsFixture. Guest addresses are of the documentation range 192.0.2.0/24.

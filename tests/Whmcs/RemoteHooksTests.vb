@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Job A29 through TalriRelService: the update check of a remote server against its agent, and the OSS
+''' The remote-server hooks through TalriRelService: the update check of a remote server against its agent, and the OSS
 ''' spam-filter server's re-initialisation behind its security key.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

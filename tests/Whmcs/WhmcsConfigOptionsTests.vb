@@ -2,7 +2,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Xunit
 
 ''' <summary>
-''' Job A23's config-option changes (TalriRelService.SubmitWHMCSOrderConfigOptions) as a WHMCS module sends them:
+''' WHMCS config-option changes (TalriRelService.SubmitWHMCSOrderConfigOptions) as a WHMCS module sends them:
 ''' add-on quantities, Microsoft 365 offers bought, resized, suspended and resumed at the CSP stand-in, and the
 ''' refusals.
 ''' </summary>

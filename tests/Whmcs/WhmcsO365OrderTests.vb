@@ -4,7 +4,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Xunit
 
 ''' <summary>
-''' Job A23's Microsoft 365 orders (TalriRelService.SubmitWHMCSOrder) against the CSP stand-in of ConfigOptionsFixture:
+''' WHMCS Microsoft 365 orders (TalriRelService.SubmitWHMCSOrder) against the CSP stand-in of ConfigOptionsFixture:
 ''' WHMCS product 802 is its Microsoft 365 plan (market: the United States), in payment group 1.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Xunit
 
 ''' <summary>
-''' Job A23's orders (TalriRelService.SubmitWHMCSOrder) as a WHMCS module places them: the WHMCS service, product and
+''' WHMCS orders (TalriRelService.SubmitWHMCSOrder) as a WHMCS module places them: the WHMCS service, product and
 ''' domain, the WHMCS user as a Customer, custom fields as the key/value array it sends. Company 1 sells, in payment
 ''' group 1, the WHMCS products 301 (web), 305 (dedicated), 314 (CRM), 316 (Exchange), 317 (SharePoint, multi-tenant
 ''' provider 3), 322 (RDS) and 323 (Work Folders); the remote agent stand-in is the hosted directory, the MimeCast

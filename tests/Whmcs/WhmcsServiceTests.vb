@@ -5,7 +5,7 @@ Imports ServiceActions = RendaVik.TalriRel.BusinessObjects.Hosting.Constants.Ser
 Imports Xunit
 
 ''' <summary>
-''' Jobs A23 and A24 through TalriRelService as a WHMCS module calls them: add-ons subscribed to a WHMCS service and
+''' WHMCS services through TalriRelService as a WHMCS module calls them: add-ons subscribed to a WHMCS service and
 ''' cancelled or deleted, a service suspended and terminated (its MimeCast account deleted at the MimeCast API's
 ''' stand-in), a WHMCS user's password reset and the user deleted; customer WHMCS client 511 of company 1.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports Xunit
 
 ''' <summary>
-''' Jobs A23 and A24 through TalriRelService as a WHMCS module calls it: the key/value arrays it sends, the
+''' The WHMCS integration through TalriRelService as a WHMCS module calls it: the key/value arrays it sends, the
 ''' seeded API user's MPHeader; customer WHMCS client 501 of company 1.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

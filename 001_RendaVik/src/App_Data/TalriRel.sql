@@ -1072,7 +1072,7 @@ CREATE TABLE HB_tblSoldPackages (
 GO
 
 -- A subscription: one hosted service account of a customer, of any package type, billed by a sold package.
--- The per-service tables of later issues hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
+-- The per-service tables hang off Id. Status holds BusinessObjects.Hosting.Constants.ServiceStatus.
 -- VerifyQuota: the provisioning service is to compare what the subscription uses with what it now holds.
 CREATE TABLE HB_tblSubscriptions (
     Id INT IDENTITY(1,1) PRIMARY KEY,

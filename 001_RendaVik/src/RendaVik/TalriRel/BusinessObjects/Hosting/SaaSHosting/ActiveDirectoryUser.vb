@@ -5,7 +5,7 @@ Imports ResponseCodes = RendaVik.TalriRel.BusinessObjects.Constants.ResponseCode
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
 
     ''' <summary>
-    ''' A directory user of a hosted organisation (job A11), as the hosted-user web methods list, add, change,
+    ''' A directory user of a hosted organisation, as the hosted-user web methods list, add, change,
     ''' enable, disable, unlock and remove them. The user is kept by the hosted domain's directory
     ''' (RemoteServer.ActiveDirectory.HostedDirectory, an "aduser" at its LDAP path); the panel records it in
     ''' HB_tblADUsers. UserId is its ADUserId.

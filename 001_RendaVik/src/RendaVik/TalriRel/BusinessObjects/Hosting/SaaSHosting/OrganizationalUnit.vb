@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
 
     ''' <summary>
-    ''' A hosted organisation (job A11): a customer's organisational unit in a hosted Active Directory
+    ''' A hosted organisation: a customer's organisational unit in a hosted Active Directory
     ''' domain, made for a subscription (SubscriptionId, PlanId, ServiceTypeId; 0 when none). OrganizationId
     ''' is its HostedOrgId.
     ''' </summary>

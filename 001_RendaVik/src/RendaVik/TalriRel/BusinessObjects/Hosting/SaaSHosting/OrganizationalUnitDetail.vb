@@ -6,7 +6,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
 
     ''' <summary>
     ''' A hosted organisation with its customer and its place in the directory, as the hosted-OU web methods
-    ''' search, add, change and remove them (job A11). The unit itself is made in the hosted domain's
+    ''' search, add, change and remove them. The unit itself is made in the hosted domain's
     ''' directory (RemoteServer.ActiveDirectory.HostedDirectory, an "organizationalunit" object at OULDAPURL).
     ''' </summary>
     <Serializable()>

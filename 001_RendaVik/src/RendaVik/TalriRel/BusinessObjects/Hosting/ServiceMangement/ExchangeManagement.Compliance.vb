@@ -5,7 +5,7 @@ Imports EventItem = RendaVik.TalriRel.Utility.Constants.EventItem
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Mailbox archive, journaling, litigation hold and Unified Messaging (job A15). The UM mailbox policies
+    ''' Mailbox archive, journaling, litigation hold and Unified Messaging. The UM mailbox policies
     ''' are the organisation's "ummailboxpolicy" objects on its servers (name, minPinLength).
     ''' </summary>
     Partial Public Class ExchangeManagement

@@ -6,7 +6,7 @@ Imports ListType = RendaVik.TalriRel.Utility.Constants.DistributionListType
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Distribution groups (job A17), named by their primary address. On the servers a group is a
+    ''' Distribution groups, named by their primary address. On the servers a group is a
     ''' "distributiongroup" object at its LDAP path, whose "members" are its members' LDAP paths.
     ''' </summary>
     Partial Public Class ExchangeManagement

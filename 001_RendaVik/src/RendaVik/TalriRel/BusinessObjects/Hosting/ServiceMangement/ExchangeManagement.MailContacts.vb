@@ -6,7 +6,7 @@ Imports EventItem = RendaVik.TalriRel.Utility.Constants.EventItem
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Mail contacts and mail users (job A16): recipients of an organisation whose mail goes to an external
+    ''' Mail contacts and mail users: recipients of an organisation whose mail goes to an external
     ''' address, named by that address. On the servers a contact is a "mailcontact" object at its LDAP path.
     ''' </summary>
     Partial Public Class ExchangeManagement

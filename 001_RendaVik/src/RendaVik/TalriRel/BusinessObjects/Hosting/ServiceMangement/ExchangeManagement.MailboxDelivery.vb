@@ -6,7 +6,7 @@ Imports AccountType = RendaVik.TalriRel.DBCore.Constants.ExchangeGroupActionsAcc
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Mailbox permissions, forwarding, mail flow, advanced settings and group membership (job A14).
+    ''' Mailbox permissions, forwarding, mail flow, advanced settings and group membership.
     ''' Recipients are named by address (a mailbox's primary address or UPN, a group's or contact's address);
     ''' the servers keep their LDAP paths.
     ''' </summary>

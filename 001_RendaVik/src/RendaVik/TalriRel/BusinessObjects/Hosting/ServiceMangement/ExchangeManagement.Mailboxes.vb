@@ -8,7 +8,7 @@ Imports JobAction = RendaVik.TalriRel.DBCore.Constants.ExchangeJobActionType
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Mailboxes (job A13): listing, adding, disabling, enabling and removing them, their general settings,
+    ''' Mailboxes: listing, adding, disabling, enabling and removing them, their general settings,
     ''' addresses, password, language, time zone and database.
     ''' </summary>
     Partial Public Class ExchangeManagement

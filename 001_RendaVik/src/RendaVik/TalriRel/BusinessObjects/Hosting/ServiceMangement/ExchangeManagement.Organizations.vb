@@ -7,7 +7,7 @@ Imports ResponseType = RendaVik.TalriRel.Utility.Constants.ResponseType
 Namespace RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement
 
     ''' <summary>
-    ''' Exchange organisations and their accepted domains (job A12), and the choices a new mailbox offers.
+    ''' Exchange organisations and their accepted domains, and the choices a new mailbox offers.
     ''' </summary>
     Partial Public Class ExchangeManagement
 
