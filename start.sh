@@ -39,7 +39,7 @@ sed -i -e "s|Server=127.0.0.1,[0-9]*;|Server=127.0.0.1,$SQL_PORT;|" \
 # SQL Server stand-in; the database is made from the schema and seed the first time.
 SQL_DLL=stubs/SqlServer/bin/Release/net10.0/SqlServer.dll
 if [ ! -f "$RUN/TalriRel.db" ]; then
-  dotnet "$SQL_DLL" --load 001_RendaVik/src/App_Data/TalriRel.sql --db "$RUN/TalriRel.db"
+  dotnet "$SQL_DLL" --load TalriRel/App_Data/TalriRel.sql --db "$RUN/TalriRel.db"
 fi
 nohup dotnet "$SQL_DLL" --port "$SQL_PORT" --db "$RUN/TalriRel.db" > "$RUN/logs/sqlserver.log" 2>&1 &
 echo $! > "$RUN/sqlserver.pid"

@@ -13,7 +13,7 @@ Public Class PanelFixture
     Public Const Collection = "Panel database"
 
     Public Sub New()
-        MyBase.New(RepoPath("001_RendaVik/src/App_Data/TalriRel.sql"))
+        MyBase.New(RepoPath("TalriRel/App_Data/TalriRel.sql"))
         Dim settings As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("TalriRel")
         GetType(ConfigurationElement).GetField("readOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(settings, False)
         settings.ConnectionString = ConnectionString

@@ -4,7 +4,7 @@ Imports System.IO
 ''' <summary>
 ''' Starts the SQL Server stand-in (stubs/SqlServer, built with the tests) on a free port of 127.0.0.1 with a
 ''' fresh database file, optionally made from a T-SQL script, and stops it and deletes the file on Dispose.
-''' A fixture inherits it and passes the script to the constructor, e.g. MyBase.New(RepoPath("001_RendaVik/src/App_Data/….sql")).
+''' A fixture inherits it and passes the script to the constructor, e.g. MyBase.New(RepoPath("TalriRel/App_Data/….sql")).
 ''' </summary>
 Public Class SqlServerFixture
     Implements IDisposable

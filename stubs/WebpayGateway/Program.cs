@@ -1,5 +1,5 @@
 // Stand-in for the bank's card-payment gateway that the Webpay client library
-// (004_webpayclient, webpay.client.Webpay) talks to. A billing service can't be had here, so this
+// (webpay.client.Webpay) talks to. A billing service can't be had here, so this
 // small server answers every transaction as declined; it never approves one.
 //
 // It listens on 127.0.0.1 only, speaks TLS with a server certificate it makes at start (signed by a

@@ -1,5 +1,5 @@
 #!/bin/bash
-# Example: one transaction through the Webpay client library (004_webpayclient) against the
+# Example: one transaction through the Webpay client library (webpay.client) against the
 # gateway stand-in. Builds both if needed, starts the stand-in on 127.0.0.1, runs the example under
 # mono (it prints the response fields), then stops the stand-in. Everything it writes goes into a
 # temporary folder, removed at the end (including the Mono trust store the example adds the

@@ -3,7 +3,7 @@ Imports WebpayClient = webpay.client.Webpay
 Imports Xunit
 
 ''' <summary>
-''' The Webpay client library (004_webpayclient) against the gateway stand-in, which declines every transaction:
+''' The Webpay client library (webpay.client) against the gateway stand-in, which declines every transaction:
 ''' a purchase and its answer, the next server taking it when the first does not resolve, and Webpay.doExecute's
 ''' way out when the connection drops before the completion's answer (up to 3 STATUS requests for the
 ''' transaction's reference).

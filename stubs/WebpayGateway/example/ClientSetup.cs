@@ -1,4 +1,4 @@
-// What a Webpay client (004_webpayclient) needs under Mono to talk to the gateway stand-in: trust in
+// What a Webpay client (webpay.client) needs under Mono to talk to the gateway stand-in: trust in
 // the stand-in's CA and a client certificate. Used by the example (Program.cs) and by the tests
 // (tests/Webpay), which reference this project.
 

@@ -1,5 +1,5 @@
-// Example: one transaction through the Webpay client library (004_webpayclient,
-// webpay.client.Webpay) against the gateway stand-in (stubs/WebpayGateway), then the response
+// Example: one transaction through the Webpay client library
+// (webpay.client.Webpay) against the gateway stand-in (stubs/WebpayGateway), then the response
 // fields. Run it with mono through ../example.sh, which starts and stops the stand-in.
 //
 // Usage: mono WebpayExample.exe <port> <ca-file>
