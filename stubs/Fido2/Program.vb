@@ -1,5 +1,5 @@
 ' FIDO2 stand-in: this program stands in for the passwordless (FIDO2 / WebAuthn) sign-in service the panel calls at
-' appSetting PasswordlessAuthAppUrl (TalriRelService.28: MakeCredentialOptions, MakeCredential, AssertionOptions,
+' appSetting PasswordlessAuthAppUrl (TalriRelService.PasswordlessAndDashboard: MakeCredentialOptions, MakeCredential, AssertionOptions,
 ' MakeAssertion), which can't be had on this machine. As a WebAuthn relying party it hands out registration and
 ' sign-in options with fresh challenges, verifies a new credential (client data, authenticator data, the credential's
 ' public key; attestation format "none") and keeps it in a JSON file, and verifies sign-ins: the client data, the

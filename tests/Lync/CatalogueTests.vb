@@ -2,7 +2,7 @@ Imports RendaVik.O365.DataModels.Constants
 Imports Xunit
 
 ''' <summary>
-''' The texts of the group actions and jobs (Helper.12–18) and the Skype4B error messages
+''' The texts of the group actions and jobs (Helper) and the Skype4B error messages
 ''' (LyncErrorHandler), as the pages use them: in a request (ASP.NET's configuration is swapped in with the first
 ''' one, so these run with the other classes that make requests).
 ''' </summary>

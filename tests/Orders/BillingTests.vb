@@ -2,7 +2,7 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' The billing arithmetic of the pages (Helper.2 add-on quantities, Helper CancelAddon, Helper.4
+''' The billing arithmetic of the pages (Helper.UpdateAddonQuantity, Helper.CancelAddon, Helper.HandleProratedBill
 ''' proration), each change inside one SQL transaction with its invoice, credit, commission and notes.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
