@@ -1,5 +1,5 @@
 ''' <summary>
-''' The audit entries the web methods of the Exchange mail-contact piece (TalriRelService.MailContacts) write through the
+''' The audit entries the web methods of the Exchange mail-contact web methods (TalriRelService.MailContacts) write through the
 ''' class itself.
 ''' </summary>
 Partial Public Class TalriRelService

@@ -4,7 +4,7 @@ Imports RendaVik.TalriRel.DBCore
 Imports Xunit
 
 ''' <summary>
-''' The API's sign-in and account jobs through TalriRelService as the program joins it: a request with a
+''' The API's sign-in and account methods through TalriRelService as the panel calls them: a request with a
 ''' session and the caller's MPHeader, behind the licence gate.
 ''' </summary>
 <Collection(PanelFixture.Collection)>

@@ -5,7 +5,7 @@ Imports RendaVik.TalriRel.Utility
 
 ''' <summary>
 ''' The API's database (ApiFixture: the provider's API user) with the stand-ins of the hosts the catalogue
-''' jobs ask (the domain registrar, the IP-to-country look-up, the CSP catalogue) and the panel's settings
+''' methods call (the domain registrar, the IP-to-country look-up, the CSP catalogue) and the panel's settings
 ''' pointed at them; and reseller 61 (product-based, selling web hosting but neither Exchange nor domain
 ''' names) with its API user "reseller-api" and its account with the provider, customer 610 (in Germany).
 ''' </summary>

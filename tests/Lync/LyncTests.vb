@@ -6,7 +6,7 @@ Imports RendaVik.TalriRel.RemoteServer
 Imports Xunit
 
 ''' <summary>
-''' Skype for Business through TalriRelService as the program joins it (a request with a session and the API
+''' Skype for Business through TalriRelService as the panel calls it (a request with a session and the API
 ''' user's MPHeader, company 1): its users, phone groups and numbers, SIP domains, policies, resources and
 ''' DIDs; the Skype4B server is the remote agent stand-in.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports System.Reflection
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>
-''' The panel's database with what the order jobs sell: customer 601 of company 1, the Exchange package 11
+''' The panel's database with what the order tests sell: customer 601 of company 1, the Exchange package 11
 ''' (30.00 a month, with company 1's markup 10 % and commission 5 %) and its add-on type 21 (10.00 a month); the
 ''' payment gateways' stand-in (stubs/PaymentGateways, test payments allowed) as the panel's SEPA gateway; the remote
 ''' agent stand-in as the directory servers of the hosted domain hosted.example; and the API user of ApiFixture.

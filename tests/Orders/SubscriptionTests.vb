@@ -6,7 +6,7 @@ Imports ServiceActions = RendaVik.TalriRel.BusinessObjects.Hosting.Constants.Ser
 Imports ServiceTypes = RendaVik.TalriRel.BusinessObjects.Hosting.Constants.ServiceTypes
 
 ''' <summary>
-''' Subscriptions, orders and invoices through TalriRelService as the program joins it (a request with a session and the API
+''' Subscriptions, orders and invoices through TalriRelService as the panel calls it (a request with a session and the API
 ''' user's MPHeader): an Exchange service subscribed, listed, suspended and resumed, switched to another package;
 ''' its invoice read back with its lines; an add-on sold on it; a card saved, listed and deleted.
 ''' </summary>

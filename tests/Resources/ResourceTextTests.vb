@@ -3,7 +3,7 @@ Imports RendaVik.TalriRel.DBCore
 Imports Xunit
 
 ''' <summary>
-''' The resource texts reach the results of the jobs (Resources.Content from its resource data, Resources/Content.resx).
+''' The resource texts reach the web methods' results (Resources.Content from its resource data, Resources/Content.resx).
 ''' </summary>
 <Collection(PanelFixture.Collection)>
 Public Class ResourceTextTests
