@@ -57,7 +57,7 @@ Public Class Cbor
 
     Private Function ReadArgument(info As Integer) As ULong
         If info < 24 Then Return CULng(info)
-        Dim size = Select_(info)
+        Dim size = ArgumentLength(info)
         Dim value As ULong = 0
         For Each b In Take(size)
             value = (value << 8) Or b
@@ -65,7 +65,7 @@ Public Class Cbor
         Return value
     End Function
 
-    Private Shared Function Select_(info As Integer) As Integer
+    Private Shared Function ArgumentLength(info As Integer) As Integer
         Select Case info
             Case 24 : Return 1
             Case 25 : Return 2

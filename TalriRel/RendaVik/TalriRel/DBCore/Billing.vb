@@ -121,8 +121,8 @@ Namespace RendaVik.TalriRel.DBCore
                                              ByVal Notes As String, ByVal EmployeeId As Object, ByVal IsSystemGenerated As Boolean,
                                              ByVal Tax2Type As Object, ByVal Tax2Rate As Object, ByVal ServiceDate As Object,
                                              ByVal IsShiftedVAT As Boolean) As String
-            Dim status_ As Integer = General.ToInt(Status)
-            Dim paid As Double = If(status_ = InvoicePaid, Amount, 0)
+            Dim statusId As Integer = General.ToInt(Status)
+            Dim paid As Double = If(statusId = InvoicePaid, Amount, 0)
             Dim id As Integer = General.ExecuteInsert(Cmd,
                 "INSERT INTO HB_tblInvoices (CompanyId, CustomerId, InvoiceTypeId, Amount, PaidAmount, TaxType, TaxRate, Tax2Type, Tax2Rate, " &
                 "InvoiceDate, ServiceDate, Status, SendEmail, PGID, Notes, EmployeeId, IsSystemGenerated, IsShiftedVAT, CreatedDate) " &
@@ -139,7 +139,7 @@ Namespace RendaVik.TalriRel.DBCore
                 General.Param("@Tax2Rate", ToDouble(Tax2Rate)),
                 General.Param("@InvoiceDate", InvoiceDate),
                 General.Param("@ServiceDate", General.ToDate(ServiceDate)),
-                General.Param("@Status", status_),
+                General.Param("@Status", statusId),
                 General.Param("@SendEmail", SendEmail),
                 General.Param("@PGID", General.ToInt(PGID)),
                 General.Param("@Notes", If(Notes, String.Empty)),
