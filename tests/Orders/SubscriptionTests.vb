@@ -107,7 +107,7 @@ Public Class SubscriptionTests
         Assert.Equal("Unpaid", invoice.StatusName)
         Assert.Null(_db.Service().GetInvoiceDetail(999999))
         Assert.Equal(2, Assert.Single(_db.Service().GetSubscriptionAddons("16", CStr(hostingId))).Quantity)
-        Assert.Equal(CInt(ServiceTypes.Exchange), _db.Service().GetSoldAddonDetail(CStr(addOn.AssociatedKey)).ServiceTypeId)
+        Assert.Equal(CInt(ServiceTypes.Exchange), _db.Service().GetSoldAddonDetail(addOn.AssociatedKey).ServiceTypeId)
     End Sub
 
     <Fact>

@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports LyncManagement = RendaVik.TalriRel.BusinessObjects.Hosting.ServiceMangement.LyncManagement
 
 Namespace RendaVik.TalriRel.DBCore
 
@@ -31,11 +32,11 @@ Namespace RendaVik.TalriRel.DBCore
             Select Case ResourceId
                 Case 282, 285, 326
                     Return Exchange2007.Common.GetMailboxResourceUsage(Cmd, SubscriptionId, ResourceId.ToString())
-                Case 800, 802
+                Case LyncManagement.UsersResource, LyncManagement.EnterpriseVoiceUsersResource
                     Return General.ToInt(General.ExecuteScalar(Cmd,
                         "SELECT COUNT(*) FROM HB_tblLyncUsers WHERE SubscriptionId = @SubscriptionId AND (@VoiceOnly = 0 OR EnterpriseVoiceEnabled = 1)",
                         General.Param("@SubscriptionId", SubscriptionId),
-                        General.Param("@VoiceOnly", If(ResourceId = 802, 1, 0))))
+                        General.Param("@VoiceOnly", If(ResourceId = LyncManagement.EnterpriseVoiceUsersResource, 1, 0))))
                 Case Else
                     Return UsageNotCounted
             End Select

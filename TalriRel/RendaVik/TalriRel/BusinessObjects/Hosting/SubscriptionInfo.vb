@@ -160,7 +160,7 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' and the users assigned to it. Nothing when there is no such sold add-on.
         ''' </summary>
         Public Shared Function GetSoldAddonUsageForLync(ByVal SoldAddonId As Integer) As ResourceDetailedInfo
-            Const UsersPerUnit As Integer = 801
+            Const UsersPerUnit As Integer = ServiceMangement.LyncManagement.UsersPerAddonUnitResource
             Dim addOn As AddOnInfo = GetSoldAddonDetail(SoldAddonId)
             If addOn Is Nothing Then Return Nothing
             Dim companyId As Integer = General.ToInt(General.ExecuteScalar(Nothing, "SELECT CompanyId FROM HB_tblSoldAddOns WHERE SoldAddOnId = @Id", General.Param("@Id", SoldAddonId)))

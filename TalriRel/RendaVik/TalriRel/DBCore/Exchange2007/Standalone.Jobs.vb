@@ -134,14 +134,14 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' queued or in progress. Records it as Suspended.
         ''' </summary>
         Public Shared Sub SuspendMailboxExportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(53, JobId, UPN, "Suspended", {"Queued", "InProgress"}, Constants.MailboxPSTJobStatus.Suspended)
+            ChangePSTRequest(Constants.ExchangeJobActionType.ExportPST, JobId, UPN, "Suspended", {"Queued", "InProgress"}, Constants.MailboxPSTJobStatus.Suspended)
         End Sub
 
         ''' <summary>
         ''' Suspends a job's PST import request on the server, as SuspendMailboxExportRequest.
         ''' </summary>
         Public Shared Sub SuspendMailboxImportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(63, JobId, UPN, "Suspended", {"Queued", "InProgress"}, Constants.MailboxPSTJobStatus.Suspended)
+            ChangePSTRequest(Constants.ExchangeJobActionType.ImportPST, JobId, UPN, "Suspended", {"Queued", "InProgress"}, Constants.MailboxPSTJobStatus.Suspended)
         End Sub
 
         ''' <summary>
@@ -149,14 +149,14 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' Queued.
         ''' </summary>
         Public Shared Sub ResumeMailboxExportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(53, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
+            ChangePSTRequest(Constants.ExchangeJobActionType.ExportPST, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
         End Sub
 
         ''' <summary>
         ''' Resumes a job's suspended or failed PST import request on the server, as ResumeMailboxExportRequest.
         ''' </summary>
         Public Shared Sub ResumeMailboxImportRequest(ByVal MemberServer As String, ByVal JobId As String, ByVal UPN As String)
-            ChangePSTRequest(63, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
+            ChangePSTRequest(Constants.ExchangeJobActionType.ImportPST, JobId, UPN, "Queued", {"Suspended", "Failed"}, Constants.MailboxPSTJobStatus.Queued)
         End Sub
 
         Private Shared Sub ChangePSTRequest(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String, ByVal NewStatus As String,
@@ -173,7 +173,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' the comment, and the job as done.
         ''' </summary>
         Public Shared Sub CancelMailboxPstExportJob(ByVal JobId As String, ByVal UPN As String, ByVal AuditAccount As String, ByVal Comment As String, ByVal RemoveRequest As Boolean)
-            CancelPSTJob(53, JobId, UPN, AuditAccount, Comment, RemoveRequest)
+            CancelPSTJob(Constants.ExchangeJobActionType.ExportPST, JobId, UPN, AuditAccount, Comment, RemoveRequest)
         End Sub
 
         ''' <summary>
@@ -181,7 +181,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         ''' PST request is used.
         ''' </summary>
         Public Shared Sub CancelMailboxPstImportJob(ByVal JobId As String, ByVal UPN As String, ByVal AuditAccount As String, ByVal Comment As String, ByVal RemoveRequest As Boolean)
-            CancelPSTJob(63, JobId, UPN, AuditAccount, Comment, RemoveRequest)
+            CancelPSTJob(Constants.ExchangeJobActionType.ImportPST, JobId, UPN, AuditAccount, Comment, RemoveRequest)
         End Sub
 
         Private Shared Sub CancelPSTJob(ByVal JobType As Integer, ByVal JobId As String, ByVal UPN As String, ByVal AuditAccount As String, ByVal Comment As String, ByVal RemoveRequest As Boolean)
@@ -251,7 +251,7 @@ Namespace RendaVik.TalriRel.DBCore.Exchange2007
         End Function
 
         Private Shared Function PSTRequestKind(ByVal JobType As Integer) As String
-            Return If(JobType = 63, "mailboximportrequest", "mailboxexportrequest")
+            Return If(JobType = Constants.ExchangeJobActionType.ImportPST, "mailboximportrequest", "mailboxexportrequest")
         End Function
 
         Private Shared Function PSTRequestMailboxUPN(ByVal JobId As String) As String
