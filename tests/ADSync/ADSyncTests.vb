@@ -18,7 +18,7 @@ Public Class ADSyncTests
     End Sub
 
     Private Function Service(header As ADSync.ADSyncAuthHeader) As ADSync.ADSyncSvc
-        Dim request As New WebRequest("ADSync/ADSyncSvc.asmx")
+        Dim request As New PanelRequest("ADSync/ADSyncSvc.asmx")
         Return New ADSync.ADSyncSvc() With {.AuthHeader = header}
     End Function
 

@@ -20,11 +20,11 @@ Public Class ApiFixture
     ''' of the licence in BCL) and the header the caller sent.
     ''' </summary>
     ''' <summary>The request of the last service handed out.</summary>
-    Public Property Request As WebRequest
+    Public Property Request As PanelRequest
 
     Public Function Service(Optional user As String = Login, Optional password As String = ApiFixture.Password,
                             Optional clientIP As String = "127.0.0.1", Optional impersonate As Integer = 0, Optional clientLimit As Integer = 0) As TalriRelService
-        Request = New WebRequest("TalriRelService.asmx", clientIP:=clientIP)
+        Request = New PanelRequest("TalriRelService.asmx", clientIP:=clientIP)
         Request.Session("BCL") = clientLimit
         Return New TalriRelService() With {.MPHeader = New MPAuthenticationHeader With {.UserName = user, .UserPassword = password, .ImpersonateAsResellerId = impersonate}}
     End Function

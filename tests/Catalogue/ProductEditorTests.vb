@@ -73,7 +73,7 @@ Public Class ProductEditorTests
         _panel.Execute("SET IDENTITY_INSERT HB_tblCompanies ON; INSERT INTO HB_tblCompanies (CompanyId, ParentCompanyId, CName, ResellerType) VALUES (61, 1, N'Reseller 61', 0), (62, 1, N'Reseller 62', 1); SET IDENTITY_INSERT HB_tblCompanies OFF")
         _panel.Execute("INSERT INTO HB_tblCustomers (CompanyId, OwnerId, FirstName, LastName, CompanyName) VALUES (1, 61, N'Rita', N'Reseller', N'Rita Ltd'), (1, 62, N'Pat', N'Product', N'Pat Ltd')")
         Try
-            Dim request As New WebRequest()
+            Dim request As New PanelRequest()
             request.Session("CompanyId") = "1"
             request.Session("EmployeeId") = "1"
             Dim resellers As New SelectableUserControl()

@@ -39,7 +39,7 @@ Public Class ExTAgentTests
 
     ''' <summary>Asks as the agent does (JSON encrypted with its key, Base64), with the licence values of the session given; the log lines written meanwhile come back in log.</summary>
     Private Shared Function Ask(licensed As Boolean, licences As String, key As String, ByRef log As String) As String
-        Dim request As New WebRequest("ExTAgent.asmx")
+        Dim request As New PanelRequest("ExTAgent.asmx")
         If licensed Then
             request.Session("ExSignEnabled") = True
             request.Session("ExSignExp") = False

@@ -64,7 +64,7 @@ Public Class ExchangeHelperTests
         Dim org = _panel.Service().AddExchangeOrganization(New EM.ExchangeOrganization With {.OrganizationName = "contoso-desk", .DefaultDomain = "desk.contoso.example", .HostedOrgId = CInt(unit.AssociatedKey)}, 1)
         Dim upn = _panel.AddMailbox("ola", CInt(org.AssociatedKey), "desk.contoso.example")
         Dim mailboxId = _panel.Service().GetMailboxListing(CInt(org.AssociatedKey), "", upn).Single().MailboxId.ToString()
-        Dim request As New WebRequest("Exchange/MailboxDetail.aspx")
+        Dim request As New PanelRequest("Exchange/MailboxDetail.aspx")
         ExchangeHelper.OutLookProfile(mailboxId, "2016", New System.Web.UI.Page(), "1", "1", "9")
         Assert.Equal($"~/Cache/Temp/Setup-ola_{mailboxId}.zip", request.Session("fileUrl"))
         Dim folder = RendaVik.TalriRel.Utility.Utility.GetBaseFolderPath() & $"cache\temp\Setup-ola_{mailboxId}"

@@ -24,7 +24,7 @@ Public Class O365SvcTests
 
     <Fact>
     Public Sub TenantUserAndMailboxReadBackForTheSession()
-        Dim request As New WebRequest("O365Svc.asmx")
+        Dim request As New PanelRequest("O365Svc.asmx")
         Dim svc As New O365Svc()
         Assert.Equal({"Sales", "Staff"}, svc.GetUserMemberShipInfo(Parameters(request.Session.SessionID)))
         Assert.Equal({"bo@acme.example|8a1c1b1e-0000-4000-8000-000000000001"}, svc.GetMailboxDelegates(Parameters(request.Session.SessionID)))
@@ -37,7 +37,7 @@ Public Class O365SvcTests
     <InlineData(True)>
     <InlineData(False)>
     Public Sub TamperedOrForeignParametersReadNothing(tampered As Boolean)
-        Dim request As New WebRequest("O365Svc.asmx")
+        Dim request As New PanelRequest("O365Svc.asmx")
         Dim text = Parameters(If(tampered, request.Session.SessionID, "another-session"))
         If tampered Then text = text.Substring(0, 10) & If(text(10) = "A"c, "B", "A") & text.Substring(11)
         Assert.Empty(New O365Svc().GetUserMemberShipInfo(text))

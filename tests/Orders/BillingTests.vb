@@ -13,7 +13,7 @@ Public Class BillingTests
 
     Public Sub New(db As OrdersFixture)
         _db = db
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
     End Sub
 
     ''' <summary>The add-on's unit price for the 20 days left of a monthly cycle that starts today.</summary>

@@ -30,7 +30,7 @@ Public Class PaymentTests
         Dim invoice = CInt(_db.Scalar("INSERT INTO HB_tblInvoices (CompanyId, CustomerId, Amount, InvoiceDate, PGID) VALUES (1, @p0, 50, GETDATE(), 1); " &
                                       "SELECT CAST(SCOPE_IDENTITY() AS INT)", OrdersFixture.CustomerId))
         Dim mandate = _db.Gateway("sepa/mandates", New JObject From {{"publicKey", "creditor-key"}, {"maxAmount", "50.00"}, {"purchaseId", "P-" & invoice}})
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
         request.Session("SEPAParams") = SepaParams(mandate, invoice)
         Dim again As Boolean
         Assert.ThrowsAny(Of Exception)(Sub() Helper.ParseSEPAResponse("Success", CStr(mandate("transactionId")), again))

@@ -21,8 +21,8 @@ Public Class PagesTests
     End Sub
 
     ''' <summary>A request of a signed-in member of staff (employee of company 1) or, for -1, of customer 21.</summary>
-    Private Shared Function SignIn(Optional employeeId As String = "1", Optional page As String = "RCC/Dashboard.aspx") As WebRequest
-        Dim request As New WebRequest(page)
+    Private Shared Function SignIn(Optional employeeId As String = "1", Optional page As String = "RCC/Dashboard.aspx") As PanelRequest
+        Dim request As New PanelRequest(page)
         Dim customer As Boolean = employeeId = "-1"
         request.Session("CompanyId") = "1"
         request.Session("EmployeeId") = employeeId
@@ -94,7 +94,7 @@ Public Class PagesTests
 
     <Fact>
     Public Sub InPageMethodsRefuseASessionWithoutSignIn()
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
         Assert.Throws(Of UnauthorizedAccessException)(Function() New TalriRelService().GetMenu(""))
     End Sub
 
@@ -142,7 +142,7 @@ Public Class PagesTests
         Assert.True(ViewStateManagement.SetViewState(page, request.Context, page.GetViewState("ExistingVals"), "audit"))
         Dim key = CStr(_db.Scalar("SELECT ViewStateKey FROM HB_tblViewState WHERE ViewStateKey LIKE N'VIEWSTATE_audit_%'"))
 
-        Dim postBack As New WebRequest("RCC/Dashboard.aspx", form:="__VIEWSTATE_KEY=" & Uri.EscapeDataString(key))
+        Dim postBack As New PanelRequest("RCC/Dashboard.aspx", form:="__VIEWSTATE_KEY=" & Uri.EscapeDataString(key))
         Dim restored As New CustomPage()
         restored.SetViewState("ExistingVals", ViewStateManagement.GetViewState(postBack.Context))
         Dim values = AuditLogControlHandler.GetControlValuesFromViewState(restored)
@@ -151,7 +151,7 @@ Public Class PagesTests
         Assert.Equal("<p>Regards</p>", values("edSignature"))
         Assert.Equal({"EUR", "USD"}, CType(values("lstGroups"), List(Of String)))
 
-        Assert.Null(ViewStateManagement.GetViewState(New WebRequest(form:="__VIEWSTATE_KEY=" & Uri.EscapeDataString(key.Replace("VIEWSTATE_", "OTHER_"))).Context))
+        Assert.Null(ViewStateManagement.GetViewState(New PanelRequest(form:="__VIEWSTATE_KEY=" & Uri.EscapeDataString(key.Replace("VIEWSTATE_", "OTHER_"))).Context))
     End Sub
 
     <Fact>

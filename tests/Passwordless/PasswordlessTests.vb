@@ -118,7 +118,7 @@ Public Class PasswordlessTests
 
     <Fact>
     Public Sub AnAuthenticatorIsRegisteredAndSignsIn()
-        Dim request As New WebRequest("TalriRelService.asmx/makeAssertion")
+        Dim request As New PanelRequest("TalriRelService.asmx/makeAssertion")
         request.Session("Locale") = "1|en-us|en-us|.|,|0,000.00"
         Dim service As New TalriRelService()
         Dim credentialId = Register(service, "ada@example.test")
@@ -133,7 +133,7 @@ Public Class PasswordlessTests
 
     <Fact>
     Public Sub WithTheServiceUnreachableTheRegistrationIsRefused()
-        Dim request As New WebRequest("TalriRelService.asmx/makeAssertion")
+        Dim request As New PanelRequest("TalriRelService.asmx/makeAssertion")
         Dim service As New TalriRelService()
         PasswordlessFixture.SetServiceUrl("http://127.0.0.1:1")
         Try

@@ -42,7 +42,7 @@ Public Class LoginLockdownTests
     <Fact>
     Public Sub FailedSignInsPastThePolicyLockTheAccountUntilThePeriodEnds()
         SetPolicy(1, True, False)
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
         Dim lockdown As New LoginLockdownPolicyHelper(1)
         Dim events As New List(Of LoginLockdownEventArgs)
         AddHandler lockdown.LoginLockdownEvent, Sub(sender, e) events.Add(e)
@@ -73,7 +73,7 @@ Public Class LoginLockdownTests
     <InlineData(True, True)>
     Public Sub LockoutOffOrALocalClientSkippedNeverLocks(enabled As Boolean, skipLocal As Boolean)
         SetPolicy(2, enabled, skipLocal)
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
         Dim lockdown As New LoginLockdownPolicyHelper(2)
         Dim account = $"max{enabled}@example.test"
         For attempt = 1 To 4

@@ -23,8 +23,8 @@ Public Class SignInTests
     End Sub
 
     ''' <summary>A request of the signed-in administrator of company 1 (what the login page leaves in the session).</summary>
-    Private Shared Function AdminRequest(Optional account As String = AdminAccount) As WebRequest
-        Dim request As New WebRequest()
+    Private Shared Function AdminRequest(Optional account As String = AdminAccount) As PanelRequest
+        Dim request As New PanelRequest()
         request.Bind(New ASP.global_asax())
         request.Session("CompanyId") = "1"
         request.Session("EmployeeId") = "1"
@@ -52,7 +52,7 @@ Public Class SignInTests
         Helper.WriteAuthCookie(provider.Context.Response, Encrypt("Customer|ada@example.test|501"), "ada@example.test", "1", "501", "1", "", False, "1")
         Dim cookie = provider.Context.Response.Cookies("TalriRel")
         Assert.Equal("ada@example.test|1501|1", Decrypt(cookie("U")))
-        Dim visit As New WebRequest()
+        Dim visit As New PanelRequest()
         visit.Context.Request.Cookies.Add(cookie)
         visit.Context.User = New GenericPrincipal(New GenericIdentity("ada@example.test", "Forms"), {})
         Dim application = visit.Bind(New ASP.global_asax())

@@ -25,8 +25,8 @@ Public Class StartTests
         Return String.Join("|", fields)
     End Function
 
-    Private Function StartSession() As WebRequest
-        Dim request As New WebRequest()
+    Private Function StartSession() As PanelRequest
+        Dim request As New PanelRequest()
         Dim application = request.Bind(New ASP.global_asax())
         application.Application_Start(Nothing, EventArgs.Empty)
         application.Session_Start(Nothing, EventArgs.Empty)
@@ -35,11 +35,11 @@ Public Class StartTests
 
     <Fact>
     Public Sub RequestGuardStopsMarkupInTheAddress()
-        Dim request As New WebRequest("Default.aspx", "q=<script>")
+        Dim request As New PanelRequest("Default.aspx", "q=<script>")
         request.Bind(New ASP.global_asax()).Application_BeginRequest(Nothing, EventArgs.Empty)
         Assert.Equal("/Auth/Stop.aspx", request.RedirectLocation)
 
-        Dim plain As New WebRequest("Default.aspx", "q=plain")
+        Dim plain As New PanelRequest("Default.aspx", "q=plain")
         plain.Bind(New ASP.global_asax()).Application_BeginRequest(Nothing, EventArgs.Empty)
         Assert.Null(plain.RedirectLocation)
     End Sub
@@ -74,7 +74,7 @@ Public Class StartTests
     Public Sub LicenceGateStopsAnExpiredOrBlockedLicence(expiryDays As Integer, blocked As Boolean, message As String)
         _panel.Execute("INSERT INTO HB_tblLicenses (LicenseKey, LicenseData) VALUES (N'test', @p0)", LicenceFields(Date.Today.AddDays(expiryDays), blocked))
         Try
-            Dim request As New WebRequest()
+            Dim request As New PanelRequest()
             request.Session("CompanyId") = "1"
             Assert.Equal(message, Assert.Throws(Of Exception)(Sub() Call New Helper().Work()).Message)
         Finally
@@ -87,7 +87,7 @@ Public Class StartTests
         _panel.Execute("UPDATE HB_tblModules SET IsEnable = 0 WHERE ModuleId IN (1, 3)")
         _panel.Execute("UPDATE HB_tblCompanySettings SET WebHostingEnabled = 0 WHERE CompanyId = 1")
         Try
-            Dim request As New WebRequest()
+            Dim request As New PanelRequest()
             request.Session("CompanyId") = "1"
             Helper.LoadModulesInfo()
             ' Exchange, server hosting, SharePoint, VPS, Lync, Office 365, web hosting, RDS, work folders, their plan, SIP, voice
@@ -100,7 +100,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub PasswordLengthFollowsTheCompanyPolicyElseTwelve()
-        Dim request As New WebRequest()
+        Dim request As New PanelRequest()
         request.Session("CompanyId") = "1"
         Try
             _panel.Execute("UPDATE HB_tblCompanySettings SET PasswordPolicy = N'True|True|True|True|8' WHERE CompanyId = 1")
@@ -116,7 +116,7 @@ Public Class StartTests
     Public Sub NumbersFormatInTheCompanyLocale()
         _panel.Execute("UPDATE HB_tblCompanies SET LocaleId = 3 WHERE CompanyId = 1")
         Try
-            Dim request As New WebRequest()
+            Dim request As New PanelRequest()
             request.Session("CompanyId") = "1"
             Assert.Throws(Of Exception)(Sub() Call New Helper().Work())
             Assert.Equal("1.234,50", Helper.GetCurrentCultureNumberString(1234.5))

@@ -7,9 +7,9 @@ Imports Xunit
 ''' one, so these run with the other classes that make requests).
 ''' </summary>
 <Collection(PanelFixture.Collection)>
-Public Class CatalogueTests
+Public Class ActionTextTests
 
-    Private ReadOnly _request As New WebRequest()
+    Private ReadOnly _request As New PanelRequest()
 
     <Fact>
     Public Sub JobTextOfAnActionTypeHasItsParametersFilledIn()
