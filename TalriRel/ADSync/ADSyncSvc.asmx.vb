@@ -162,8 +162,7 @@ Public Class ADSyncSvc
             Try
                 Dim AuthAsADAccount As Integer = 0
                 Using sdrTmp As Data.SqlClient.SqlDataReader = DBCore.SystemSettings.ValidateLoginAccount(userLoginId, False)
-                    sdrTmp.Read()
-                    AuthAsADAccount = CInt(sdrTmp("AuthAsADAccount"))
+                    If sdrTmp.Read() Then AuthAsADAccount = CInt(sdrTmp("AuthAsADAccount"))
                     sdrTmp.Close()
                 End Using
 
@@ -246,6 +245,7 @@ Public Class ADSyncSvc
                     End If
                 End If
             Catch
+                Throw
             Finally
                 If Not sdr Is Nothing AndAlso Not sdr.IsClosed Then sdr.Close()
                 sdr = Nothing
