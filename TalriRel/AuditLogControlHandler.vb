@@ -68,7 +68,10 @@ Public Class MinifiedControlData
             If kvp.Value Is Nothing Then
                 sb.Append("null")
             ElseIf TypeOf kvp.Value Is String Then
-                sb.Append(UrlEncode(kvp.Value.ToString()))
+                ' A string equal to the null token is written with its first letter percent-encoded.
+                Dim encodedText As String = UrlEncode(kvp.Value.ToString())
+                If encodedText = "null" Then encodedText = "%6Eull"
+                sb.Append(encodedText)
             ElseIf TypeOf kvp.Value Is Boolean Then
                 sb.Append(If(CBool(kvp.Value), "bool_true", "bool_false"))
             ElseIf TypeOf kvp.Value Is List(Of String) Then
@@ -122,7 +125,7 @@ Public Class MinifiedControlData
         For Each entry As String In entries
             If String.IsNullOrEmpty(entry) Then Continue For
 
-            Dim keyValue As String() = entry.Split(New String() {"^=EQUAL=^"}, StringSplitOptions.RemoveEmptyEntries)
+            Dim keyValue As String() = entry.Split(New String() {"^=EQUAL=^"}, StringSplitOptions.None)
             ' Entries that do not split into exactly a key and a value are skipped.
             If keyValue.Length = 2 Then
                 Dim key As String = UrlDecode(keyValue(0))
@@ -711,6 +714,10 @@ Public Class AuditLogControlHandler
                     value = textCtrl.Text
                 Case TypeOf ctrl Is ICheckBoxControl
                     value = CType(ctrl, ICheckBoxControl).Checked
+                Case TypeOf ctrl Is HtmlInputCheckBox
+                    value = CType(ctrl, HtmlInputCheckBox).Checked
+                Case TypeOf ctrl Is HtmlInputRadioButton
+                    value = CType(ctrl, HtmlInputRadioButton).Checked
                 Case TypeOf ctrl Is HtmlInputControl
                     value = CType(ctrl, HtmlInputControl).Value
                 Case TypeOf ctrl Is HtmlTextArea
