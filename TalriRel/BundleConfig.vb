@@ -61,7 +61,7 @@ Public Class BundleConfig
                 "~/css/menu.css",
                 "~/css/themes/all-themes.css",
                 "~/css/themes/custom-themes.css",
-                 "~/css/Calendar.css?",
+                 "~/css/Calendar.css",
                   "~/JS/cal/cal.css"
                 ))
 
