@@ -162,7 +162,7 @@ Public Class Cart
                         nextnode1 = FirstOrder.NextSibling
                         FirstOrder = FirstOrder.FirstChild
                         While Not FirstOrder Is Nothing
-                            If FirstOrder.InnerText = CartId Then
+                            If (FirstOrder.Name = "Property_CartId" OrElse FirstOrder.Name = "CartId" OrElse FirstOrder.Name = "Property_ParentId") AndAlso FirstOrder.InnerText = CartId Then
                                 ' A match on a direct property removes the whole item.
                                 curOrder.RemoveChild(FirstOrder.ParentNode)
                                 FirstOrder = Nothing
@@ -198,15 +198,14 @@ Public Class Cart
 
 
     ''' <summary>
-    ''' Depth-first search that returns the first node, element or text, whose InnerText equals the
-    ''' value. An element's InnerText includes its descendants, so a parent matches before its child
-    ''' when both hold the same text.
+    ''' Depth-first search that returns the first Property_CartId element whose InnerText equals the
+    ''' value.
     ''' </summary>
     Private Function FindNodeByInnerText(node As XmlNode, innerText As String) As XmlNode
         Dim result As XmlNode = Nothing
 
         ' Check if the current node has the desired InnerText
-        If node.InnerText = innerText Then
+        If node.Name = "Property_CartId" AndAlso node.InnerText = innerText Then
             result = node
         Else
             ' Recursively search in child nodes
@@ -246,7 +245,7 @@ Public Class Cart
                         nextnode1 = FirstOrder.NextSibling
                         FirstOrder = FirstOrder.FirstChild
                         While Not FirstOrder Is Nothing
-                            If FirstOrder.InnerText = CartIdParentIdOfferId.Split("|")(0) Then
+                            If FirstOrder.Name = "CartId" AndAlso FirstOrder.InnerText = CartIdParentIdOfferId.Split("|")(0) Then
                                 Dim localizer As XmlSerializer = New XmlSerializer(GetType(BusinessObjects.Hosting.SaaSHosting.O365Hosting))
                                 Dim reader As New XmlTextReader(FirstOrder.ParentNode.OuterXml, XmlNodeType.Document, Nothing)
 
@@ -282,10 +281,8 @@ Public Class Cart
                                 ' replaces the item's.
                                 Dim py = xmlDocument1.ChildNodes(1)
 
-                                ' The swap is a text replace over the whole cart, so every
-                                ' identical copy of this item's inner XML, in any order, is
-                                ' rewritten, not just this node.
-                                newdoc.InnerXml = newdoc.InnerXml.Replace(FirstOrder.ParentNode.InnerXml, py.InnerXml)
+                                ' Only this item's inner XML is swapped.
+                                FirstOrder.ParentNode.InnerXml = py.InnerXml
 
                                 FirstOrder = Nothing
                             Else
@@ -328,7 +325,7 @@ Public Class Cart
                         nextnode1 = FirstOrder.NextSibling
                         FirstOrder = FirstOrder.FirstChild
                         While Not FirstOrder Is Nothing
-                            If FirstOrder.InnerText = CartId Then
+                            If FirstOrder.Name = "Property_CartId" AndAlso FirstOrder.InnerText = CartId Then
                                 ' Once CartId is seen, the next Property_Quantity element gets
                                 ' Qty. That element must come after the id within the same item,
                                 ' because the flag is cleared only by a write and otherwise
@@ -380,7 +377,7 @@ Public Class Cart
                         nextnode1 = FirstOrder.NextSibling
                         FirstOrder = FirstOrder.FirstChild
                         While Not FirstOrder Is Nothing
-                            If FirstOrder.InnerText = CartIdParentIdOfferId.Split("|")(0) Then
+                            If FirstOrder.Name = "CartId" AndAlso FirstOrder.InnerText = CartIdParentIdOfferId.Split("|")(0) Then
                                 Dim localizer As XmlSerializer = New XmlSerializer(GetType(BusinessObjects.Hosting.SaaSHosting.O365Hosting))
                                 Dim reader As New XmlTextReader(FirstOrder.ParentNode.OuterXml, XmlNodeType.Document, Nothing)
 
@@ -409,7 +406,7 @@ Public Class Cart
 
                                 Dim py = xmlDocument1.ChildNodes(1)
 
-                                newdoc.InnerXml = newdoc.InnerXml.Replace(FirstOrder.ParentNode.InnerXml, py.InnerXml)
+                                FirstOrder.ParentNode.InnerXml = py.InnerXml
 
                                 FirstOrder = Nothing
                             Else
@@ -509,6 +506,7 @@ Public Class Cart
                                             ' After removal xNode has no sibling, so the scan for
                                             ' this domain ends here. At most one later duplicate
                                             ' is removed per earlier item.
+                                            If xNode Is nextid Then nextid = xNode.NextSibling
                                             curOrder.RemoveChild(xNode)
                                         Else
                                             ' When the later copy is a child item, the earlier

@@ -51,6 +51,16 @@ Public Class CartTests
     End Sub
 
     <Fact>
+    Public Sub EveryRepeatedDomainIsStripped()
+        Dim cart As New Cart("C:\carts\" & Guid.NewGuid().ToString("N") & ".xml", "3", "1")
+        For Each name In {"a.example", "a.example", "b.example", "b.example"}
+            Add(cart, Serialize(New DomainOrder(name, 1, "0", 4, False, "", "", "", "", "", "", "")))
+        Next
+        cart.StripDuplicateOrders()
+        Assert.Equal(2, cart.ItemsCount())
+    End Sub
+
+    <Fact>
     Public Sub TheSameCertificateForTheSameDomainIsAddedOnce()
         Dim cart As New Cart("C:\carts\" & Guid.NewGuid().ToString("N") & ".xml", "3", "1")
         Add(cart, Serialize(New SSLOrder(21, "0", 4, 7, 1, 1, "PositiveSSL", 49) With {.DomainName = "shop.example"}))
