@@ -524,6 +524,9 @@ Public Class CommonPage
                         End If
                     End Try
                 End If
+                If Session("ResellerType") Is Nothing Then
+                    Return False
+                End If
                 Return Not Session("ResellerType")
             End If
         End Get
