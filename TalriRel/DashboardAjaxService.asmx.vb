@@ -54,9 +54,12 @@ Partial Public Class TalriRelService
         If CInt(CompanyId) > 1 Then
             Dim isResellerTemplate As Boolean = False
             Dim sdr As SqlDataReader = SystemSettings.GetCompany(CompanyId)
-            sdr.Read()
-            isResellerTemplate = sdr("ResellerType")
-            sdr.Close()
+            Try
+                sdr.Read()
+                isResellerTemplate = sdr("ResellerType")
+            Finally
+                sdr.Close()
+            End Try
 
             showCustomer = False
             If isResellerTemplate = True Then
@@ -73,7 +76,7 @@ Partial Public Class TalriRelService
                 End Try
             End If
         Else
-            showCustomer = True
+            showCustomer = Not Helper.IsSubReseller
         End If
 
         ' Convert.ToBoolean returns False for a missing session value, so billing is off unless
