@@ -74,7 +74,7 @@ Public Class ExTAgent
                 Try
                     groupId = r("ServerGroupId")
                     secureKey = Utility.Decrypt(r("SecureKey"))
-                    EmailInfo = Crypto.Decrypt(EmailInfo, secureKey)
+                    Dim decryptedInfo As String = Crypto.Decrypt(EmailInfo, secureKey)
 
                     '' Collect necessary rights for mailbox signature mode
                     ExTUsername = Utility.Decrypt(r("ServiceLogin")).ToLower
@@ -87,6 +87,7 @@ Public Class ExTAgent
                     End If
 
                     ExTUsername = r("DomainNetBIOSName") & "\" & ExTUsername
+                    EmailInfo = decryptedInfo
 
                 Catch
                     secureKey = ""
