@@ -275,6 +275,8 @@ Public Class ExchangeHelper
             Catch
             End Try
             Helper.Msg_Error(Page.Master, Resources.Content.EGN0000001 & " : " & ex.Message)
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         Return Result
     End Function
@@ -519,6 +521,8 @@ Public Class ExchangeHelper
             Catch
             End Try
             Helper.Msg_Error(Page.Master, Resources.Content.EGN0000001 & " : " & ex.Message)
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         Return Result
     End Function
@@ -637,6 +641,8 @@ Public Class ExchangeHelper
             Catch
             End Try
             Helper.Msg_Error(Page.Master, Resources.Content.EGN0000001 & " : " & ex.Message)
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         Return Result
     End Function
@@ -745,6 +751,8 @@ Public Class ExchangeHelper
             Catch
             End Try
             Helper.Msg_Error(Page.Master, Resources.Content.EGN0000001 & " : " & ex.Message)
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         Return Result
     End Function
@@ -805,6 +813,8 @@ Public Class ExchangeHelper
             End While
             dr.Close()
         Catch
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         UCSendAS.FillSelectable(Items, "", False, False)
     End Sub
@@ -1326,10 +1336,10 @@ Public Class ExchangeHelper
             trans.Commit()
 
         Catch ex As DBConcurrencyException
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw
         Catch ex As Exception
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw
         Finally
             General.CloseConnection(con)
@@ -1375,10 +1385,10 @@ Public Class ExchangeHelper
             trans.Commit()
 
         Catch ex As DBConcurrencyException
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw
         Catch ex As Exception
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw
         Finally
             General.CloseConnection(con)
@@ -2103,10 +2113,10 @@ Public Class ExchangeHelper
             ReturnValue.Columns("ForwardTo").ColumnName = Resources.Content.DGN1110366
             ReturnValue.Columns("DeliverAndForward").ColumnName = Resources.Content.DeliverAndForward
 
-            If Helper.IsLoggedInAsCustomer OrElse Helper.IsLoggedInAsReseller Then
-                ReturnValue.Columns.Remove("Company")
+            If ExchangeHostingId = "0" AndAlso (Helper.IsLoggedInAsCustomer OrElse Helper.IsLoggedInAsReseller) Then
+                ReturnValue.Columns.Remove(Resources.Content.GN00001134)
                 If Helper.IsLoggedInAsCustomer Then
-                    ReturnValue.Columns.Remove("Customer")
+                    ReturnValue.Columns.Remove(Resources.Content.GN0000850)
                 End If
             End If
         Catch ex As Exception
