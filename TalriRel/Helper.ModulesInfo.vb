@@ -394,6 +394,8 @@ Partial Public Class Helper
                     Status = dr("Status")
                     dr.Close()
                 Catch ex As Exception
+                Finally
+                    If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
                 End Try
             Next
         End If
