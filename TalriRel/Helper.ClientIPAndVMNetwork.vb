@@ -81,11 +81,14 @@ Partial Public Class Helper
         Return True
     End Function
     Public Shared Function GetClientIP() As String
-        Dim ipAddress As String = HttpContext.Current.Request.ServerVariables("HTTP_X_FORWARDED_FOR")
+        Dim ipAddress As String = HttpContext.Current.Request.ServerVariables("REMOTE_ADDR")
+        If String.IsNullOrEmpty(ipAddress) OrElse IsLocalIP(ipAddress) Then
+            ipAddress = HttpContext.Current.Request.ServerVariables("HTTP_X_FORWARDED_FOR")
+        End If
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_X_COMING_FROM"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_X_FORWARDED"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_X_REAL_IP"), ipAddress))
-        ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_VIA"), ipAddress))
+        ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress) AndAlso System.Net.IPAddress.TryParse(HttpContext.Current.Request.ServerVariables("HTTP_VIA"), Nothing), HttpContext.Current.Request.ServerVariables("HTTP_VIA"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_COMING_FROM"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_FORWARDED_FOR"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("HTTP_FORWARDED"), ipAddress))
@@ -97,7 +100,7 @@ Partial Public Class Helper
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), HttpContext.Current.Request.ServerVariables("Remote_Address"), ipAddress))
         ipAddress = CStr(IIf(String.IsNullOrEmpty(ipAddress), "0.0.0.0", ipAddress))
         Dim ips As String()
-        ips = ipAddress.Split("/"c)
+        ips = ipAddress.Split(","c)(0).Trim().Split("/"c)
         ipAddress = ips(0)
         Dim ip() As String = ipAddress.Split("\"c)
         ipAddress = ip(0)
@@ -295,7 +298,10 @@ Partial Public Class Helper
                 ddl_Owner.Items.Insert(0, liCustomer)
                 ddl_Owner.ClearSelection()
                 If OwnerOption IsNot Nothing Then
-                    ddl_Owner.SelectedValue = IIf(OwnerOption.Value = "0", "-1", OwnerOption.Value)
+                    Try
+                        ddl_Owner.SelectedValue = IIf(OwnerOption.Value = "0", "-1", OwnerOption.Value)
+                    Catch ex As Exception
+                    End Try
                 Else
                     ddl_Owner.SelectedValue = 1
                 End If
