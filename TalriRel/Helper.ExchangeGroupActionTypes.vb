@@ -88,9 +88,9 @@ Partial Public Class Helper
                         name = Resources.Content.ActionTypes031
                     Case Constants.ExchangeGroupActionType.ChangePassword
                         name = Resources.Content.ActionTypes032
-                    ' These two members share one label, so the list shows two items with
-                    ' identical text. Only their Values tell them apart.
-                    Case Constants.ExchangeGroupActionType.ClearMFA, Constants.ExchangeGroupActionType.ChangePasswordAllUsers
+                    ' ChangePasswordAllUsers has no label of its own here, so it falls through to
+                    ' Case Else and shows its member name, which keeps the two items distinct.
+                    Case Constants.ExchangeGroupActionType.ClearMFA
                         name = Resources.Content.ActionTypes033
                     Case Constants.ExchangeGroupActionType.ResetMFAPrompt
                         name = Resources.Content.ActionTypes034
@@ -116,8 +116,9 @@ Partial Public Class Helper
                         name = Resources.Content.String575
                     Case Constants.ExchangeGroupActionType.AddToAzureADRoles
                         name = Resources.Content.ActionTypes043
-                    ' As above, these two members get the same text and differ only by Value.
-                    Case Constants.ExchangeGroupActionType.BlockSignIn, Constants.ExchangeGroupActionType.ChangePasswordBlockSignIn
+                    ' As above, ChangePasswordBlockSignIn falls through to Case Else and shows its
+                    ' member name.
+                    Case Constants.ExchangeGroupActionType.BlockSignIn
                         name = Resources.Content.ActionTypes044
                     Case Constants.ExchangeGroupActionType.UnBlockSignIn
                         name = Resources.Content.ActionTypes045

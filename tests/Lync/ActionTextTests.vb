@@ -30,6 +30,8 @@ Public Class ActionTextTests
         ' Action 34 reads "Sync Mailbox", not its enum name.
         Assert.Contains("Sync Mailbox", names)
         Assert.DoesNotContain("SynchronizeMailbox", names)
+        Dim exchangeTexts = Helper.GetExchangeGroupActionTypes().Select(Function(a) a.Text).ToList()
+        Assert.Equal(exchangeTexts.Count, exchangeTexts.Distinct().Count())
     End Sub
 
     <Fact>
