@@ -109,14 +109,18 @@ Partial Public Class Helper
                 ' If the session company cannot be read, company 1's settings are used. If that
                 ' also throws, the outer handler returns 12.
                 Dr = DBCore.SystemSettings.GetCompanySettings(CStr(HttpContext.Current.Session("CompanyId")))
-                Dr.Read()
-                Policy = Dr.Item("PasswordPolicy").ToString
-                Dr.Close()
+                Using Dr
+                    Dr.Read()
+                    Policy = Dr.Item("PasswordPolicy").ToString
+                    Dr.Close()
+                End Using
             Catch ex As Exception
                 Dr = DBCore.SystemSettings.GetCompanySettings(1)
-                Dr.Read()
-                Policy = Dr.Item("PasswordPolicy").ToString
-                Dr.Close()
+                Using Dr
+                    Dr.Read()
+                    Policy = Dr.Item("PasswordPolicy").ToString
+                    Dr.Close()
+                End Using
             End Try
             If String.IsNullOrEmpty(Policy) Then Return 12
             ' PasswordPolicy is pipe-delimited. Field 4 is the minimum length, and fields 1 to 3
@@ -199,14 +203,18 @@ Partial Public Class Helper
                 Dim Policy As String = String.Empty
                 Try
                     Dr = DBCore.SystemSettings.GetCompanySettings(CompanyId)
-                    Dr.Read()
-                    Policy = Dr.Item("PasswordPolicy").ToString
-                    Dr.Close()
+                    Using Dr
+                        Dr.Read()
+                        Policy = Dr.Item("PasswordPolicy").ToString
+                        Dr.Close()
+                    End Using
                 Catch ex As Exception
                     Dr = DBCore.SystemSettings.GetCompanySettings(1)
-                    Dr.Read()
-                    Policy = Dr.Item("PasswordPolicy").ToString
-                    Dr.Close()
+                    Using Dr
+                        Dr.Read()
+                        Policy = Dr.Item("PasswordPolicy").ToString
+                        Dr.Close()
+                    End Using
                 End Try
                 If String.IsNullOrEmpty(Policy) Then Return 12
                 Length = Convert.ToInt32(Policy.Split("|")(4))
@@ -267,9 +275,11 @@ Partial Public Class Helper
             ' returns at once without checking the password.
             If Not IsAD0365 Then
                 Dr = DBCore.SystemSettings.GetCompanySettings(Cmd, CompanyId)
-                Dr.Read()
-                Policy = Dr.Item("PasswordPolicy").ToString
-                Dr.Close()
+                Using Dr
+                    Dr.Read()
+                    Policy = Dr.Item("PasswordPolicy").ToString
+                    Dr.Close()
+                End Using
                 If String.IsNullOrEmpty(Policy) Then Return ""
                 UseUpperCase = CBool(Policy.Split("|")(1))
                 UseNumeric = CBool(Policy.Split("|")(2))
@@ -451,9 +461,11 @@ Partial Public Class Helper
 
             If Not IsAD0365 Then
                 Dr = DBCore.SystemSettings.GetCompanySettings(CompanyId)
-                Dr.Read()
-                ResultMessage = Dr.Item("PasswordPolicy").ToString
-                Dr.Close()
+                Using Dr
+                    Dr.Read()
+                    ResultMessage = Dr.Item("PasswordPolicy").ToString
+                    Dr.Close()
+                End Using
                 ' An empty or short company policy makes the index access throw, and the exception
                 ' reaches the caller.
                 UseUpperCase = CBool(ResultMessage.Split("|")(1))
@@ -586,9 +598,11 @@ Partial Public Class Helper
 
             If Not IsAD0365 Then
                 Dr = DBCore.SystemSettings.GetCompanySettings(CompanyId)
-                Dr.Read()
-                ResultMessage = Dr.Item("PasswordPolicy").ToString
-                Dr.Close()
+                Using Dr
+                    Dr.Read()
+                    ResultMessage = Dr.Item("PasswordPolicy").ToString
+                    Dr.Close()
+                End Using
                 UseUpperCase = CBool(ResultMessage.Split("|")(1))
                 UseNumeric = CBool(ResultMessage.Split("|")(2))
                 UseSpecial = CBool(ResultMessage.Split("|")(3))
