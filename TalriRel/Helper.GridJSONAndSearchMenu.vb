@@ -296,18 +296,24 @@ Partial Public Class Helper
 
                     If PackageTypeId = 21 AndAlso CSPPartnerProfileId = [sub]("PartnerProfileId") AndAlso CountryId = [sub]("CountryId") AndAlso LocaleId = [sub]("LocaleId") Then
                         dr = RendaVik.TalriRel.DBCore.O365Hosting.GetHostingInfo(ServiceHostingId)
-                        dr.Read()
-                        PGId = dr("PGId")
-                        dr.Close()
+                        Try
+                            dr.Read()
+                            PGId = dr("PGId")
+                        Finally
+                            dr.Close()
+                        End Try
 
                         Dim ProviderPGName As String = RendaVik.TalriRel.DBCore.SystemSettings.GetPaymentGroup(PGId, String.Empty)
                         mypgIds.Add(PGId)
                         myProviderPGNames.Add(ProviderPGName)
                     ElseIf PackageTypeId = 24 AndAlso CountryId = [sub]("CountryId") Then
                         dr = RendaVik.TalriRel.DBCore.SIPHosting.GetSIPHosting(Nothing, 0, 0, ServiceHostingId)
-                        dr.Read()
-                        PGId = dr("PGId")
-                        dr.Close()
+                        Try
+                            dr.Read()
+                            PGId = dr("PGId")
+                        Finally
+                            dr.Close()
+                        End Try
 
                         Dim ProviderPGName As String = RendaVik.TalriRel.DBCore.SystemSettings.GetPaymentGroup(PGId, String.Empty)
                         mypgIds.Add(PGId)
@@ -327,9 +333,13 @@ Partial Public Class Helper
                         Else
                             For Each mypgId As String In mypgIds
                                 dr = RendaVik.TalriRel.DBCore.SystemSettings.GetPaymentGroup(mypgId)
-                                dr.Read()
-                                Dim ProviderCurrency As String = dr("CurrencySymbol")
-                                dr.Close()
+                                Dim ProviderCurrency As String = Nothing
+                                Try
+                                    dr.Read()
+                                    ProviderCurrency = dr("CurrencySymbol")
+                                Finally
+                                    dr.Close()
+                                End Try
                                 dr = Nothing
                                 If ProviderCurrency.Equals(drPG("CurrencySymbol").ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                                     found = True
