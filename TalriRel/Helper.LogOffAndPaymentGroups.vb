@@ -213,8 +213,9 @@ Partial Public Class Helper
         If HttpContext.Current.Session("REmployeeToClient") IsNot Nothing Then
             Dim strArr() As String = HttpContext.Current.Session("REmployeeToClient").ToString().Split(New Char() {"|"c})
             RemoteUserAccountID = strArr(1)
+            Dim rdrEmp As SqlClient.SqlDataReader = Nothing
             Try
-                Dim rdrEmp As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(strArr(0))
+                rdrEmp = SystemSettings.GetEmployeeById(strArr(0))
                 rdrEmp.Read()
                 login = Utility.Decrypt(rdrEmp("PassportLogin"))
                 password = rdrEmp("PassportPassword")
@@ -223,14 +224,17 @@ Partial Public Class Helper
                 logout = True 'redirect to client
             Catch ex As Exception
                 logout = False 'redirect to vm login
+            Finally
+                If rdrEmp IsNot Nothing Then rdrEmp.Close()
             End Try
             HttpContext.Current.Session("REmployeeToClient") = Nothing
         ElseIf HttpContext.Current.Session("EmployeeToClient") IsNot Nothing Then
             Dim strArr() As String = HttpContext.Current.Session("EmployeeToClient").ToString().Split(New Char() {"|"c})
             RemoteUserAccountID = strArr(1)
 
+            Dim rdrEmp As SqlClient.SqlDataReader = Nothing
             Try
-                Dim rdrEmp As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(strArr(0))
+                rdrEmp = SystemSettings.GetEmployeeById(strArr(0))
                 rdrEmp.Read()
                 login = Utility.Decrypt(rdrEmp("PassportLogin"))
                 password = rdrEmp("PassportPassword")
@@ -239,14 +243,17 @@ Partial Public Class Helper
                 logout = True 'redirect to client
             Catch ex As Exception
                 logout = False 'redirect to vm login
+            Finally
+                If rdrEmp IsNot Nothing Then rdrEmp.Close()
             End Try
             HttpContext.Current.Session("EmployeeToClient") = Nothing
         ElseIf HttpContext.Current.Session("PreviousEmployee") IsNot Nothing Then ' login as previous employee account
             Dim strArr() As String = HttpContext.Current.Session("PreviousEmployee").ToString().Split(New Char() {"|"c})
             RemoteAccount = True
             RemoteUserAccountID = strArr(0)
+            Dim rdrEmp As SqlClient.SqlDataReader = Nothing
             Try
-                Dim rdrEmp As SqlClient.SqlDataReader = SystemSettings.GetEmployeeById(strArr(0))
+                rdrEmp = SystemSettings.GetEmployeeById(strArr(0))
                 rdrEmp.Read()
                 login = Utility.Decrypt(rdrEmp("PassportLogin"))
                 password = rdrEmp("PassportPassword")
@@ -255,6 +262,8 @@ Partial Public Class Helper
                 logout = True 'redirect to same employee account
             Catch ex As Exception
                 logout = False 'redirect to Login page
+            Finally
+                If rdrEmp IsNot Nothing Then rdrEmp.Close()
             End Try
             HttpContext.Current.Session("PreviousEmployee") = Nothing
         End If
