@@ -25,7 +25,7 @@ Partial Public Class Helper
         Dim CLogin, CPassword As String
 
         Dim OwnerId As String = "0"
-        Dim rdr As SqlDataReader
+        Dim rdr As SqlDataReader = Nothing
         Dim custid As Integer = 0
         Dim CustomerCompanyId As Integer = 0
         Dim ADUserId As Integer = 0
@@ -65,6 +65,10 @@ Partial Public Class Helper
             End Try
             Msg_Error(pg.Master, Resources.Content.EGN0000001 + " " + Ex.Message)
 
+        Finally
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then
+                rdr.Close()
+            End If
         End Try
 
         If success Then
@@ -330,7 +334,7 @@ Partial Public Class Helper
                     OSDetail = browserDetails.Substring(browserDetails.LastIndexOf("Windows NT"), 14)
             End Select
         Catch
-            If browserDetails.Length > 149 Then
+            If browserDetails IsNot Nothing AndAlso browserDetails.Length > 149 Then
                 OSDetail = browserDetails.Substring(0, 149)
             Else
                 OSDetail = browserDetails
@@ -382,12 +386,13 @@ Partial Public Class Helper
     Public Shared Function CheckForStoreType(ByVal OrderFormId As String, ByRef IsUnified365Store As Boolean, Optional ByRef IsINETStore As Boolean = False) As Boolean
         Dim returnValue As Boolean = False
         Try
-            Dim rdr = DBCore.Order.GetOrderForm(OrderFormId)
-            rdr.Read()
-            returnValue = rdr("ShowMCHeaderFooter")
-            IsINETStore = rdr("ShowINETHeaderFooter")
-            IsUnified365Store = rdr("ShowUnified365HeaderFooter")
-            rdr.Close()
+            Using rdr = DBCore.Order.GetOrderForm(OrderFormId)
+                rdr.Read()
+                returnValue = rdr("ShowMCHeaderFooter")
+                IsINETStore = rdr("ShowINETHeaderFooter")
+                IsUnified365Store = rdr("ShowUnified365HeaderFooter")
+                rdr.Close()
+            End Using
         Catch ex As Exception
 
         End Try
