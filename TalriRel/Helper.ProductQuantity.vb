@@ -184,7 +184,7 @@ Partial Public Class Helper
         If avaInfo IsNot Nothing Then 'If avaInfo IsNot Nothing, As object transaction is pending
             subamount = InvoiceDetailPrice
             currencySymbol = "2-" & AccountId
-            qty = CurrentQuantity
+            qty = Math.Abs(CurrentQuantity - OldQuantity)
 
             rdr = RendaVik.TalriRel.DBCore.Billing.GetPaymentGroupInfo(Nothing, pgid)
             rdr.Read()
@@ -324,7 +324,7 @@ Partial Public Class Helper
                 Dim stSubscriptionName As String = "Error while updating Misc. Product quantity. ExceptionDetails: " + exc + " Parameters: SubscriptionName=" + SubName + ", Comments=" + Comments
                 Dim stData As String = "Error while updating Misc. Product quantity. ExceptionDetails: " & exc & " Parameters: AccountID=" & AccountId & ", PackageTypeID=2" &
                                        ", CompanyID=" & CompanyId & ", EmployeeId=" & EmployeeId & ", SubscriptionName=" & SubName & ", Comments=" & Comments
-                SystemSettings.InsertAuditLog(DateTime.Now, EventGroup.Reseller, EventItem.SubscriptionModification, stSubscriptionName, stData, ResponseType.Success, AuditAccount, Nothing)
+                SystemSettings.InsertAuditLog(DateTime.Now, EventGroup.Reseller, EventItem.SubscriptionModification, stSubscriptionName, stData, ResponseType.Failure, AuditAccount, Nothing)
             Catch ex As Exception 'will do nothing, unable to save in audit log. do nothing
             End Try
         End If
@@ -450,7 +450,7 @@ Partial Public Class Helper
 
     Public Shared Function GetAppUrl(AbsoluteUri As String, AbsolutePath As String) As String
         Dim stAbsoluteUri As String = AbsoluteUri.ToLower
-        stAbsoluteUri = stAbsoluteUri.Substring(0, stAbsoluteUri.IndexOf(AbsolutePath.ToLower))
+        stAbsoluteUri = stAbsoluteUri.Substring(0, stAbsoluteUri.IndexOf(AbsolutePath.ToLower, stAbsoluteUri.IndexOf("://") + 3))
         Return stAbsoluteUri.TrimEnd("/")
     End Function
 
