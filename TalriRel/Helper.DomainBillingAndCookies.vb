@@ -379,6 +379,8 @@ Partial Public Class Helper
         Else
             U.Expires = DateTime.Now.AddMinutes(HttpContext.Current.Application("SessionTimeOut"))
         End If
+        If HttpContext.Current.Request.Url.AbsoluteUri.StartsWith("https://") Then U.Secure = True
+        HttpContext.Current.Response.Cookies.Add(U)
     End Sub
 #End Region
 
