@@ -102,7 +102,7 @@ Partial Public Class Helper
                 output.Append(ChrW(34) & row(i).ToString().Replace(ChrW(34), ChrW(34) & ChrW(34)) & ChrW(34))
 
                 If i = numberOfColumns - 1 Then
-                    output.Append(" ")
+                    output.Append("")
                 Else
                     output.Append(",")
                 End If
@@ -233,7 +233,7 @@ Partial Public Class Helper
         HttpContext.Current.Session("LoggedInAsSuperAdminRole") = Nothing
         HttpContext.Current.Session("IsSubReseller") = Nothing
 
-        Dim rdr As SqlDataReader
+        Dim rdr As SqlDataReader = Nothing
         Dim LocaleId As String = ""
         Dim LanguageId As String = ""
         Dim DateFormat As String = ""
@@ -324,9 +324,10 @@ Partial Public Class Helper
                 End If
                 rdr.Close()
             Catch
-
+                If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
             End Try
         Catch ex As Exception
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
             ' Every session key set in this fallback is assigned again further down from the local
             ' variables, so after a failure the later values are what remain in the session.
             HttpContext.Current.Session("TimeZone") = "Pacific Standard Time"
@@ -353,6 +354,7 @@ Partial Public Class Helper
             HttpContext.Current.Session("Locale") = LocaleId & "|" & rdr.Item("Culture") & "|" & LanguageId & "|" & rdr.Item("Separater") & "|" & rdr.Item("GroupSeparater") & "|" & rdr.Item("FormatString")
             rdr.Close()
         Catch ex As Exception
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
             HttpContext.Current.Session("Locale") = HttpContext.Current.Application("Locale")
         End Try
 
