@@ -74,7 +74,8 @@ Partial Public Class Helper
         ' them with its own database row.
         If HttpContext.Current.Session("CompanyId") <> "1" Then
 
-            Dim companyReader As SqlDataReader
+            Dim companyReader As SqlDataReader = Nothing
+            Dim companyLoaded As Boolean = False
             Dim culture As String = ""
             Dim language As String = ""
             Dim timeZone As String = ""
@@ -114,6 +115,7 @@ Partial Public Class Helper
                 language = companyReader("LanguageId")
 
                 companyReader.Close()
+                companyLoaded = True
 
                 ' The crash-report address is read from company "1", not from the current company.
                 companyReader = SystemSettings.GetCompany("1")
@@ -128,15 +130,18 @@ Partial Public Class Helper
                 language = companyReader("Code")
                 companyReader.Close()
             Catch ex As Exception
-                HttpContext.Current.Session("TimeZone") = "Pacific Standard Time"
-                HttpContext.Current.Session("CLogo") = GetBaseURLForAppStart() + "App_Themes/Default/Images/icons/logo.png"
-                HttpContext.Current.Session("ShowLogoOnHeader") = False
-                HttpContext.Current.Session("CLoginLogo") = GetBaseURLForAppStart() + "App_Themes/Default/Images/icons/logo.png"
-                HttpContext.Current.Session("CPBName") = "TalriRel"
-                HttpContext.Current.Session("CPCName") = "RendaVik, Inc."
-                HttpContext.Current.Session("CWURL") = "http://www.rendavik.com"
-                HttpContext.Current.Session("WhiteLabelURL") = "http://www.rendavik.com"
-                HttpContext.Current.Session("CCopyRight") = "&copy;&nbsp;" & DateTime.Now.Year
+                If companyReader IsNot Nothing AndAlso Not companyReader.IsClosed Then companyReader.Close()
+                If Not companyLoaded Then
+                    timeZone = "Pacific Standard Time"
+                    logo = GetBaseURLForAppStart() + "App_Themes/Default/Images/icons/logo.png"
+                    showLogoOnHeader = False
+                    logo2 = GetBaseURLForAppStart() + "App_Themes/Default/Images/icons/logo.png"
+                    name = "TalriRel"
+                    company = "RendaVik, Inc."
+                    webURL = "http://www.rendavik.com"
+                    whiteLabelURL = "http://www.rendavik.com"
+                    copyRight = "&copy;&nbsp;" & DateTime.Now.Year
+                End If
                 HttpContext.Current.Session("SendCrashEmailTo") = sendCrashEmailTo
             End Try
 
@@ -149,6 +154,7 @@ Partial Public Class Helper
                 HttpContext.Current.Session("Locale") = culture & "|" & companyReader("Culture") & "|" & language & "|" & companyReader("Separater") & "|" & companyReader("GroupSeparater") & "|" & companyReader("FormatString")
                 companyReader.Close()
             Catch ex As Exception
+                If companyReader IsNot Nothing AndAlso Not companyReader.IsClosed Then companyReader.Close()
                 ' Used when the company's locale cannot be read, including when culture is still
                 ' empty because the company read failed.
                 HttpContext.Current.Session("Locale") = HttpContext.Current.Application("Locale")
