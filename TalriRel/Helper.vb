@@ -76,6 +76,7 @@ Partial Public Class Helper
 			dr.Close()
 			Result = True
 		Catch ex As Exception
+			If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
 			Msg_Error(MasterPage, Resources.Content.EGN0000001 + " " + ex.Message)
 			Return False
 		End Try
@@ -158,12 +159,12 @@ Partial Public Class Helper
 			Catch ex As DBConcurrencyException
 				Result = False
 				ErrorMessage = ex.Message
-				tran.Rollback()
+				If tran IsNot Nothing Then tran.Rollback()
 				Msg_Error(MasterPage, Resources.Content.EGN0000001 + " " + ex.Message)
 			Catch ex As Exception
 				Result = False
 				ErrorMessage = ex.Message
-				tran.Rollback()
+				If tran IsNot Nothing Then tran.Rollback()
 				Msg_Error(MasterPage, Resources.Content.EGN0000001 + " " + ex.Message)
 			Finally
 				' The connection is closed whether the commit succeeded or not.
