@@ -48,9 +48,10 @@ Public Class LyncErrorHandler
         If ErrorMessage.ToLower.Contains("cannot insert duplicate key") Then
             ErrorToReturn = Resources.Content.Lync228
         ElseIf ErrorMessage.ToLower.Contains("one to one enforcement") Then
-            ' Keeps the text before "at c:\program". The message must contain that marker too, or
-            ' IndexOf gives -1 and Substring rejects it.
-            ErrorToReturn = ErrorMessage.Substring(0, ErrorMessage.ToLower.IndexOf("at c:\program"))
+            ' Keeps the text before "at c:\program". Without that marker the whole message is
+            ' kept.
+            Dim MarkerIndex As Integer = ErrorMessage.ToLower.IndexOf("at c:\program")
+            ErrorToReturn = If(MarkerIndex >= 0, ErrorMessage.Substring(0, MarkerIndex), ErrorMessage)
         ElseIf ErrorMessage.ToLower.Contains("cannot find the instance") Then
             ErrorToReturn = Resources.Content.QueueNotFound
         Else
@@ -75,9 +76,11 @@ Public Class LyncErrorHandler
 
         Dim ErrorToReturn As String = String.Empty
         If ErrorMessage.ToLower.Contains("one to one enforcement") Then
-            ' This IndexOf is case-sensitive while the test above is not, so the text must contain
-            ' "The one to one" exactly.
-            ErrorToReturn = ErrorMessage.Substring(ErrorMessage.IndexOf("The one to one"))
+            ' Keeps the text from "The one to one" in any case, or else from the enforcement
+            ' phrase itself.
+            Dim StartIndex As Integer = ErrorMessage.IndexOf("The one to one", StringComparison.OrdinalIgnoreCase)
+            If StartIndex < 0 Then StartIndex = ErrorMessage.IndexOf("one to one enforcement", StringComparison.OrdinalIgnoreCase)
+            ErrorToReturn = ErrorMessage.Substring(StartIndex)
         ElseIf ErrorMessage.ToLower.Contains("cannot find the instance") Then
             ErrorToReturn = Resources.Content.WorkflowNotFound
         Else
