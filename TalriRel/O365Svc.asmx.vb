@@ -110,7 +110,7 @@ Public Class O365Svc
         Dim serializer As New DataContractJsonSerializer(result.[GetType]())
         Dim memStream As New MemoryStream()
         serializer.WriteObject(memStream, result)
-        Dim jsonString As String = System.Text.Encoding.Default.GetString(memStream.ToArray())
+        Dim jsonString As String = System.Text.Encoding.UTF8.GetString(memStream.ToArray())
         memStream.Close()
         Return RendaVik.TalriRel.Utility.Utility.Encrypt(jsonString)
     End Function
@@ -193,9 +193,10 @@ Public Class KeyCloak
                     IDT = Utility.Decrypt(ir("IDT"))
                     AuthLevel = ir("AuthLevel")
                     LatestLogIn = ir("LogInDate")
-                    ir.Close()
                 Catch ex As Exception
 
+                Finally
+                    If ir IsNot Nothing Then ir.Close()
                 End Try
                 If KCT = "" Then
                     Return False
@@ -236,8 +237,9 @@ Public Class KeyCloak
                     IDT = Utility.Decrypt(ir("IDT"))
                     AuthLevel = ir("AuthLevel")
                     LatestLogIn = ir("LogInDate")
-                    ir.Close()
                 Catch
+                Finally
+                    If ir IsNot Nothing Then ir.Close()
                 End Try
                 If KCT = "" Then
                     Return True
@@ -278,8 +280,9 @@ Public Class KeyCloak
     Public Function IsClientIPExcludedFromUsage(ByVal clientIpAddresses As String()) As Boolean
         Dim excludedIP As Boolean = False
         If Not String.IsNullOrEmpty(SkipKeyCloakIPAddresses) Then
+            Dim skipList As String() = SkipKeyCloakIPAddresses.Split(New Char() {","c, ";"c, "|"c, " "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
             For Each clientIP As String In clientIpAddresses
-                If SkipKeyCloakIPAddresses.ToLower.Contains(clientIP.ToLower) Then
+                If Not String.IsNullOrWhiteSpace(clientIP) AndAlso Array.Exists(skipList, Function(s) String.Equals(s.Trim(), clientIP.Trim(), StringComparison.OrdinalIgnoreCase)) Then
                     excludedIP = True
                     Exit For
                 End If
