@@ -57,6 +57,9 @@ Public Class WhmcsTests
 
         Assert.True(_db.Service().UpdateWHMCSContactChangePassword(Params("contactid", "71", "password", "New-Pass2")).ResponseStatus)
         Assert.Equal(RendaVik.TalriRel.Utility.Utility.Encrypt("New-Pass2"), _db.Scalar("SELECT PassportPassword FROM HB_tblCustomerContacts WHERE WHMCSId = 71"))
+        ' an edit that sends no password keeps the contact's own
+        Assert.True(_db.Service().EditWHMCSContact(Contact("501", "71", "Carla", "carla@example.test")).ResponseStatus)
+        Assert.Equal(RendaVik.TalriRel.Utility.Utility.Encrypt("New-Pass2"), _db.Scalar("SELECT PassportPassword FROM HB_tblCustomerContacts WHERE WHMCSId = 71"))
 
         Assert.True(_db.Service().DeleteWHMCSContact(Params("contactid", "71")).ResponseStatus)
         Assert.Throws(Of DataException)(Function() CustomerContact.GetByWHMCSId(1, 71))

@@ -156,9 +156,9 @@ Partial Public Class TalriRelService
                 _CustContact.Fax = htParams("phonenumber")
                 _CustContact.PrimaryEmail = htParams("email")
                 Dim defPassword As String = Utility.Utility.GetComplexPassword(Helper.GetMinimumPasswordLength(MPHeader.CompanyId, CStr(0), CStr(0)))
-                ' An existing contact's password is replaced too, either by the one sent or by a
-                ' newly generated one.
-                _CustContact.PassportPassword = If(htParams.ContainsKey("password") AndAlso Not String.IsNullOrEmpty(htParams("password")), htParams("password"), defPassword)
+                ' An existing contact keeps its password unless one is sent; a new contact gets the
+                ' one sent or a newly generated one.
+                _CustContact.PassportPassword = If(htParams.ContainsKey("password") AndAlso Not String.IsNullOrEmpty(htParams("password")), htParams("password"), If(_CustContact.ContactId > 0, String.Empty, defPassword))
                 _CustContact.Province = htParams("state")
                 _CustContact.IsLoginAllowed = True
                 _CustContact.WHMCSId = CInt(htParams("contactid"))
@@ -252,8 +252,8 @@ Partial Public Class TalriRelService
                                 If CBool(dr("ShowVMCredsInWHMCS")) Then
                                     Try
                                         ' Dictionary.Add throws on a repeated VM name. The outer
-                                        ' catch then stops reading and the entries gathered so far
-                                        ' are returned.
+                                        ' catch then stops reading and the call fails with a SOAP
+                                        ' fault.
                                         htVMAndDetails.Add(CStr(dr("VMName")), CStr(dr("Details") & ", admin: '" & Utility.Utility.Decrypt(CStr(dr("AdministratorUserName"))) & "' , password: '" & Utility.Utility.Decrypt(CStr(dr("AdministratorPassword"))) & "' "))
                                     Catch ex As Exception
                                         htVMAndDetails.Add(CStr(dr("VMName")), CStr(dr("Details")))
@@ -265,7 +265,7 @@ Partial Public Class TalriRelService
                             dr.Close()
                         End Using
                     Catch ex As Exception
-
+                        Throw New ArgumentException("Error in fetching whmcs service information. Details: " & ex.Message)
                     End Try
 
                     Dim jsonResponse As String
