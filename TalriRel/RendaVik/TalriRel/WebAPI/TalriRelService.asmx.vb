@@ -125,6 +125,10 @@ Partial Public Class TalriRelService
             If response.ResponseStatus = False Then
                 Return response
             End If
+            response = ValidateADUserCompany(ADUser.UserId)
+            If response.ResponseStatus = False Then
+                Return response
+            End If
             Try
                 response = BOs.Hosting.SaaSHosting.ActiveDirectoryUser.UpdateUser(ADUser)
                 Try
