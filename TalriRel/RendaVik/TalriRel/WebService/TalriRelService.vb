@@ -58,6 +58,7 @@ Partial Class TalriRelService
 
                     Utility.LogEvent(WHMCSLogFile, MPHeader.AuthenticationToken, MPHeader.EmployeeId, "SubscribeWHMCSAddOn", Nothing, Nothing, $"fetch whmcs associated addon in talrirel for given whmcs addonid: {addonid}")
 
+                    whmcsHostingDR.Close()
                     whmcsHostingDR = AddOns.GetAddOnTypeByWHMCS_AddOnId(addonid, MPHeader.CompanyId)
                     whmcsHostingDR.Read()
                     mpAddOnTypeId = whmcsHostingDR("AddOnTypeId")
