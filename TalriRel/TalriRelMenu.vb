@@ -368,9 +368,9 @@ Public MustInherit Class TalriRelMenu
                         'highlight client list
 
                         Dim isSubsResellerCustomer As Boolean = False
-                        If (CurrentPageReferrer.Contains("CID=")) Then
+                        If (CurrentPageReferrer.Contains("cid=")) Then
                             Try
-                                Dim custId As String = CurrentPageReferrer.Split(New String() {"CID="}, StringSplitOptions.None)(1).Split("&")(0)
+                                Dim custId As String = CurrentPageReferrer.Split(New String() {"cid="}, StringSplitOptions.None)(1).Split("&")(0)
                                 sqlDtr = Clients.GetCustomerByCustomerId(custId)
                                 sqlDtr.Read()
                                 If sqlDtr("OwnerId") <> "0" Then isSubsResellerCustomer = True
@@ -548,7 +548,7 @@ Public MustInherit Class TalriRelMenu
                     ' the choice made by an earlier one.
                     If currentUrl.Contains("editserverinfo.aspx") OrElse currentUrl.Contains("addnewserver.aspx") Then
                         selItem = FindItem("pcc|network|networkeye|servermanagement,M0051")
-                    ElseIf currentUrl.Contains("addnewmonitor.aspx") OrElse currentUrl.Contains("addmonstep2.aspx") OrElse currentUrl.Contains("EditMonitors.aspx") Then
+                    ElseIf currentUrl.Contains("addnewmonitor.aspx") OrElse currentUrl.Contains("addmonstep2.aspx") OrElse currentUrl.Contains("editmonitors.aspx") Then
                         selItem = FindItem("pcc|network|networkeye|listmonitors,M0052")
                     End If
 
@@ -877,9 +877,9 @@ Public MustInherit Class TalriRelMenu
                         Else
                             selItem = FindItem("pcc|system|servergroups,M0095")
                         End If
-                    ElseIf currentUrl.Contains("Servers.aspx?T=1") Then
+                    ElseIf currentUrl.Contains("servers.aspx?t=1") Then
                         selItem = FindItem("pcc|system|remoteservers,L00242")
-                    ElseIf currentUrl.Contains("ThreadsManager.aspx") Then
+                    ElseIf currentUrl.Contains("threadsmanager.aspx") Then
                         selItem = FindItem("pcc|system|threadsmanager,ThreadsManager")
                     End If
 
@@ -2936,6 +2936,8 @@ Public MustInherit Class TalriRelMenu
         End If
         Try
             HttpContext.Current.Response.Redirect(HttpContext.Current.Request.UrlReferrer.AbsolutePath & IIf(String.IsNullOrEmpty(HttpContext.Current.Request.QueryString.ToString()), "", "?" & HttpContext.Current.Request.QueryString.ToString))
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
             HttpContext.Current.Response.Redirect(HttpContext.Current.Request.Url.AbsolutePath & IIf(String.IsNullOrEmpty(HttpContext.Current.Request.QueryString.ToString()), "", "?" & HttpContext.Current.Request.QueryString.ToString))
 
