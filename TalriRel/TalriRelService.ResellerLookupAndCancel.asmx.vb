@@ -164,7 +164,7 @@ Partial Public Class TalriRelService
             'Audit Log
             Try
                 Dim subject As String = $"InitiateReinitOnOSSServer: Initiated Reinit On OSS Server successfully."
-                Dim description As String = $"InitiateReinitOnOSSServer: Initiated Reinit On OSS Server successfully. Parameters: CompanyId={MPHeader.CompanyId}, EmployeeId={MPHeader.EmployeeId}, APIUserName={MPHeader.UserName}"
+                Dim description As String = $"InitiateReinitOnOSSServer: Initiated Reinit On OSS Server successfully. Parameters: CompanyId={MPHeader?.CompanyId}, EmployeeId={MPHeader?.EmployeeId}, APIUserName={MPHeader?.UserName}"
                 SystemSettings.InsertAuditLog(Date.Now, EventGroup.Settings, EventItem.InitiateReinitOnOSSServer, subject, description, ResponseType.Success, AuditAccount)
             Catch ex As Exception
             End Try
