@@ -167,10 +167,10 @@ Partial Class TalriRelService
                 For Each offer In BusinessObjects.Hosting.CSPPlanOffers.GetAll(Me.MPHeader.CompanyId, pk.PlanId, pgId, CInt(BillingCycleId))
                     Dim csO = CSPOperations.GETCSPOffer(offer.OfferId, Nothing)
 
-                    ' This is a case-insensitive substring test against the whole Offers string,
-                    ' not a split list. Any MSOfferId that appears anywhere inside it passes, and
-                    ' an empty MSOfferId always passes.
-                    If Not Offers.ToLower().Contains(csO.MSOfferId.ToLower()) Then
+                    ' This is a case-insensitive exact match against the ids listed in the Offers
+                    ' string, split on common separators. Only an MSOfferId equal to one listed id
+                    ' passes, and an empty MSOfferId never passes.
+                    If String.IsNullOrEmpty(csO.MSOfferId) OrElse Not Offers.Split(New Char() {","c, ";"c, "|"c, " "c, """"c, "["c, "]"c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Any(Function(o) String.Equals(o.Trim(), csO.MSOfferId, StringComparison.OrdinalIgnoreCase)) Then
                         RendaVik.TalriRel.Utility.Utility.LogEvent("C:\Program Files\RendaVik\TalriRel Control Server\logs\svcrequest.txt", "1", "0", "GetCSPPackagesByStoreCountryLocalePaymentGroupAndOffers", Nothing, Nothing, $"MSOffer: {csO.OfferId}not exists, continuing", IsDebug)
                         Continue For
                     End If
