@@ -189,6 +189,8 @@ Partial Public Class TalriRelService
     End Function
 
     'CSP Customer Agreements Services
+    <WebMethod(EnableSession:=True, Description:="Web Method to get Microsoft CSP customer agreement template for specific Package")>
+    <SoapHeader("MPHeader")>
     Public Function GetCSPCustomerAgreement(ByVal PackageId As String) As BusinessObjects.Hosting.SaaSHosting.MicrosoftCSPAgreementMetaData
         ' Same header and Validate gate as the other methods. After that, the product's country,
         ' partner profile and locale decide which agreement template comes back.
@@ -237,6 +239,9 @@ Partial Public Class TalriRelService
             ' Find returns the first agreement of type MicrosoftCustomerAgreement, and any other
             ' agreement types in the list are ignored.
             Dim agreement As RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements.AgreementMetaData = agreements.Find(Function(a As RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements.AgreementMetaData) a.AgreementType = RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements.AgreementType.MicrosoftCustomerAgreement)
+            If agreement Is Nothing Then
+                Throw New System.Exception("GetCSPCustomerAgreement: Microsoft customer agreement template was not found for the package.")
+            End If
             Try
                 Dim msg As String = "GetCSPCustomerAgreement: Microsoft terms and conditions agreement acceptance template fetched successfully."
                 Dim longMsg As String = "GetCSPCustomerAgreement: Microsoft terms and conditions agreement acceptance template fetched successfully. Parameters: PackageId=" & PackageId & ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
