@@ -218,7 +218,7 @@ Partial Public Class TalriRelService
             ' A Nothing OptionList throws NullReferenceException here, after validation but before
             ' anything is sent. An empty array sends an empty dictionary.
             For Each rec As String In OptionList
-                resList.Add(rec, True)
+                resList(rec) = True
             Next
             ' The company id comes from the header, as in the other updates. OptionList itself is
             ' not passed on, only the dictionary built from it.
