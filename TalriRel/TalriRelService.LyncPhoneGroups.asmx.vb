@@ -44,17 +44,19 @@ Partial Public Class TalriRelService
                 End If
                 ' Audit writing sits in its own Try so a logging failure is swallowed and cannot
                 ' replace the response already chosen above.
-                Try
-                    Dim SummaryText As String = "AddLyncPhoneNumbers: Skype4B Phone numbers added successfully."
-                    Dim sb As New System.Text.StringBuilder
-                    sb.Append("AddLyncPhoneNumbers: Skype4B Phone numbers added successfully. Parameters: ")
-                    sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
-                    sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
-                    sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
-                    sb.Append("APIUserName=" & MPHeader.UserName)
-                    SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BNumberAddition, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
-                Catch ex As Exception
-                End Try
+                If ResponseMessage.ResponseStatus Then
+                    Try
+                        Dim SummaryText As String = "AddLyncPhoneNumbers: Skype4B Phone numbers added successfully."
+                        Dim sb As New System.Text.StringBuilder
+                        sb.Append("AddLyncPhoneNumbers: Skype4B Phone numbers added successfully. Parameters: ")
+                        sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
+                        sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
+                        sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
+                        sb.Append("APIUserName=" & MPHeader.UserName)
+                        SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BNumberAddition, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
+                    Catch ex As Exception
+                    End Try
+                End If
             Catch ex As ArgumentNullException
                 ' ArgumentNullException and ArgumentOutOfRangeException both derive from
                 ' ArgumentException, so they must stay above its Catch or they would never be
@@ -128,17 +130,19 @@ Partial Public Class TalriRelService
                 End If
                 ' As in AddLyncPhoneNumbers, a logging failure is swallowed so it cannot change
                 ' the chosen response.
-                Try
-                    Dim SummaryText As String = "DeleteLyncPhoneGroup: Skype4B Phone group deleted successfully."
-                    Dim sb As New System.Text.StringBuilder
-                    sb.Append("DeleteLyncPhoneGroup: Skype4B Phone group deleted successfully. Parameters: ")
-                    sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
-                    sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
-                    sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
-                    sb.Append("APIUserName=" & MPHeader.UserName)
-                    SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BGroupDeletion, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
-                Catch ex As Exception
-                End Try
+                If ResponseMessage.ResponseStatus Then
+                    Try
+                        Dim SummaryText As String = "DeleteLyncPhoneGroup: Skype4B Phone group deleted successfully."
+                        Dim sb As New System.Text.StringBuilder
+                        sb.Append("DeleteLyncPhoneGroup: Skype4B Phone group deleted successfully. Parameters: ")
+                        sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
+                        sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
+                        sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
+                        sb.Append("APIUserName=" & MPHeader.UserName)
+                        SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BGroupDeletion, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
+                    Catch ex As Exception
+                    End Try
+                End If
 
             Catch ex As ArgumentNullException
                 ' Keep the derived exception types above ArgumentException for the same reason as
@@ -203,17 +207,19 @@ Partial Public Class TalriRelService
                 Else
                     ResponseMessage = New ResponseArguments("Validate phone group company", ResponseCodes.InvalidGroupId, "Invalid phone group, record does not belong to current company.", False)
                 End If
-                Try
-                    Dim SummaryText As String = "DeleteLyncPhoneNumbers: Skype4B Phone numbers deleted successfully."
-                    Dim sb As New System.Text.StringBuilder
-                    sb.Append("DeleteLyncPhoneNumbers: Skype4B Phone number deleted successfully. Parameters: ")
-                    sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
-                    sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
-                    sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
-                    sb.Append("APIUserName=" & MPHeader.UserName)
-                    SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BGroupDeletion, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
-                Catch ex As Exception
-                End Try
+                If ResponseMessage.ResponseStatus Then
+                    Try
+                        Dim SummaryText As String = "DeleteLyncPhoneNumbers: Skype4B Phone numbers deleted successfully."
+                        Dim sb As New System.Text.StringBuilder
+                        sb.Append("DeleteLyncPhoneNumbers: Skype4B Phone number deleted successfully. Parameters: ")
+                        sb.Append("PhoneGroupId=" & PhoneGroupId.ToString() & ", ")
+                        sb.Append("CompanyId=" & MPHeader.CompanyId.ToString() & ", ")
+                        sb.Append("EmployeeId=" & MPHeader.EmployeeId.ToString() & ", ")
+                        sb.Append("APIUserName=" & MPHeader.UserName)
+                        SystemSettings.InsertAuditLog(DateTime.Now, RendaVik.TalriRel.Utility.Constants.EventGroup.Lync, RendaVik.TalriRel.Utility.Constants.EventItem.Skype4BGroupDeletion, SummaryText, sb.ToString(), RendaVik.TalriRel.Utility.Constants.ResponseType.Info, AuditAccount, Nothing)
+                    Catch ex As Exception
+                    End Try
+                End If
             Catch ex As ArgumentNullException
                 ResponseMessage = New ResponseArguments("Delete Skype4B Phone Numbers", ResponseCodes.NullErrorOccured, ex.Message, False)
             Catch ex As ArgumentOutOfRangeException

@@ -66,6 +66,8 @@ Public Class LyncTests
         For Each refused In {_lync.Service().DeleteLyncPhoneNumbers(other, Numbers("+31205550202")), _lync.Service().DeleteLyncPhoneGroup(other)}
             Assert.Equal({ResponseCodes.InvalidGroupId.ToString(), "Invalid phone group, record does not belong to current company."}, {refused.ResponseCode.ToString(), refused.ResponseMessage})
         Next
+        ' a refused change is not audited as done
+        Assert.Equal(0, _lync.Scalar("SELECT COUNT(*) FROM HB_tblAuditLog WHERE Title LIKE 'Delete%successfully%' AND Data LIKE @p0", "%PhoneGroupId=" & other & ",%"))
         Assert.Throws(Of Exception)(Function() _lync.Service().GetLyncPhoneNumbers(other))
         Assert.Equal(1, _lync.Scalar("SELECT COUNT(*) FROM HB_tblOCSPhoneNumbers WHERE PhoneGroupId = @p0", other))
     End Sub
