@@ -463,6 +463,7 @@ Partial Public Class TalriRelService
 
                                 ActResponse = addonHosting.SubscribeHosting(MPHeader.EmployeeId, False, False)
                                 Utility.LogEvent(WHMCSLogFile, MPHeader.AuthenticationToken, MPHeader.EmployeeId, MethodInfo.GetCurrentMethod().Name, Nothing, Nothing, ActResponse.ResponseMessage, True)
+                                If Not ActResponse.ResponseStatus Then Return ActResponse
                             End If
                         Else
                             'if MP type was office365 (O365) modifoes
@@ -814,7 +815,7 @@ Partial Public Class TalriRelService
                                         If Not String.IsNullOrEmpty(addOnName) Then
                                             ' Only a package offer flagged IsAddOn may name a
                                             ' parent with "#".
-                                            If Not Convert.ToBoolean(validOfferCSPPackage(0)("IsAddOn")) Then
+                                            If validOfferCSPPackage Is Nothing OrElse validOfferCSPPackage.Length < 1 OrElse Not Convert.ToBoolean(validOfferCSPPackage(0)("IsAddOn")) Then
                                                 ActResponse = New BusinessObjects.ResponseArguments(MethodInfo.GetCurrentMethod().Name, ResponseCodes.Failure, "O365 offer [" & offerName & "] is marked as addon for [" & addOnName & "] in request, but selected offer is not marked as AddOn on server.", False)
                                                 Utility.LogEvent(WHMCSLogFile, MPHeader.AuthenticationToken, MPHeader.EmployeeId, MethodInfo.GetCurrentMethod().Name, Nothing, Nothing, ActResponse.ResponseMessage, Utility.IsExtendedLoggingEnabled)
                                                 Return ActResponse
@@ -1040,11 +1041,11 @@ Partial Public Class TalriRelService
                         Utility.LogEvent(WHMCSLogFile, MPHeader.AuthenticationToken, MPHeader.EmployeeId, MethodInfo.GetCurrentMethod().Name, Nothing, Nothing, "MimeCast products found in package configurable options, but domain name is missing", Utility.IsExtendedLoggingEnabled)
                     End If
                 End If
-                ActResponse = New BusinessObjects.ResponseArguments(MethodInfo.GetCurrentMethod().Name, ResponseCodes.Success, "Config options updated on server.", True)
+                If ActResponse.ResponseStatus Then ActResponse = New BusinessObjects.ResponseArguments(MethodInfo.GetCurrentMethod().Name, ResponseCodes.Success, "Config options updated on server.", True)
             End If
 
         Else
-            ActResponse = New BusinessObjects.ResponseArguments(MethodInfo.GetCurrentMethod().Name, ResponseCodes.InvalidCredentials, ResponseCodes.InvalidCredentials.ToString.Replace("_", ""), True)
+            ActResponse = New BusinessObjects.ResponseArguments(MethodInfo.GetCurrentMethod().Name, ResponseCodes.InvalidCredentials, ResponseCodes.InvalidCredentials.ToString.Replace("_", ""), False)
         End If
 
         Return ActResponse

@@ -148,7 +148,7 @@ Public Class WhmcsConfigOptionsTests
         Dim notAnAddOn = Submit("9106", "802", "Business Standard#Business Basic", "1")
         Assert.Contains("is not marked as AddOn on server", notAnAddOn.ResponseMessage)
 
-        Assert.Equal(ResponseCodes.InvalidCredentials,
-                     _db.Service(password:="wrong").SubmitWHMCSOrderConfigOptions("9106", "802", WhmcsTests.Params("Business Basic", "1"), Nothing, "").ResponseCode)
+        Dim wrongCredentials = _db.Service(password:="wrong").SubmitWHMCSOrderConfigOptions("9106", "802", WhmcsTests.Params("Business Basic", "1"), Nothing, "")
+        Assert.Equal({ResponseCodes.InvalidCredentials.ToString(), "False"}, {wrongCredentials.ResponseCode.ToString(), wrongCredentials.ResponseStatus.ToString()})
     End Sub
 End Class
