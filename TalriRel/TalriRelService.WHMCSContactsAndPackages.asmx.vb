@@ -139,6 +139,7 @@ Partial Public Class TalriRelService
                     rsp = SwitchSubscriptionPackage(mphostingid, mphostingtypeid, mpProductId, mpbillingcycle, "WHMCS Package switch")
                     ' Audit writes are wrapped in empty catches so that a failure to audit never
                     ' changes the response sent to the caller.
+                    If rsp.ResponseStatus Then
                     Try
                         Dim systemNotes As String = "SwitchWHMCSSubscriptionPackage: Inserted WHMCS account update request in database queue successfully. Parameters: New TalriRel PackageId=" & Convert.ToString(mpProductId) & " via whmcs "
                         Dim internalNotes As String = "UpdateWHMCSAccount: Inserted WHMCS account update request in database queue successfully. Parameters: HostingId=" & mphostingid & ", HostingTypeId=" & mphostingtypeid & ", New TalriRel PackageId=" & Convert.ToString(mpProductId) & " via whmcs " &
@@ -147,6 +148,7 @@ Partial Public Class TalriRelService
                     Catch ex As Exception
 
                     End Try
+                    End If
 
                     Return rsp
 
@@ -242,8 +244,8 @@ Partial Public Class TalriRelService
                 _rsp.Add(xmlel.GetElementsByTagName("key")(0).InnerText, xmlel.GetElementsByTagName("value")(0).InnerText)
             Next
             Dim _custContact As New CustomerContact
-            ' "0" marks "no customer". Any failure in the lookup below is swallowed and leaves
-            ' this value, which routes the call to the not-found branch.
+            ' "0" marks "no customer". A "no records found" failure in the lookup below leaves
+            ' this value, which routes the call to the not-found branch. Other failures return an error.
             Dim _CustomerId As String = "0"
             Try
                 Using mpdr = Clients.GetCustomerByWHMCSUserId(_rsp("userid"), MPHeader.CompanyId)
@@ -252,7 +254,9 @@ Partial Public Class TalriRelService
                     mpdr.Close()
                 End Using
             Catch ex As Exception
-
+                If Not ex.Message.ToLower.Contains("no records found") Then
+                    Return New ResponseArguments("AddWHMCSContact", Constants.ResponseCodes.whmcs_error_in_contact_search, "Error in fetching whmcs associated customer from database. details: " & ex.Message, False)
+                End If
             End Try
 
             If (_CustomerId <> "0") Then
@@ -283,7 +287,7 @@ Partial Public Class TalriRelService
                 ' value throws InvalidCastException, and no handler in this method catches it.
                 _custContact.WHMCSId = CInt(_rsp("contactid"))
                 Dim rsp1 = _custContact.Save(MPHeader.EmployeeId, AuditAccount)
-                ' The Save result decides only whether a failure audit entry is written.
+                ' The Save result is returned, and on failure an audit entry is also written.
                 If Not rsp1.ResponseStatus Then
                     Try
                         Dim sn = "AddWHMCSContact: Error in adding WHMCS contact. Details: " & rsp1.ResponseMessage
@@ -293,6 +297,7 @@ Partial Public Class TalriRelService
                     End Try
 
                 End If
+                Return rsp1
             Else
                 Try
                     Dim sn = "AddWHMCSContact: Error in adding WHMCS contact. Customer for contact create not found in control panel."
@@ -363,7 +368,7 @@ Partial Public Class TalriRelService
                 Return New ResponseArguments("DeleteWHMCSContact", Constants.ResponseCodes.success, "Contact deleted successfully", True)
 
             Catch ex As Exception
-                Return New ResponseArguments("DeleteWHMCSContact", Constants.ResponseCodes.whmcs_error_in_contact_search, "Error in deleting customer contact. " & ex.Message, True)
+                Return New ResponseArguments("DeleteWHMCSContact", Constants.ResponseCodes.whmcs_error_in_contact_search, "Error in deleting customer contact. " & ex.Message, ex.Message.ToLower().Contains("no records found"))
             End Try
 
 

@@ -45,7 +45,7 @@ Public Class WhmcsTests
     <Fact>
     Public Sub AContactIsValidatedAddedEditedGivenAPasswordAndDeleted()
         Assert.Null(_db.Service().ValidateWHMCSContact(Contact("501", "71", "Carl", "carl@example.test")))
-        Assert.Null(_db.Service().AddWHMCSContact(Contact("501", "71", "Carl", "carl@example.test", "password", "Carl-Pass1")))
+        Assert.True(_db.Service().AddWHMCSContact(Contact("501", "71", "Carl", "carl@example.test", "password", "Carl-Pass1")).ResponseStatus)
         Dim added = CustomerContact.GetByWHMCSId(1, 71)
         Assert.Equal(CInt(_customerId), added.CustomerId)
         Assert.Equal("NL", added.Country.CountryISOCode)
