@@ -91,7 +91,7 @@ Partial Public Class TalriRelService
                                                               showOwnerOnSal = True
                                                           End If
                                                           If Helper.IsSubReseller Then
-                                                              oCookie = sessionDefault
+                                                              ownerId = sessionDefault
                                                               showOwnerOnSal = False
                                                           End If
                                                       Catch ex As Exception
@@ -287,7 +287,7 @@ Partial Public Class TalriRelService
                                                               showOwnerOnSal = True
                                                           End If
                                                           If Helper.IsSubReseller Then
-                                                              oCookie = sessionDefault
+                                                              ownerId = sessionDefault
                                                               showOwnerOnSal = False
                                                           End If
                                                       Catch ex As Exception
