@@ -176,7 +176,7 @@ Partial Public Class TalriRelService
                                                       Next
                                                       ' Add the set of account statuses to the container
                                                       container.Add(New JProperty("show", False))
-                                                      container.Add(New JProperty("initialValue", HttpContext.Current.Session("CompanyId")))
+                                                      container.Add(New JProperty("initialValue", "0"))
                                                       container.Add(New JProperty("items", itemsArray))
                                                       ' Serialize the account status options to JSON
                                                       Return JsonConvert.SerializeObject(container)
@@ -428,6 +428,7 @@ Partial Public Class TalriRelService
                             End Using
                         End If
                     Catch Ex As Exception
+                        If MPHeader.CompanyId <> 1 Then Return False
                     End Try
                 End If
                 Dim Source As String = RendaVik.TalriRel.Utility.Constants.LoginType.API.ToString
