@@ -161,7 +161,7 @@ Partial Class TalriRelService
             End Try
         End If
 
-        Return True
+        Return False
     End Function
 
     <WebMethod(EnableSession:=True, Description:="Public web method to create Customer in TalriRel")> _

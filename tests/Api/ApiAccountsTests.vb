@@ -64,6 +64,7 @@ Public Class ApiAccountsTests
             Assert.Equal("", read.PassportPassword)
         Next
         Assert.True(_db.Service().LoginExists("Bob@Example.test"))
+        Assert.False(_db.Service(password:="wrong").LoginExists("Bob@Example.test"))
         Assert.True(_db.Service().AuthenticateCustomer("bob@example.test", "Pw-bob@example.test", False).ResponseStatus)
     End Sub
 
