@@ -218,6 +218,7 @@ Partial Public Class TalriRelService
                         ' the provider can edit a reseller record.
                         If MPHeader.CompanyId = 1 Then
                             Response = ResellerCustomer.UpdateReseller(MPHeader.CompanyId, CustomerId)
+                            If Response.ResponseStatus = True Then
                             Try
                                 Dim eMessageAudit = "UpdateCustomer: Reseller customer updated successfully. Parameters: CustomerId=" & CustomerId
                                 Dim eMessageLogger = "UpdateCustomer: Reseller customer updated successfully. Parameters: CustomerId=" & CustomerId &
@@ -228,6 +229,7 @@ Partial Public Class TalriRelService
                             Catch ex As Exception
 
                             End Try
+                            End If
                         Else
 
                             Try
@@ -383,6 +385,7 @@ Partial Public Class TalriRelService
                         Response = New ResponseArguments(NoOperation, Constants.ResponseCodes.GeneralException, ex.Message, False)
                     End Try
 
+                    If Response.ResponseStatus = True Then
                     Try
                         Dim eMessageAudit = "UpdateCustomerTimeZone: Customer timezone updated successfully. Parameters: CustomerId=" & CustomerId
                         Dim eMessageLogger = "UpdateCustomerTimeZone: Customer timezone updated successfully. Parameters: CustomerId=" & CustomerId &
@@ -393,6 +396,7 @@ Partial Public Class TalriRelService
                     Catch ex As Exception
 
                     End Try
+                    End If
 
                     Return Response
                 End If
