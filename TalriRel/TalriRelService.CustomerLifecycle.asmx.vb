@@ -97,10 +97,10 @@ Partial Class TalriRelService
                 Date.Now,
                 EventGroup.MachUserProductRelated,
                 EventItem.a18_TalriRelServiceCustomerLanguageChanged,
-                "UpdateCustomerLanguage: Customer language updated successfully. Parameters: CustomerId=" & CustomerId,
-                "UpdateCustomerLanguage: Customer language updated successfully. Parameters: CustomerId=" & CustomerId &
+                "UpdateCustomerLanguage: " & If(objResponseArguments.ResponseStatus, "Customer language updated successfully", "Error in customer language update") & ". Parameters: CustomerId=" & CustomerId,
+                "UpdateCustomerLanguage: " & If(objResponseArguments.ResponseStatus, "Customer language updated successfully", "Error in customer language update") & ". Parameters: CustomerId=" & CustomerId &
                     ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName,
-                ResponseType.Success, Me.AuditAccount)
+                If(objResponseArguments.ResponseStatus, ResponseType.Success, ResponseType.Failure), Me.AuditAccount)
             Catch ex As Exception
                 'do nothing
             End Try
@@ -180,10 +180,10 @@ Partial Class TalriRelService
                 Date.Now,
                 EventGroup.MachUserProductRelated,
                 EventItem.a18_TalriRelServiceCustomerLanguageChanged,
-                "UpdateCustomerPaymentGroup: Customer payment group updated successfully. Parameters: CustomerId=" & CustomerId,
-                "UpdateCustomerPaymentGroup: Customer payment group updated successfully. Parameters: CustomerId=" & CustomerId &
+                "UpdateCustomerPaymentGroup: " & If(objResponseArguments.ResponseStatus, "Customer payment group updated successfully", "Error in customer payment group update") & ". Parameters: CustomerId=" & CustomerId,
+                "UpdateCustomerPaymentGroup: " & If(objResponseArguments.ResponseStatus, "Customer payment group updated successfully", "Error in customer payment group update") & ". Parameters: CustomerId=" & CustomerId &
                     ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName,
-                ResponseType.Success, Me.AuditAccount)
+                If(objResponseArguments.ResponseStatus, ResponseType.Success, ResponseType.Failure), Me.AuditAccount)
             Catch ex As Exception
                 'do nothing
             End Try
@@ -255,10 +255,10 @@ Partial Class TalriRelService
                 Date.Now,
                 EventGroup.MachUserProductRelated,
                 EventItem.a18_TalriRelServiceCustomerLanguageChanged,
-                "CancelCustomer: Customer is cancelled successfully. Parameters: CustomerId=" & CustomerId,
-                "CancelCustomer: Customer is cancelled successfully. Parameters: CustomerId=" & CustomerId &
+                "CancelCustomer: " & If(res.ResponseStatus, "Customer is cancelled successfully", "Error in customer cancellation") & ". Parameters: CustomerId=" & CustomerId,
+                "CancelCustomer: " & If(res.ResponseStatus, "Customer is cancelled successfully", "Error in customer cancellation") & ". Parameters: CustomerId=" & CustomerId &
                     ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName,
-                ResponseType.Success, Me.AuditAccount)
+                If(res.ResponseStatus, ResponseType.Success, ResponseType.Failure), Me.AuditAccount)
             Catch ex As Exception
                 'do nothing
             End Try
@@ -334,10 +334,10 @@ Partial Class TalriRelService
                 Date.Now,
                 EventGroup.MachUserProductRelated,
                 EventItem.a61_TalriRelServiceActivateCustomer,
-                "ResumeCustomer: Customer resumed successfully. Parameters: CustomerId=" & CustomerId & ", Reason=" & ResumeReason,
-                "ResumeCustomer: Customer resumed successfully. Parameters: CustomerId=" & CustomerId & ", Reason=" & ResumeReason &
+                "ResumeCustomer: " & If(res.ResponseStatus, "Customer resumed successfully", "Error in customer resume") & ". Parameters: CustomerId=" & CustomerId & ", Reason=" & ResumeReason,
+                "ResumeCustomer: " & If(res.ResponseStatus, "Customer resumed successfully", "Error in customer resume") & ". Parameters: CustomerId=" & CustomerId & ", Reason=" & ResumeReason &
                     ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName,
-                ResponseType.Success, Me.AuditAccount
+                If(res.ResponseStatus, ResponseType.Success, ResponseType.Failure), Me.AuditAccount
                 )
             Catch ex As Exception
                 'do nothing
@@ -413,10 +413,10 @@ Partial Class TalriRelService
                 Date.Now,
                 EventGroup.MachUserProductRelated,
                 EventItem.a59_TalriRelServceDeactivateCustomer,
-                "SuspendCustomer: Customer suspended successfully. Parameters: CustomerId=" & CustomerId & ", Reason=" & SuspendReason,
-                "SuspendCustomer: Customer suspended successfully. Parameters: CustomerId=" & CustomerId & ", Reason=" & SuspendReason &
+                "SuspendCustomer: " & If(res.ResponseStatus, "Customer suspended successfully", "Error in customer suspend") & ". Parameters: CustomerId=" & CustomerId & ", Reason=" & SuspendReason,
+                "SuspendCustomer: " & If(res.ResponseStatus, "Customer suspended successfully", "Error in customer suspend") & ". Parameters: CustomerId=" & CustomerId & ", Reason=" & SuspendReason &
                     ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName,
-                ResponseType.Success, Me.AuditAccount
+                If(res.ResponseStatus, ResponseType.Success, ResponseType.Failure), Me.AuditAccount
                 )
             Catch ex As Exception
                 'do nothing
