@@ -178,7 +178,7 @@ Partial Public Class TalriRelService
                 Try
                     Dim Desc As String = "CreateReseller: Error in reseller customer creation. Parameters: Reason=" & Constants.ResponseCodes.GeneralFailure.ToString() & " CreateReseller functionality is not supported for reseller account, only provider can create reseller(s)."
                     Dim CDesc As String = "CreateReseller: Error in reseller customer creation. Parameters: Reason=" & Constants.ResponseCodes.GeneralFailure.ToString() & " CreateReseller functionality is not supported for reseller account, only provider can create reseller(s)" & ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
-                    SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.Customer, Constants.EventItem.None, Desc, CDesc, Constants.ResponseType.Success, AuditAccount)
+                    SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.Customer, Constants.EventItem.None, Desc, CDesc, Constants.ResponseType.Error, AuditAccount)
                 Catch ex As Exception
 
                 End Try
@@ -298,9 +298,9 @@ Partial Public Class TalriRelService
                         RA = RC.UpdateReseller(MPHeader.CompanyId, CustomerId)
                         'audit log
                         Try
-                            Dim Desc1 As String = "UpdateReseller: Reseller customer updated successfully. Parameters: CustomerId=" & CustomerId
-                            Dim CDesc As String = "UpdateReseller: Reseller customer updated successfully. Parameters: CustomerId=" & CustomerId & ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
-                            SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.Customer, Constants.EventItem.UpdateCustomer, Desc1, CDesc, Constants.ResponseType.Success, AuditAccount)
+                            Dim Desc1 As String = "UpdateReseller: " & If(RA.ResponseStatus, "Reseller customer updated successfully.", "Error in reseller customer updation. Reason: " & RA.ResponseMessage) & " Parameters: CustomerId=" & CustomerId
+                            Dim CDesc As String = Desc1 & ", CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
+                            SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.Customer, Constants.EventItem.UpdateCustomer, Desc1, CDesc, If(RA.ResponseStatus, Constants.ResponseType.Success, Constants.ResponseType.Error), AuditAccount)
                         Catch ex As Exception
 
                         End Try
