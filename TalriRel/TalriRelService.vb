@@ -139,8 +139,8 @@ Partial Public Class TalriRelService
                     ' into an UpdateOperationError response.
                     result = UpdateSubscriptionStatus(CInt(HostingId), CInt(HostingTypeId), action, "account " & Convert.ToString(HostingId) & " via whmcs " & Convert.ToString(CInt(action)) & " action request", False)
                     Try
-                        Dim reasonMessage = "UpdateWHMCSAccount: Inserted WHMCS account update request in database queue successfully. Parameters: Action=Account " & Convert.ToString(CInt(action)) & " via whmcs " & Convert.ToString(CInt(action)) & " action request"
-                        Dim reasonComment = "UpdateWHMCSAccount: Inserted WHMCS account update request in database queue successfully. Parameters: HostingId=" & HostingId & ", HostingTypeId=" & HostingTypeId & ", Action=Account " & Convert.ToString(CInt(action)) & " via whmcs " & Convert.ToString(CInt(action)) & " action request, CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
+                        Dim reasonMessage = "UpdateWHMCSAccount: Inserted WHMCS account update request in database queue successfully. Parameters: Action=Account " & Convert.ToString(HostingId) & " via whmcs " & Convert.ToString(CInt(action)) & " action request"
+                        Dim reasonComment = "UpdateWHMCSAccount: Inserted WHMCS account update request in database queue successfully. Parameters: HostingId=" & HostingId & ", HostingTypeId=" & HostingTypeId & ", Action=Account " & Convert.ToString(HostingId) & " via whmcs " & Convert.ToString(CInt(action)) & " action request, CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName
                         RendaVik.TalriRel.DBCore.SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.WHMCS, Constants.EventItem.API, reasonMessage, reasonComment, Constants.ResponseType.Success, Me.AuditAccount, Nothing)
                     Catch auditEx As Exception
                     End Try
