@@ -8,13 +8,15 @@ Imports RendaVik.TalriRel.RemoteServer.VPS.HyperV
 Public Class VPSHelper
     Public Shared Function IsProvider(EmployeeId As String) As Boolean
         Dim compId As String = "0"
+        Dim sdr As SqlDataReader = Nothing
         Try
-            Dim sdr As SqlDataReader = SystemSettings.GetEmployeeById(EmployeeId)
+            sdr = SystemSettings.GetEmployeeById(EmployeeId)
             sdr.Read()
             compId = sdr("CompanyId")
-            sdr.Close()
         Catch ex As Exception
 
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
         End Try
         Return compId = "1"
     End Function
