@@ -23,13 +23,13 @@ Public Class ViewStateManagement
             formatter.Serialize(writer, viewState)
         End Using
 
-        ' Create unique key for this view state (using the unique key + timestamp)
-        Dim viewStateKey As String = String.Format("VIEWSTATE_{0}_{1}", uniqueKey, DateTime.Now.Ticks)
+        ' Create unique key for this view state (using the unique key + a new GUID)
+        Dim viewStateKey As String = String.Format("VIEWSTATE_{0}_{1}", uniqueKey, System.Guid.NewGuid().ToString("N"))
 
         ' Store in database
         Dim result As Boolean = RendaVik.TalriRel.DBCore.ViewStateDB.SetViewState(viewStateKey, viewStateString.ToString())
 
-        ' Each call builds a new key from the tick count, so every save stores a new row. On
+        ' Each call builds a new key from a new GUID, so every save stores a new row. On
         ' failure the hidden field is still registered but empty, so the next postback reads
         ' Nothing.
         If result Then
