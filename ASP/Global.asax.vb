@@ -161,7 +161,7 @@ Public Class global_asax
             Dim bEPGAuth As Boolean = False
             If (Request.Cookies("EPGStoreAuth") IsNot Nothing) Then
                 bEPGAuth = True
-                Response.Cookies.Remove("EPGStoreAuth")
+                Response.Cookies.Add(New HttpCookie("EPGStoreAuth") With {.Expires = DateTime.Now.AddDays(-1)})
             End If
             IsAuthenticated = True
             Try
@@ -173,13 +173,16 @@ Public Class global_asax
                         Session("CompanyId") = allVals(2)
                         Session("CustomerId") = SystemSettings.GetCompanyAdminCustomerId(Session("CompanyId"))
                         Session("EmpName") = allVals(0)
+                        Dim dr As SqlClient.SqlDataReader = Nothing
                         Try
-                            Dim dr As SqlClient.SqlDataReader = DBCore.SystemSettings.GetEmployeeById(sId.Remove(0, 1))
+                            dr = DBCore.SystemSettings.GetEmployeeById(sId.Remove(0, 1))
                             dr.Read()
                             Session("EmpName") = dr("FirstName") & " " & dr("LastName")
                             dr.Close()
                         Catch ex As Exception
 
+                        Finally
+                            If dr IsNot Nothing Then dr.Close()
                         End Try
                         Session("CustomerName") = ""
                         Session("EmployeeId") = sId.Remove(0, 1)
@@ -188,7 +191,7 @@ Public Class global_asax
                         Dim sLocal As String = ""
                         Dim sLanguage As String = ""
                         Session("CustomerName") = allVals(0)
-                        Dim dr As SqlClient.SqlDataReader
+                        Dim dr As SqlClient.SqlDataReader = Nothing
                         Try
                             dr = DBCore.Clients.GetCustomerByCustomerId(sId.Remove(0, 1))
                             dr.Read()
@@ -211,6 +214,8 @@ Public Class global_asax
                             dr.Close()
                         Catch ex As Exception
                             Session("Locale") = Nothing
+                        Finally
+                            If dr IsNot Nothing Then dr.Close()
                         End Try
                         dr = Nothing
                         Session("CustomerId") = sId.Remove(0, 1)
@@ -259,6 +264,7 @@ Public Class global_asax
                             If Not isFound Then
                                 Session("IsContactOfCustomer") = "0"
                                 IsUserRecognized = False
+                                Exit Try
                             End If
                         End If
                     Else
