@@ -185,14 +185,14 @@ Partial Public Class Helper
             'calculate tax for avalara
             AddonBaseAmountForAvalara = AmountToBeInvoiced
             AddonDescriptionForAvalara = "15-" & SoldToPackageTypeId & " - " & SoldToAccountId
-            AvalaraItemsQuantity = CurrentQuantity
+            AvalaraItemsQuantity = Math.Abs(CurrentQuantity - AddonSoldQuantity)
 
             sdr = DBCore.Billing.GetPaymentGroupInfo(Nothing, QBCustomerAccountId)
             sdr.Read()
             Dim pgCurrencySymbol As String = sdr("CurrencySymbol")
             sdr.Close()
-            ' The Avalara line is priced at the prorated unit price times the full new quantity,
-            ' while the other tax path below taxes only RefundAmount.
+            ' The Avalara line is priced at the prorated unit price times the units added or
+            ' removed, as the other tax path below taxes RefundAmount.
             jArray.Add(AvalaraObj.CreateLineItemModel((AddonBaseAmountForAvalara * AvalaraItemsQuantity), AddonDescriptionForAvalara, AvalaraItemsQuantity, String.Empty))
             ' Tax is dated at the subscription end date rather than today.
             Dim TransactionString As String = AvalaraObj.GenerateTransaction(Nothing, CompanyId, CustomerId, BaseSubscriptionEndDate.Date, DBCore.TaxCalculators.Avalara_Avatax.DocumentType.SalesInvoice, jArray, pgCurrencySymbol)
@@ -318,13 +318,13 @@ Partial Public Class Helper
         Catch err As DBConcurrencyException
             Success = False
             Exe = err.Message
-            trans.Rollback()
+            If trans IsNot Nothing Then trans.Rollback()
 
             Msg_Error(MasterPage, Resources.Content.EGN0000001 & " " & err.Message)
         Catch err As Exception
             Success = False
             Exe = err.Message
-            trans.Rollback()
+            If trans IsNot Nothing Then trans.Rollback()
 
             Msg_Error(MasterPage, Resources.Content.EGN0000001 & " " & err.Message)
         Finally
@@ -355,7 +355,7 @@ Partial Public Class Helper
                 'Add audit log
                 Dim AuditLog_txt_Details As String = "Error while updating Add-On Subscription quantity. ExceptionDetails: " & Exe & " Parameters: SubscriptionName=" & SubName & ", Comments=" & Comments
                 Dim AuditLog_xml_Details As String = "Error while updating Add-On Subscription quantity. ExceptionDetails: " & Exe & " Parameters: AccountID=" & SoldAddonId & ", PackageTypeID=15, CompanyID=" & CompanyId & ", EmployeeId=" & EmployeeId & ", SubscriptionName=" & SubName & ", Comments=" & Comments
-                DBCore.SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.AddOnSubscriptions, Constants.EventItem.General, AuditLog_txt_Details, AuditLog_xml_Details, Constants.ResponseType.Completed, AuditAccount, Nothing)
+                DBCore.SystemSettings.InsertAuditLog(DateTime.Now, Constants.EventGroup.AddOnSubscriptions, Constants.EventItem.General, AuditLog_txt_Details, AuditLog_xml_Details, Constants.ResponseType.Failure, AuditAccount, Nothing)
             Catch ex As Exception
             End Try
         End If
