@@ -21,7 +21,7 @@ Public Class ActionTextTests
     End Sub
 
     <Fact>
-    Public Sub Office365ActionListsNameEachActionOnce()
+    Public Sub GroupActionListsNameEachActionOnce()
         Dim actions = Helper.GetOffice365GroupActionTypes()
         Assert.Equal(actions.Count, actions.Select(Function(a) a.Value).Distinct().Count())
         Assert.Single(actions, Function(a) a.Value = CStr(CInt(GroupActions.SetArchiveEnabledDisable)))
