@@ -20,7 +20,7 @@ Partial Public Class TalriRelService
 	<SoapHeader("MPHeader")> _
 	Public Function GetSubscriptionUsage(PackageType As String, HostingId As String, MailboxResourceType As String) As Hosting.ResourceDetailedInfo()
 		If MPHeader IsNot Nothing AndAlso Validate() Then
-			Dim lst As Hosting.ResourceDetailedInfo() = Hosting.SubscriptionInfo.GetSubscriptionUsage(CInt(PackageType), CInt(HostingId), MailboxResourceType).ToArray()
+			Dim lst As Hosting.ResourceDetailedInfo() = Hosting.SubscriptionInfo.GetSubscriptionUsage(MPHeader.CompanyId, CInt(PackageType), CInt(HostingId), MailboxResourceType).ToArray()
 			Try
 				Dim message As String = "GetSubscriptionUsage: list of all subscription resources and usage by given subscription fetched successfully."
 				Dim wsMessage As String = "GetSubscriptionUsage: list of all subscriptions resources and usage by given subscription fetched successfully. Parameters: " & "CompanyId=" & CStr(MPHeader.CompanyId) & ", EmployeeId=" & CStr(MPHeader.EmployeeId) & ", APIUserName=" & MPHeader.UserName
@@ -43,7 +43,7 @@ Partial Public Class TalriRelService
 	<SoapHeader("MPHeader")> _
 	Public Function GetSubscriptionAddons(PackageType As String, HostingId As String) As Hosting.AddOnInfo()
 		If MPHeader IsNot Nothing AndAlso Validate() Then
-			Dim lst As Hosting.AddOnInfo() = Hosting.SubscriptionInfo.GetSubscriptionAddons(CInt(PackageType), CInt(HostingId)).ToArray()
+			Dim lst As Hosting.AddOnInfo() = Hosting.SubscriptionInfo.GetSubscriptionAddons(MPHeader.CompanyId, CInt(PackageType), CInt(HostingId)).ToArray()
 			Try
 				Dim message As String = "GetSubscriptionAddons: list of all subscription addons by given subscription fetched successfully."
 				Dim wsMessage As String = "GetSubscriptionAddons: list of all subscription addons by given subscription fetched successfully. Parameters: " & "CompanyId=" & CStr(MPHeader.CompanyId) & ", EmployeeId=" & CStr(MPHeader.EmployeeId) & ", APIUserName=" & MPHeader.UserName
@@ -66,7 +66,7 @@ Partial Public Class TalriRelService
 	<SoapHeader("MPHeader")> _
 	Public Function GetSoldAddonDetail(SoldAddonId As String) As Hosting.AddOnInfo
 		If MPHeader IsNot Nothing AndAlso Validate() Then
-			Dim result As Hosting.AddOnInfo = Hosting.SubscriptionInfo.GetSoldAddonDetail(CInt(SoldAddonId))
+			Dim result As Hosting.AddOnInfo = Hosting.SubscriptionInfo.GetSoldAddonDetail(MPHeader.CompanyId, CInt(SoldAddonId))
 			Try
 				Dim message As String = "GetSoldAddonDetail: detailed information of sold Addon by given sold addon identifier fetched successfully."
 				Dim wsMessage As String = "GetSoldAddonDetail: detailed information of sold Addon by given sold addon identifier fetched successfully. Parameters: " & "CompanyId=" & CStr(MPHeader.CompanyId) & ", EmployeeId=" & CStr(MPHeader.EmployeeId) & ", APIUserName=" & MPHeader.UserName
@@ -89,7 +89,7 @@ Partial Public Class TalriRelService
 	<SoapHeader("MPHeader")> _
 	Public Function GetSoldAddonUsageForLync(SoldAddonId As String) As Hosting.ResourceDetailedInfo
 		If MPHeader IsNot Nothing AndAlso Validate() Then
-			Dim result As Hosting.ResourceDetailedInfo = Hosting.SubscriptionInfo.GetSoldAddonUsageForLync(CInt(SoldAddonId))
+			Dim result As Hosting.ResourceDetailedInfo = Hosting.SubscriptionInfo.GetSoldAddonUsageForLync(MPHeader.CompanyId, CInt(SoldAddonId))
 			Try
 				Dim message As String = "GetSoldAddonUsageForLync: Lync sold Addon resources and usage by given sold addon identifier fetched successfully."
 				Dim wsMessage As String = "GetSoldAddonUsageForLync: Lync sold Addon resources and usage by given sold addon identifier fetched successfully. Parameters: " & "CompanyId=" & CStr(MPHeader.CompanyId) & ", EmployeeId=" & CStr(MPHeader.EmployeeId) & ", APIUserName=" & MPHeader.UserName

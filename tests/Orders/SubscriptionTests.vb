@@ -108,6 +108,16 @@ Public Class SubscriptionTests
         Assert.Null(_db.Service().GetInvoiceDetail(999999))
         Assert.Equal(2, Assert.Single(_db.Service().GetSubscriptionAddons("16", CStr(hostingId))).Quantity)
         Assert.Equal(CInt(ServiceTypes.Exchange), _db.Service().GetSoldAddonDetail(addOn.AssociatedKey).ServiceTypeId)
+        _db.Execute("INSERT INTO HB_tblSubscriptionResources (SubscriptionId, ResourceId, Quantity) VALUES (@p0, 285, 5)", hostingId)
+        Assert.Equal(5, Assert.Single(_db.Service().GetSubscriptionUsage("16", CStr(hostingId), "")).Allocated)
+        Assert.Equal(5, Assert.Single(_db.Service().GetSubscriptionAssignedResources("16", CStr(hostingId))).Quantity)
+
+        ' The same subscription and add-on sold by another company are none of the caller's business.
+        _db.Execute("UPDATE HB_tblSubscriptions SET CompanyId = 2 WHERE Id = @p0; UPDATE HB_tblSoldAddOns SET CompanyId = 2 WHERE AccountId = @p0", hostingId)
+        Assert.Empty(_db.Service().GetSubscriptionAddons("16", CStr(hostingId)))
+        Assert.Null(_db.Service().GetSoldAddonDetail(addOn.AssociatedKey))
+        Assert.Empty(_db.Service().GetSubscriptionUsage("16", CStr(hostingId), ""))
+        Assert.Empty(_db.Service().GetSubscriptionAssignedResources("16", CStr(hostingId)))
     End Sub
 
     <Fact>

@@ -210,7 +210,7 @@ Partial Public Class TalriRelService
     <SoapHeader("MPHeader"), WebMethod(EnableSession:=True, Description:="Get list of all subscription resources by given package type and the subscription identifier")>
     Public Function GetSubscriptionAssignedResources(ByVal PackageType As String, ByVal HostingId As String) As ResourceInfo()
         If MPHeader IsNot Nothing AndAlso Validate() Then
-            Dim response() As ResourceInfo = SubscriptionInfo.GetSubscriptionAssignedResources(PackageType, HostingId).ToArray
+            Dim response() As ResourceInfo = SubscriptionInfo.GetSubscriptionAssignedResources(MPHeader.CompanyId, PackageType, HostingId).ToArray
             Try
                 Dim title As String = "GetSubscriptionAssignedResources: list of all subscription resources by given subscription fetched successfully."
                 Dim resp As String = "GetSubscriptionAssignedResources: list of all subscriptions resources by given subscription fetched successfully." & " Parameters: CompanyId=" & MPHeader.CompanyId & ", EmployeeId=" & MPHeader.EmployeeId & ", APIUserName=" & MPHeader.UserName

@@ -91,13 +91,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
 
 #Region "Resources"
         ''' <summary>
-        ''' The resources the subscription of the package type holds (from its package, its own quantities and its
+        ''' The resources the company's subscription of the package type holds (from its package, its own quantities and its
         ''' add-ons), each with how much is allowed (-1 unlimited) and how much is used (-1 when the panel does
-        ''' not count it). Resources it holds none of are left out.
+        ''' not count it). Resources it holds none of are left out; none for a subscription of another company.
         ''' </summary>
-        Public Shared Function GetSubscriptionAssignedResources(ByVal PackageType As String, ByVal HostingId As String) As List(Of ResourceInfo)
+        Public Shared Function GetSubscriptionAssignedResources(ByVal CompanyId As Integer, ByVal PackageType As String, ByVal HostingId As String) As List(Of ResourceInfo)
             Dim resources As New List(Of ResourceInfo)
-            For Each resource As ResourceDetailedInfo In ReadResources(CInt(PackageType), CInt(HostingId), 0)
+            For Each resource As ResourceDetailedInfo In ReadResources(CompanyId, CInt(PackageType), CInt(HostingId), 0)
                 resources.Add(New ResourceInfo With {.ResourceId = resource.ResourceId, .ResourceName = resource.ResourceName, .Quantity = resource.Allocated, .Used = resource.Used})
             Next
             Return resources
@@ -108,13 +108,13 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
         ''' GetSubscriptionAssignedResources reads them. With MailboxResourceType (a mailbox resource, e.g. "285")
         ''' a per-mailbox resource is allocated for each mailbox of that resource the subscription holds.
         ''' </summary>
-        Public Shared Function GetSubscriptionUsage(ByVal PackageType As Integer, ByVal HostingId As Integer, ByVal MailboxResourceType As String) As List(Of ResourceDetailedInfo)
-            Return ReadResources(PackageType, HostingId, General.ToInt(MailboxResourceType))
+        Public Shared Function GetSubscriptionUsage(ByVal CompanyId As Integer, ByVal PackageType As Integer, ByVal HostingId As Integer, ByVal MailboxResourceType As String) As List(Of ResourceDetailedInfo)
+            Return ReadResources(CompanyId, PackageType, HostingId, General.ToInt(MailboxResourceType))
         End Function
 
-        Private Shared Function ReadResources(ByVal PackageType As Integer, ByVal HostingId As Integer, ByVal MailboxResource As Integer) As List(Of ResourceDetailedInfo)
+        Private Shared Function ReadResources(ByVal CompanyId As Integer, ByVal PackageType As Integer, ByVal HostingId As Integer, ByVal MailboxResource As Integer) As List(Of ResourceDetailedInfo)
             Dim resources As New List(Of ResourceDetailedInfo)
-            Using state As SqlDataReader = DBCore.Subscriptions.GetStatusReader(Nothing, HostingId, PackageType)
+            Using state As SqlDataReader = DBCore.Subscriptions.GetCompanySubscription(Nothing, CompanyId, HostingId, PackageType)
                 If Not state.HasRows Then Return resources
             End Using
             Dim mailboxes As Integer = If(MailboxResource > 0, DBCore.Subscriptions.GetResourceQuota(Nothing, HostingId, MailboxResource), 1)
@@ -133,38 +133,38 @@ Namespace RendaVik.TalriRel.BusinessObjects.Hosting
 
 #Region "Sold add-ons"
         ''' <summary>
-        ''' The add-ons sold on the subscription of the package type, cancelled ones too.
+        ''' The add-ons the company sold on the subscription of the package type, cancelled ones too.
         ''' </summary>
-        Public Shared Function GetSubscriptionAddons(ByVal PackageType As Integer, ByVal HostingId As Integer) As List(Of AddOnInfo)
+        Public Shared Function GetSubscriptionAddons(ByVal CompanyId As Integer, ByVal PackageType As Integer, ByVal HostingId As Integer) As List(Of AddOnInfo)
             Dim addOns As New List(Of AddOnInfo)
             For Each row As DataRow In DBCore.AddOns.GetAccountAddOns(PackageType, HostingId).Rows
+                If CInt(row("CompanyId")) <> CompanyId Then Continue For
                 addOns.Add(ToAddOnInfo(row))
             Next
             Return addOns
         End Function
 
         ''' <summary>
-        ''' A sold add-on; Nothing when there is none.
+        ''' A sold add-on of the company; Nothing when it has none.
         ''' </summary>
-        Public Shared Function GetSoldAddonDetail(ByVal SoldAddonId As Integer) As AddOnInfo
+        Public Shared Function GetSoldAddonDetail(ByVal CompanyId As Integer, ByVal SoldAddonId As Integer) As AddOnInfo
             Dim table As New DataTable()
             Using reader As SqlDataReader = DBCore.AddOns.GetSoldAddOn(SoldAddonId)
                 table.Load(reader)
             End Using
-            If table.Rows.Count = 0 Then Return Nothing
+            If table.Rows.Count = 0 OrElse CInt(table.Rows(0)("CompanyId")) <> CompanyId Then Return Nothing
             Return ToAddOnInfo(table.Rows(0))
         End Function
 
         ''' <summary>
         ''' The Skype for Business users a sold add-on gives (resource 801: its per-unit users times the units sold)
-        ''' and the users assigned to it. Nothing when there is no such sold add-on.
+        ''' and the users assigned to it. Nothing when the company has no such sold add-on.
         ''' </summary>
-        Public Shared Function GetSoldAddonUsageForLync(ByVal SoldAddonId As Integer) As ResourceDetailedInfo
+        Public Shared Function GetSoldAddonUsageForLync(ByVal CompanyId As Integer, ByVal SoldAddonId As Integer) As ResourceDetailedInfo
             Const UsersPerUnit As Integer = ServiceMangement.LyncManagement.UsersPerAddonUnitResource
-            Dim addOn As AddOnInfo = GetSoldAddonDetail(SoldAddonId)
+            Dim addOn As AddOnInfo = GetSoldAddonDetail(CompanyId, SoldAddonId)
             If addOn Is Nothing Then Return Nothing
-            Dim companyId As Integer = General.ToInt(General.ExecuteScalar(Nothing, "SELECT CompanyId FROM HB_tblSoldAddOns WHERE SoldAddOnId = @Id", General.Param("@Id", SoldAddonId)))
-            Dim perUnit As Integer = DBCore.AddOns.GetSoldAddOnResourceInfo(SoldAddonId, UsersPerUnit, companyId)
+            Dim perUnit As Integer = DBCore.AddOns.GetSoldAddOnResourceInfo(SoldAddonId, UsersPerUnit, CompanyId)
             Dim name As String = General.ToText(General.ExecuteScalar(Nothing, "SELECT ResourceName FROM HB_tblResources WHERE ResourceId = @Id", General.Param("@Id", UsersPerUnit)))
             Return New ResourceDetailedInfo With {
                 .ResourceId = UsersPerUnit, .ResourceName = name, .Allocated = If(perUnit = -1, -1, perUnit * addOn.Quantity),
