@@ -131,7 +131,7 @@ Partial Public Class TalriRelService
 
         If MPHeader IsNot Nothing AndAlso Validate() Then
 
-            Dim ra = Customer.ResetCustomerPassword(LoginName, NewPassword, IsReseller)
+            Dim ra = Customer.ResetCustomerPassword(MPHeader.CompanyId, LoginName, NewPassword, IsReseller)
 
             'Audit Log
             Try
@@ -175,7 +175,7 @@ Partial Public Class TalriRelService
             Try
 
                 Clients.CheckCustomer(LoginName)
-                SystemSettings.ResetEmployeePassword(LoginName, NewPassword)
+                SystemSettings.ResetEmployeePassword(MPHeader.CompanyId, LoginName, NewPassword)
                 ra = New ResponseArguments("Employee Password reset", ResponseCodes.Success, "Password updated successfully", True)
 
                 'Audit Log

@@ -99,6 +99,9 @@ Public Class ApiAccountsTests
         Dim refused = _db.Service("rita-api", "Pw-rita-api").UpdateCustomerTimeZone(CInt(providers.AssociatedKey), "UTC")
         Assert.Equal(ResponseCodes.NoAccess, refused.ResponseCode)
         Assert.True(_db.Service().UpdateCustomerTimeZone(CInt(providers.AssociatedKey), "UTC").ResponseStatus)
+        Assert.Equal(ResponseCodes.Record_Not_Found, _db.Service("rita-api", "Pw-rita-api").ResetCustomerPassword("carl@example.test", "Pw-carl-2", False).ResponseCode)
+        Assert.True(_db.Service().ResetCustomerPassword("carl@example.test", "Pw-carl-2", False).ResponseStatus)
+        Assert.True(_db.Service().AuthenticateCustomer("carl@example.test", "Pw-carl-2", False).ResponseStatus)
         Assert.Equal(ResponseCodes.NoAccess, _db.Service().UpdateCustomerTimeZone(999999, "UTC").ResponseCode)
     End Sub
 
@@ -116,6 +119,9 @@ Public Class ApiAccountsTests
         Assert.False(_db.Service("reset-api", "Pw-reset-api").Authenticate().ResponseStatus)
         Assert.True(_db.Service("reset-api", "New-Pass-1").Authenticate().ResponseStatus)
         Assert.Equal(ResponseCodes.InvalidAuthentication, _db.Service().ResetEmployeePassword("nobody", "x").ResponseCode)
+        ' An employee of another company keeps the password.
+        AddApiUser(99, "foreign-api")
+        Assert.Equal(ResponseCodes.InvalidAuthentication, _db.Service().ResetEmployeePassword("foreign-api", "New-Pass-1").ResponseCode)
     End Sub
 
     <Fact>

@@ -198,19 +198,19 @@ Namespace RendaVik.TalriRel.BusinessObjects
         End Function
 
         ''' <summary>
-        ''' Sets a new password for the active account that signs in with the login: an end
+        ''' Sets a new password for the company's active account that signs in with the login: an end
         ''' customer's, or with IsReseller a reseller's (whose company administrator signs in with the
         ''' same login and gets the same password).
         ''' </summary>
-        Public Shared Function ResetCustomerPassword(ByVal LoginName As String, ByVal NewPassword As String, ByVal IsReseller As Boolean) As ResponseArguments
+        Public Shared Function ResetCustomerPassword(ByVal CompanyId As Integer, ByVal LoginName As String, ByVal NewPassword As String, ByVal IsReseller As Boolean) As ResponseArguments
             Const Title As String = "Reset Customer Password"
             If String.IsNullOrEmpty(NewPassword) Then
                 Return New ResponseArguments(Title, ResponseCodes.RequiredField, "The new password is required.", False)
             End If
             Try
                 Dim account As DataTable = General.FillTable(Nothing, "Account",
-                    "SELECT CustomerId, OwnerId FROM HB_tblCustomers WHERE PassportLogin = @Login AND StillCustomer = 1 AND " & KindCondition(IsReseller),
-                    General.Param("@Login", SystemSettings.EncryptLogin(LoginName)))
+                    "SELECT CustomerId, OwnerId FROM HB_tblCustomers WHERE PassportLogin = @Login AND CompanyId = @CompanyId AND StillCustomer = 1 AND " & KindCondition(IsReseller),
+                    General.Param("@Login", SystemSettings.EncryptLogin(LoginName)), General.Param("@CompanyId", CompanyId))
                 If account.Rows.Count = 0 Then
                     Return New ResponseArguments(Title, ResponseCodes.Record_Not_Found, "No " & If(IsReseller, "reseller", "customer") & " signs in as '" & LoginName & "'.", False)
                 End If

@@ -824,15 +824,15 @@ Namespace RendaVik.TalriRel.DBCore
         End Function
 
         ''' <summary>
-        ''' Sets a new password for the employee who signs in with the login. Throws "No records found"
-        ''' when no employee still employed has that login, and ArgumentException for an empty password.
+        ''' Sets a new password for the company's employee who signs in with the login. Throws "No records found"
+        ''' when no employee of the company still employed has that login, and ArgumentException for an empty password.
         ''' </summary>
-        Public Shared Sub ResetEmployeePassword(ByVal LoginName As String, ByVal NewPassword As String)
+        Public Shared Sub ResetEmployeePassword(ByVal CompanyId As Integer, ByVal LoginName As String, ByVal NewPassword As String)
             If String.IsNullOrEmpty(NewPassword) Then Throw New ArgumentException("The new password is empty.", NameOf(NewPassword))
             Dim changed As Integer = General.ExecuteNonQuery(Nothing,
-                "UPDATE HB_tblEmployees SET PassportPassword = @Password WHERE PassportLogin = @Login AND IsStillEmployee = 1",
+                "UPDATE HB_tblEmployees SET PassportPassword = @Password WHERE PassportLogin = @Login AND CompanyId = @CompanyId AND IsStillEmployee = 1",
                 General.Param("@Password", Utility.Utility.Encrypt(NewPassword)),
-                General.Param("@Login", EncryptLogin(LoginName)))
+                General.Param("@Login", EncryptLogin(LoginName)), General.Param("@CompanyId", CompanyId))
             If changed = 0 Then Throw New DataException("No records found: no employee signs in as '" & LoginName & "'.")
         End Sub
 
