@@ -913,12 +913,11 @@ Partial Class TalriRelService
                                 End Using
                                 ' The OnlineServices agreement template is fetched for the
                                 ' product's locale and country. Any failure, including no such
-                                ' agreement, falls back to the fixed template id below.
+                                ' agreement, leaves the template empty, and the order is refused as not accepted.
                                 Dim Agrmnts = New List(Of RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements.AgreementMetaData)(RendaVik.TalriRel.BusinessObjects.O365.CSP.CSPOperations.GetMicrosoftAgreements(csppartnerprofile, cspcntrylcd, cspcntrycd))
                                 Dim msagrmnt = Agrmnts.Find(Function(a) a.AgreementType = RendaVik.O365.DataModels.Entities.CSP.Customer.Agreements.AgreementType.OnlineServices)
                                 o365Hosting.MSAgreementTemplateId = msagrmnt.TemplateId
                             Catch
-                                o365Hosting.MSAgreementTemplateId = "117a77b0-9360-443b-8795-c6dedc750cf9"
                             End Try
                         End If
                         'set object properties

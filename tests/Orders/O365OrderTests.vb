@@ -1,3 +1,4 @@
+Imports RendaVik.TalriRel.BusinessObjects.Constants
 Imports RendaVik.TalriRel.BusinessObjects.Hosting
 Imports Xunit
 
@@ -26,12 +27,22 @@ Public Class O365OrderTests
     End Function
 
     <Fact>
-    Public Sub OrdersWithoutAnAgreementTemplateAreSubscribed()
+    Public Sub OrdersWithoutAnAgreementTemplateTakeTheMarketsAgreement()
         Dim placed = _db.Service().SubscribeO365CSPHosting(Order("olga1"), False)
         Assert.True(placed.ResponseStatus, placed.ResponseMessage)
-        Assert.Equal(1, CInt(_db.Scalar("SELECT COUNT(*) FROM HB_tblO365Hosting WHERE SubscriptionId = @p0", CInt(placed.AssociatedKey))))
+        ' the stand-in's Microsoft Customer Agreement for the plan's market (US, en-us)
+        Assert.Equal("117a77b0-9360-443b-8795-c6dedc750cf9", CStr(_db.Scalar("SELECT MSAgreementTemplateId FROM HB_tblO365Hosting WHERE SubscriptionId = @p0", CInt(placed.AssociatedKey))))
 
         Dim batch = _db.Service().SubscribeMultiple({Order("olga2")}, ConfigOptionsFixture.CustomerId, 1, False)
         Assert.True(batch.Single().ResponseStatus, batch.Single().ResponseMessage)
+
+        ' A market with no customer agreement (France) refuses the order.
+        _db.Execute("UPDATE HB_tblPackages SET CountryID = 8 WHERE WHMCS_ProdId = 802")
+        Try
+            Assert.Equal(ResponseCodes.RequiredField, _db.Service().SubscribeO365CSPHosting(Order("olga3"), False).ResponseCode)
+            Assert.Equal(ResponseCodes.RequiredField, _db.Service().SubscribeMultiple({Order("olga4")}, ConfigOptionsFixture.CustomerId, 1, False).Single().ResponseCode)
+        Finally
+            _db.Execute("UPDATE HB_tblPackages SET CountryID = 1 WHERE WHMCS_ProdId = 802")
+        End Try
     End Sub
 End Class

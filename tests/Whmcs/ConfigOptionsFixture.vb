@@ -37,7 +37,7 @@ Public Class ConfigOptionsFixture
         For Each addOn In {MailboxAddOn, ArchiveAddOn}
             Execute("INSERT INTO HB_tblPackageAddOns (CompanyId, PackageId, AddOnTypeId) VALUES (1, @p0, @p1); INSERT INTO HB_tblAddOnPrices (AddOnTypeId, PGID, CycleId, Price) VALUES (@p1, 1, 4, 3)", mail, addOn)
         Next
-        Dim o365 = Id("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName, WHMCS_ProdId, CountryID, PartnerProfileID) VALUES (1, 21, N'Microsoft 365', 802, 1, 1)")
+        Dim o365 = Id("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName, WHMCS_ProdId, CountryID, LocaleID, PartnerProfileID) VALUES (1, 21, N'Microsoft 365', 802, 1, 1, 1)")
         Execute("INSERT INTO HB_tblO365PackageOffers (PackageId, OfferId, OfferName, MSOfferName, PGId, CycleId, Price) VALUES " &
                 "(@p0, N'6D1F6C4B-7D8E-4B6A-9E0A-1A2B3C4D5E01', N'business basic', N'Microsoft 365 Business Basic', 1, 4, 6), " &
                 "(@p0, N'6D1F6C4B-7D8E-4B6A-9E0A-1A2B3C4D5E02', N'business standard', N'Microsoft 365 Business Standard', 1, 4, 12)", o365)

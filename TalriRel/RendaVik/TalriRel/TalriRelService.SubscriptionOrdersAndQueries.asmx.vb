@@ -75,8 +75,7 @@ Partial Public Class TalriRelService
                         Dim SelectedMSAgreement = MSAgreementsMetaData.Find(Function(a) a.AgreementType = O365.DataModels.Entities.CSP.Customer.Agreements.AgreementType.MicrosoftCustomerAgreement)
                         hosting.MSAgreementTemplateId = SelectedMSAgreement.TemplateId
                     Catch ex As Exception
-                        'set to root reseller's template (this is for QA server)
-                        hosting.MSAgreementTemplateId = "117a77b0-9360-443b-8795-c6dedc750cf9"
+                        ' No agreement found: the template stays empty, and the order is refused as not accepted.
                     End Try
                 End If
             End If
@@ -134,8 +133,7 @@ Partial Public Class TalriRelService
                             Dim SelectedMSAgreement = MSAgreementsMetaData.Find(Function(a) a.AgreementType = O365.DataModels.Entities.CSP.Customer.Agreements.AgreementType.MicrosoftCustomerAgreement)
                             CType(O365Hosting, SaaSHosting.O365Hosting).MSAgreementTemplateId = SelectedMSAgreement.TemplateId
                         Catch ex As Exception
-                            'set to root reseller's template (this is for QA server)
-                            CType(O365Hosting, SaaSHosting.O365Hosting).MSAgreementTemplateId = "117a77b0-9360-443b-8795-c6dedc750cf9"
+                            ' No agreement found: the template stays empty, and the order is refused as not accepted.
                         End Try
 
                     End If
