@@ -62,7 +62,7 @@ Public Class Cart
                 finalitem = finalitem + item
             Next
             ' Seeds an empty Cart root so that the GetTempData call below always finds a row. The
-            ' other methods read Rows(0) without this step and throw when no cart was stored.
+            ' methods that change a cart read Rows(0) without this step and throw when no cart was stored.
             If Not LoadBalancer.DoesCartExists(XmlFilePath) Then
                 Dim XmlString As String = "<?xml version='1.0' standalone='yes'?>" & vbCrLf
                 XmlString += "<Cart>" & vbCrLf
@@ -112,6 +112,7 @@ Public Class Cart
             Dim header As String = "<?xml version=""1.0"" encoding=""utf-16""?>" & vbCrLf
             Dim newdoc As New XmlDocument
             Dim dt As DataTable = LoadBalancer.GetTempData(Constants.TempDataType.ShoppingCart, XmlFilePath)
+            If dt.Rows.Count = 0 Then Return retarray
             newdoc.LoadXml(dt.Rows(0)("Data"))
             Dim root As XmlNode = newdoc.DocumentElement
             Dim FirstOrder As XmlNode = root.FirstChild
@@ -564,6 +565,8 @@ Public Class Cart
         Dim newdoc As New XmlDocument
 
         Dim dt As DataTable = LoadBalancer.GetTempData(Constants.TempDataType.ShoppingCart, XmlFilePath)
+
+        If dt.Rows.Count = 0 Then Exit Sub
 
         newdoc.LoadXml(dt.Rows(0)("Data"))
 

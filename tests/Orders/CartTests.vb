@@ -63,6 +63,9 @@ Public Class CartTests
     <Fact>
     Public Sub TheSameCertificateForTheSameDomainIsAddedOnce()
         Dim cart As New Cart("C:\carts\" & Guid.NewGuid().ToString("N") & ".xml", "3", "1")
+        ' Nothing stored yet: no certificate in the cart, and no items.
+        cart.SectigoOrderExists("7", "shop.example")
+        Assert.Null(Assert.Single(cart.ReadFile()))
         Add(cart, Serialize(New SSLOrder(21, "0", 4, 7, 1, 1, "PositiveSSL", 49) With {.DomainName = "shop.example"}))
         cart.SectigoOrderExists("7", "other.example")
         cart.SectigoOrderExists("8", "shop.example")
