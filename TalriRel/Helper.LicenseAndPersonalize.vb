@@ -234,6 +234,7 @@ Partial Public Class Helper
         HttpContext.Current.Session("IsSubReseller") = Nothing
 
         Dim rdr As SqlDataReader = Nothing
+        Dim companyLoaded As Boolean = False
         Dim LocaleId As String = ""
         Dim LanguageId As String = ""
         Dim DateFormat As String = ""
@@ -258,7 +259,7 @@ Partial Public Class Helper
         Try
             ' Any failure in this block, including a missing company row or a null column cast to
             ' Boolean, jumps to the fallback below. Values read before the failure stay in the
-            ' locals.
+            ' locals unless the company row was not read in full.
             rdr = RendaVik.TalriRel.DBCore.SystemSettings.GetCompany(HttpContext.Current.Session("CompanyId"))
             rdr.Read()
             LocaleId = rdr.Item("LocaleId")
@@ -284,6 +285,7 @@ Partial Public Class Helper
             ExportFileAs = rdr.Item("ExportFileAs")
 
             rdr.Close()
+            companyLoaded = True
 
             ' always get crash emailto of Superadmin company id=1
             rdr = RendaVik.TalriRel.DBCore.SystemSettings.GetCompany("1") ' superadmin company
@@ -328,20 +330,22 @@ Partial Public Class Helper
             End Try
         Catch ex As Exception
             If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
-            ' Every session key set in this fallback is assigned again further down from the local
-            ' variables, so after a failure the later values are what remain in the session.
-            HttpContext.Current.Session("TimeZone") = "Pacific Standard Time"
-            HttpContext.Current.Session("CLogo") = Utility.GetBaseURLForAppStart() & "App_Themes/Default/Images/icons/logo.png"
-            HttpContext.Current.Session("CLoginLogo") = Utility.GetBaseURLForAppStart() & "App_Themes/Default/Images/icons/logo.png"
-            HttpContext.Current.Session("ShowLogoOnHeader") = False
-            HttpContext.Current.Session("CPBName") = "TalriRel"
-            HttpContext.Current.Session("CPCName") = "RendaVik, Inc."
-            HttpContext.Current.Session("CWURL") = "http://www.rendavik.com"
-            HttpContext.Current.Session("WhiteLabelURL") = "http://www.rendavik.com"
-            HttpContext.Current.Session("CCopyRight") = "&copy;&nbsp;" & DateTime.Now.Year()
-            HttpContext.Current.Session("SendCrashEmailTo") = String.Empty
+            ' When the company row could not be read, the fallback goes into the local variables,
+            ' which are copied into the session further down.
+            If Not companyLoaded Then
+                TimeZone = "Pacific Standard Time"
+                CPLogo = Utility.GetBaseURLForAppStart() & "App_Themes/Default/Images/icons/logo.png"
+                CLoginLogo = Utility.GetBaseURLForAppStart() & "App_Themes/Default/Images/icons/logo.png"
+                ShowLogoOnHeader = False
+                CPBName = "TalriRel"
+                CPCName = "RendaVik, Inc."
+                CWURL = "http://www.rendavik.com"
+                WhiteLabelURL = "http://www.rendavik.com"
+                CCopyRight = "&copy;&nbsp;" & DateTime.Now.Year()
+                SendCrashEmailTo = String.Empty
+                SendEmailOptionChecked = False
+            End If
             HttpContext.Current.Session("PurchaseResourcesExternalLink") = PurchaseResourcesExternalLink
-            HttpContext.Current.Session("SendEmailOptionChecked") = False
             HttpContext.Current.Session("ExportFileAs") = ExportFileAs
         End Try
 

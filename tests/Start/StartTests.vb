@@ -113,6 +113,18 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub ACompanyWithoutItsRowGetsTheDefaultBranding()
+        Dim request As New PanelRequest()
+        request.Session("CompanyId") = "999"
+        Assert.ThrowsAny(Of Exception)(Sub() Call New Helper().WorkCache())
+        Assert.Equal("Pacific Standard Time", request.Session("TimeZone"))
+        request.Session("TimeZone") = Nothing
+        Assert.ThrowsAny(Of Exception)(Sub() Helper.Personalize())
+        Assert.Equal("Pacific Standard Time", request.Session("TimeZone"))
+        Assert.Equal("TalriRel", request.Session("CPBName"))
+    End Sub
+
+    <Fact>
     Public Sub NumbersFormatInTheCompanyLocale()
         _panel.Execute("UPDATE HB_tblCompanies SET LocaleId = 3 WHERE CompanyId = 1")
         Try
