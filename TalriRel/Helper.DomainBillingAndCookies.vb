@@ -417,6 +417,8 @@ Partial Public Class Helper
                 dr.Close()
             Catch ex As Exception
 
+            Finally
+                If dr IsNot Nothing Then dr.Close()
             End Try
         End If
         Return retString
