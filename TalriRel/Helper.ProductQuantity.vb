@@ -110,7 +110,8 @@ Partial Public Class Helper
         Dim MasterResellerID As String = rdr("ResellerId")
         rdr.Close()
 
-        Dim shiftedvat_enabled As Boolean = False
+        ' Shifted VAT applies to a reseller's account (its customer stands for a reseller company).
+        Dim shiftedvat_enabled As Boolean = MasterResellerID <> "0"
 
         'Find Balance to be debited from next invoice (if quantity increased)
         'or to be credited to the account (if quanity decreased)

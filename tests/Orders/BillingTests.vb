@@ -2,7 +2,7 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' The billing arithmetic of the pages (Helper.UpdateAddonQuantity, Helper.CancelAddon, Helper.HandleProratedBill
+''' The billing arithmetic of the pages (Helper.UpdateAddonQuantity, Helper.UpdateMiscProductQuantity, Helper.CancelAddon, Helper.HandleProratedBill
 ''' proration), each change inside one SQL transaction with its invoice, credit, commission and notes.
 ''' </summary>
 <Collection(PanelFixture.Collection)>
@@ -81,6 +81,24 @@ Public Class BillingTests
         Assert.Equal(3, CInt(_db.Scalar("SELECT Quantity FROM HB_tblSoldAddOns WHERE SoldAddOnId = @p0", sale.SoldAddOnId)))
         Assert.Equal(0, CInt(_db.Scalar("SELECT COUNT(*) FROM HB_tblCredits WHERE Comments = N'rolled back'")))
         Assert.False(CBool(_db.Scalar("SELECT VerifyQuota FROM HB_tblSubscriptions WHERE Id = @p0", sale.SubscriptionId)))
+    End Sub
+
+    <Fact>
+    Public Sub AResellersMiscProductRaisedUnderShiftedVatIsInvoicedAsShiftedVat()
+        ' A misc product (10.00 a month) of customer 602, the account of reseller company 2.
+        _db.Execute("SET IDENTITY_INSERT HB_tblCustomers ON; INSERT INTO HB_tblCustomers (CustomerId, CompanyId, OwnerId, FirstName, LastName) VALUES (602, 1, 2, N'Rex', N'Reseller'); SET IDENTITY_INSERT HB_tblCustomers OFF")
+        Dim package = CInt(_db.Scalar("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName) VALUES (1, 2, N'Support hours'); SELECT CAST(SCOPE_IDENTITY() AS INT)"))
+        Dim price = CInt(_db.Scalar("INSERT INTO HB_tblPackagePrices (PackageId, PGID, CycleId, Price) VALUES (@p0, 1, 4, 10); SELECT CAST(SCOPE_IDENTITY() AS INT)", package))
+        Dim ordered = _db.Service().SubscribeMiscHosting(New RendaVik.TalriRel.BusinessObjects.Hosting.MiscHosting With {.CustomerId = 602, .PackageId = package, .CycleId = price}, False)
+        Assert.True(ordered.ResponseStatus, ordered.ResponseMessage)
+        Dim account = CInt(ordered.AssociatedKey)
+        _db.Execute("UPDATE HB_tblCompanySettings SET ShiftedVATEnabledForReseller = 1 WHERE CompanyId = 1")
+        Try
+            Assert.True(Helper.UpdateMiscProductQuantity(Nothing, account, 1, 3, 1, 602, False, "two more", "1", "Support", "audit"))
+        Finally
+            _db.Execute("UPDATE HB_tblCompanySettings SET ShiftedVATEnabledForReseller = 0 WHERE CompanyId = 1")
+        End Try
+        Assert.True(CBool(_db.Scalar("SELECT IsShiftedVAT FROM HB_tblInvoices WHERE InvoiceId = (SELECT MAX(InvoiceId) FROM HB_tblInvoiceDetails WHERE AccountId = @p0 AND PackageTypeId = 2)", account)))
     End Sub
 
     <Fact>
