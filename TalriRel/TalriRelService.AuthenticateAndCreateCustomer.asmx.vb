@@ -48,10 +48,10 @@ Partial Class TalriRelService
         Try
             Dim ResponseMessage As ResponseArguments = Nothing
 
-            ' The lookup is filtered by the caller's company, so a package owned by another
-            ' company returns no rows.
+            ' A package the caller's company does not sell (its own or its parent company's) is
+            ' refused like one that does not exist.
             Using oReader As SqlDataReader = Products.GetProduct(PackageId.ToString(), MPHeader.CompanyId.ToString())
-                If Not oReader.HasRows Then
+                If Not oReader.HasRows OrElse Not Products.IsSoldByCompany(PackageId, MPHeader.CompanyId) Then
                     ResponseMessage = New ResponseArguments(ParameterName, ResponseCodes.InvalidPackage, "Invalid package, record does not belong to current company.", False)
                 Else
                     ResponseMessage = New ResponseArguments(ParameterName, ResponseCodes.Success, "package validated successfully", True)

@@ -71,6 +71,10 @@ Public Class CatalogueApiTests
 
         ' The SharePoint plan's site templates and the Microsoft 365 plan's SaaS products.
         Assert.Equal({"BDR#0", "STS#0"}, _db.Service().GetSharePointPackageTemplates("6").Select(Function(t) t.TemplateCode))
+        ' A reseller reads its provider's plan; the provider does not read a plan of the reseller's own.
+        Assert.Equal(2, _db.Service(CatalogueFixture.ResellerLogin).GetSharePointPackageTemplates("6").Length)
+        Dim resellers = CStr(_db.Scalar("INSERT INTO HB_tblPackages (CompanyId, PackageTypeId, PackageName) VALUES (61, 17, N'Reseller Sites'); SELECT CAST(SCOPE_IDENTITY() AS INT)"))
+        Assert.Contains("does not belong", Assert.Throws(Of Exception)(Function() _db.Service().GetSharePointPackageTemplates(resellers)).Message)
         Assert.Equal({"Backup for Microsoft 365"}, _db.Service().GetPlanCSPCommercialSaaSProducts(5, 1).Select(Function(p) p.ProductName))
     End Sub
 

@@ -21,6 +21,14 @@ Namespace RendaVik.TalriRel.DBCore
         Friend Const SoldByCompany As String = "(p.CompanyId = @CompanyId OR p.CompanyId IN (SELECT ParentCompanyId FROM HB_tblCompanies WHERE CompanyId = @CompanyId))"
 
         ''' <summary>
+        ''' Whether the company sells the package (SoldByCompany).
+        ''' </summary>
+        Public Shared Function IsSoldByCompany(ByVal PackageId As Object, ByVal CompanyId As Object) As Boolean
+            Return General.ToInt(General.ExecuteScalar(Nothing, "SELECT COUNT(*) FROM HB_tblPackages p WHERE p.PackageId = @PackageId AND " & SoldByCompany,
+                General.Param("@PackageId", General.ToInt(PackageId)), General.Param("@CompanyId", General.ToInt(CompanyId)))) > 0
+        End Function
+
+        ''' <summary>
         ''' The package (IsResellerPackage also as ResellerPackage), with the company's Markup and ComissioninPercentage on it (0 when the company
         ''' has none).
         ''' </summary>
