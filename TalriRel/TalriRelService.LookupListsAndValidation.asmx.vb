@@ -438,7 +438,7 @@ Partial Public Class TalriRelService
                 If Not String.IsNullOrEmpty(APIAllowedIPs) Then
                     Dim valid As Boolean = False
                     For Each apiAllIP As String In APIAllowedIPs.Trim.Trim(",").Split(",")
-                        If ipas.Exists(Function(step1) (step1 = apiAllIP)) Then
+                        If ipas.Exists(Function(step1) (step1 = apiAllIP.Trim())) Then
                             valid = True
                             Exit For
                         End If

@@ -110,6 +110,8 @@ Public Class ApiAccountsTests
         AddApiUser(1, "listed-api", "10.0.0.5,10.0.0.6")
         Assert.False(_db.Service("listed-api", "Pw-listed-api", clientIP:="10.0.0.9").Authenticate().ResponseStatus)
         Assert.True(_db.Service("listed-api", "Pw-listed-api", clientIP:="10.0.0.6").Authenticate().ResponseStatus)
+        AddApiUser(1, "spaced-api", "10.0.0.5, 10.0.0.6")
+        Assert.True(_db.Service("spaced-api", "Pw-spaced-api", clientIP:="10.0.0.6").Authenticate().ResponseStatus)
     End Sub
 
     <Fact>
