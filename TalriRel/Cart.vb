@@ -264,8 +264,8 @@ Public Class Cart
 
                                 Else
                                     ' For an add-on, only the first subscription with that OfferId
-                                    ' is removed.
-                                    o365SubscriptionsList.Remove(o365SubscriptionsList.Find(Function(p) p.OfferId = CartIdParentIdOfferId.Split("|")(2)))
+                                    ' under that parent offer is removed.
+                                    o365SubscriptionsList.Remove(o365SubscriptionsList.Find(Function(p) p.OfferId = CartIdParentIdOfferId.Split("|")(2) AndAlso p.ParentOfferId = CartIdParentIdOfferId.Split("|")(1)))
                                 End If
 
                                 O365Hosting.O365SubscriptionsList = o365SubscriptionsList

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Xml.Serialization
+Imports RendaVik.TalriRel.BusinessObjects.Hosting.SaaSHosting
 Imports Xunit
 
 ''' <summary>
@@ -58,6 +59,16 @@ Public Class CartTests
         Next
         cart.StripDuplicateOrders()
         Assert.Equal(2, cart.ItemsCount())
+    End Sub
+
+    <Fact>
+    Public Sub AnOfficeAddOnIsRemovedFromItsOwnOfferOnly()
+        Dim cart As New Cart("C:\carts\" & Guid.NewGuid().ToString("N") & ".xml", "3", "1")
+        Dim offers = {"E3|0", "AC|E3", "E5|0", "AC|E5"}.Select(Function(o) New O365Subscription With {.OfferId = o.Split("|"c)(0), .ParentOfferId = o.Split("|"c)(1)})
+        Add(cart, Serialize(New O365Hosting With {.CartId = "o1", .O365SubscriptionsList = offers.ToList()}))
+        cart.RemoveO365OfferItem("o1|E5|AC")
+        Dim left = CType(New XmlSerializer(GetType(O365Hosting)).Deserialize(New StringReader(cart.ReadFile()(0))), O365Hosting)
+        Assert.Equal({"E3|0", "AC|E3", "E5|0"}, left.O365SubscriptionsList.Select(Function(s) s.OfferId & "|" & s.ParentOfferId))
     End Sub
 
     <Fact>
