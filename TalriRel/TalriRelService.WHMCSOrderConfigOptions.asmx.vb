@@ -113,7 +113,7 @@ Partial Public Class TalriRelService
                                 ' This mode only updates: the first account found for the company
                                 ' and domain is used, and none is created here.
                                 Dim existingmimecastAccounts As List(Of DBCore.MimeCastAccount) = DBCore.MimeCastAccount.GETMimeCastAccounts(0, MPHeader.CompanyId, " ", domain, 0)
-                                If existingmimecastAccounts.Count < 1 Then Throw New Exception("MimeCast account was not found for given domain")
+                                If existingmimecastAccounts.Count < 1 OrElse String.IsNullOrWhiteSpace(domain) Then Throw New Exception("MimeCast account was not found for given domain")
                                 Dim mmacc As DBCore.MimeCastAccount = existingmimecastAccounts(0)
                                 ' The registration number field must exist, but its value is not
                                 ' checked in this mode.
@@ -127,6 +127,8 @@ Partial Public Class TalriRelService
                                 ' is accepted, 10 and 5 throws. The string values are converted to
                                 ' numbers for these comparisons.
                                 mmacc.NumberOfUsers = 0
+                                mmacc.PackagesIds = String.Empty
+                                mmacc.Packages = String.Empty
                                 For Each product In mimcastdictOptions.Keys
                                     If mmacc.NumberOfUsers <> 0 AndAlso mimcastdictOptions(product) <> 0 AndAlso mimcastdictOptions(product) <> mmacc.NumberOfUsers Then
                                         Throw New Exception("All selected products of MimeCast should have same value for number of users quantity.")
@@ -134,11 +136,10 @@ Partial Public Class TalriRelService
                                     If mimcastdictOptions(product) > 0 Then
                                         mmacc.NumberOfUsers = mimcastdictOptions(product)
 
-                                        ' Product ids are appended to the PackagesIds already
-                                        ' stored on the loaded account, separated by commas. The
-                                        ' leading comma left when the stored value is empty is
-                                        ' trimmed afterwards, e.g. "" then "a" then "b" gives
-                                        ' ",a,b" and then "a,b".
+                                        ' Product ids are collected into PackagesIds, which
+                                        ' replaces the stored list, separated by commas. The
+                                        ' leading comma is trimmed afterwards, e.g. "" then "a"
+                                        ' then "b" gives ",a,b" and then "a,b".
                                         If product.Contains("|") Then
                                             mmacc.PackagesIds = String.Format("{0},{1}", mmacc.PackagesIds, product.Split("|")(0))
                                         Else
@@ -972,11 +973,13 @@ Partial Public Class TalriRelService
                                 mmacc.Zip = cust.Zip
 
                                 mmacc.NumberOfUsers = 0
+                                mmacc.PackagesIds = String.Empty
+                                mmacc.Packages = String.Empty
                                 ' Same equal-quantity rule as the email-security-only mode: every
                                 ' "mc-" option with a positive value must carry the same user
                                 ' count. A value that is not numeric throws on the comparison, and
-                                ' the account is not saved. Ids are appended to any PackagesIds
-                                ' already stored on an existing account.
+                                ' the account is not saved. The ids replace any PackagesIds
+                                ' stored on an existing account.
                                 For Each product As String In cspofferids.Keys
                                     If mmacc.NumberOfUsers <> 0 AndAlso cspofferids(product) <> 0 AndAlso cspofferids(product) <> mmacc.NumberOfUsers Then
                                         Throw New Exception("All selected products of MimeCast should have same value for number of users quantity.")

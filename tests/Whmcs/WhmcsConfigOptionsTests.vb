@@ -131,6 +131,10 @@ Public Class WhmcsConfigOptionsTests
         Dim updated = _db.Service().SubmitWHMCSOrderConfigOptions("9111", "802", WhmcsTests.Params("15", "5"), fields, "olga.test")
         Assert.Equal("MimeCast account updated successfully", updated.ResponseMessage)
         Assert.Equal(5, CInt(account("NumberOfUsers")))
+        Assert.Equal("15", CStr(account("PackagesIds")))
+        ' Without a domain no account is the service's.
+        Assert.Equal(ResponseCodes.Failure, _db.Service().SubmitWHMCSOrderConfigOptions("9111", "802", WhmcsTests.Params("15", "7"), fields, "").ResponseCode)
+        Assert.Equal(5, CInt(account("NumberOfUsers")))
     End Sub
 
     <Fact>
